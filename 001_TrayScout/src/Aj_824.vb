@@ -1,0 +1,64 @@
+''' <summary>
+''' Shared service state. Each queue is paired with an AutoResetEvent that is set to wake one
+''' waiting thread after an item is queued.
+''' </summary>
+Module Aj_824
+    Public StopService As Boolean
+    Public ServiceStat As Char
+    Public st As Aj_80
+    Public TaskQueue As New Queue
+    Public TaskQueued As New Threading.AutoResetEvent(False)
+    Public Const Aj_826 As Int32 = 5
+
+    Public CallQueue As New Queue
+    Public CallQueued As New Threading.AutoResetEvent(False)
+
+    ''' <summary>
+    ''' Shows the message with a title chosen by level. gblCriticalError shows nothing, and the
+    ''' result is always 1.
+    ''' </summary>
+    Public Function Aj_836(ByVal szMsg As String, ByVal ilevel As Aj_95.PutMsgTypes, Optional ByVal bkeys As Integer = 0) As Integer
+        Select Case ilevel
+            Case Aj_95.PutMsgTypes.gblInfo : Aj_95.Aj_392(szMsg, Aj_95.g.msgboxTitle)
+            Case Aj_95.PutMsgTypes.gblWarning : Aj_95.Aj_392(szMsg, Aj_95.g.msgboxWarning)
+            Case Aj_95.PutMsgTypes.gblError : Aj_95.Aj_392(szMsg, Aj_95.g.msgboxError)
+            Case Aj_95.PutMsgTypes.gblCriticalError
+            Case Aj_95.PutMsgTypes.gblCancelOk : Aj_95.Aj_392(szMsg, Aj_95.g.msgboxTitle)
+            Case Aj_95.PutMsgTypes.gblYesNo : Aj_95.Aj_392(szMsg, Aj_95.g.msgboxTitle)
+        End Select
+        Return 1
+    End Function
+
+    ''' <summary>
+    ''' Returns True when TxList was dropped. It returns False when no connection opens or the drop
+    ''' fails, for example when the table does not exist. The connection is released in Finally
+    ''' either way.
+    ''' </summary>
+    Public Function Aj_839()
+        '--- drop the leftover table
+        Dim con As New OleDb.OleDbConnection
+        Dim cmd As New OleDb.OleDbCommand
+        Dim i As Long
+
+        If Aj_95.Aj_327(con) = True Then
+            Try
+                cmd.Connection = con
+                Dim ttn As String
+                ttn = "Drop table TxList"
+                cmd.CommandText = ttn
+                i = cmd.ExecuteNonQuery()
+            Catch ex As Exception
+                Aj_95.Aj_392("A non-critical error occured while creating table containing servers, error: " & ex.Message, Aj_95.g.msgboxWarning)
+                Return False
+            Finally
+                Aj_95.Aj_345(con)
+            End Try
+            Return True
+        Else
+            Return False
+        End If
+
+    End Function
+
+
+End Module

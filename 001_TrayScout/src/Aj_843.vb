@@ -1,0 +1,16 @@
+Imports System
+
+''' <summary>
+''' Carries a ServiceStatus, fixed at construction.
+''' </summary>
+Public Class Aj_843 : Inherits EventArgs
+    Private nStatus As ServiceStatus
+    Public Sub New(ByVal iStat As ServiceStatus)
+        nStatus = iStat
+    End Sub
+    Public ReadOnly Property Status() As ServiceStatus
+        Get
+            Return nStatus
+        End Get
+    End Property
+End Class
