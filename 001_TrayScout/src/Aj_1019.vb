@@ -5,28 +5,28 @@ Public Class Aj_1019
     ''' other workers.
     ''' </summary>
     Public Sub TaskWait()
-        Dim nT As Aj_951
+        Dim nT As TestTask
 
         Do
             Try
-                SyncLock Aj_824.CallQueue.SyncRoot
-                    nT = CType(Aj_824.CallQueue.Dequeue(), Aj_951)
+                SyncLock Aj_840.CallQueue.SyncRoot
+                    nT = CType(Aj_840.CallQueue.Dequeue(), TestTask)
                 End SyncLock
                 ProcessCall(nT)
             Catch ex As System.Threading.ThreadInterruptedException
                 Exit Do
             Catch ex As InvalidOperationException
                 Try
-                    Aj_824.CallQueued.WaitOne()
+                    Aj_840.CallQueued.WaitOne()
                 Catch exx As System.Threading.ThreadInterruptedException
                     Exit Do
                 End Try
             End Try
-        Loop While Not Aj_824.StopService
+        Loop While Not Aj_840.StopService
 
     End Sub
 
-    Private Sub ProcessCall(ByVal nT As Aj_951)
+    Private Sub ProcessCall(ByVal nT As TestTask)
 
     End Sub
 

@@ -62,8 +62,8 @@ Public Class Aj_1113
         Catch ex As Exception
             ErrMsg = ex.Message
             ' Any failure from SmtpMail.Send, such as an unreachable server or a rejected address,
-            ' ends here with False, and the text goes both to ErrMsg and to Aj_404.
-            Call Aj_404("Email could not be sent to " & MailTo & ": " & ex.Message, "CTestCaseEmail.Mail")
+            ' ends here with False, and the text goes both to ErrMsg and to Aj_392.
+            Call Aj_392("Email could not be sent to " & MailTo & ": " & ex.Message, "CTestCaseEmail.Mail")
             Return False
         End Try
     End Function
@@ -78,9 +78,9 @@ Public Class Aj_1113
         ' server's replies are not checked command by command.
         If g.emUseLogon Then
             ' With logon enabled the order is AUTH LOGIN, then HELO followed by a blank line, then
-            ' the trimmed account and password, each passed through Aj_460 and on a line of its
+            ' the trimmed account and password, each Base64-encoded by Aj_448 and on a line of its
             ' own.
-            szCommand = "AUTH LOGIN" & vbCrLf & "HELO " & vbCrLf & vbCrLf & Aj_460(g.emAccount.Trim()) & vbCrLf & Aj_460(g.emPassword.Trim()) & vbCrLf
+            szCommand = "AUTH LOGIN" & vbCrLf & "HELO " & vbCrLf & vbCrLf & Aj_448(g.emAccount.Trim()) & vbCrLf & Aj_448(g.emPassword.Trim()) & vbCrLf
         Else
             szCommand = "HELO " & vbCrLf
         End If
@@ -91,7 +91,7 @@ Public Class Aj_1113
           "MAIL FROM:<" & MailFrom & ">" & vbCrLf & _
           "RCPT TO:<" & MailTo & ">" & vbCrLf & _
           "DATA" & vbCrLf & _
-          "Date: " & Format(Now, "ddd, d mmm yyyy hh:mm:ss") & vbCrLf & _
+          "Date: " & Format(Now, "ddd, d MMM yyyy HH:mm:ss") & vbCrLf & _
           "From: " & MailFrom & vbCrLf & _
           "To: " & MailTo & vbCrLf & _
           "Subject: " & Subject & vbCrLf & _
@@ -114,7 +114,7 @@ Public Class Aj_1113
 
         If g.emServer.Trim() = "" Then
             ErrMsg = "Server name not provided. Email not sent."
-            Call Aj_404("Email could not be sent to " & MailTo & " because SMTP server was not specified", "CTestCaseEmail.Mail")
+            Call Aj_392("Email could not be sent to " & MailTo & " because SMTP server was not specified", "CTestCaseEmail.Mail")
             Return False
         End If
 
@@ -140,7 +140,7 @@ Public Class Aj_1113
                 If Not (Left(ReceivedData, 3) = "220") Then
                     ' A greeting that does not start with 220 raises an error, which the outer
                     ' Catch turns into a False result.
-                    Err.Raise(vbObjectError + 2, "Server Response: " & ReceivedData)
+                    Err.Raise(vbObjectError + 2, , "Server Response: " & ReceivedData)
                 End If
             End If
 
@@ -170,8 +170,8 @@ Public Class Aj_1113
             End If
 
             ' close the socket w/o waiting for an ack.
-            NByteMsg = System.Text.Encoding.ASCII.GetByteCount("QUIT")
-            Buffer = System.Text.Encoding.ASCII.GetBytes("QUIT")
+            NByteMsg = System.Text.Encoding.ASCII.GetByteCount("QUIT" & vbCrLf)
+            Buffer = System.Text.Encoding.ASCII.GetBytes("QUIT" & vbCrLf)
             s.Send(Buffer, NByteMsg, Sockets.SocketFlags.None)
 
             ' The reply to QUIT gets only 2000 ms, and any timeout or error from that read is
@@ -194,7 +194,7 @@ Public Class Aj_1113
             Return True
         Catch ex As Exception
             ErrMsg = ex.Message
-            Call Aj_404("Email could not be sent to " & MailTo & ": " & ex.Message, "CTestCaseEmail.Mail")
+            Call Aj_392("Email could not be sent to " & MailTo & ": " & ex.Message, "CTestCaseEmail.Mail")
             Return False
         End Try
 

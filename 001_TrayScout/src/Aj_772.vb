@@ -459,7 +459,7 @@ Public Class Aj_772
 
     Private Function ReplSpecialChars(ByVal szMsg As String) As String
         ' Each listed character is replaced by "%" and the hexadecimal code of that character.
-        Const szSpec As String = " !\""$%&'()*+,:;<=>[]^`~"
+        Const szSpec As String = " !\""$&'()*+,:;<=>[]^`~"
         Dim Pos As Integer, i As Integer
         Dim ThisChar As String
         For i = 1 To Len(szSpec)
@@ -483,7 +483,7 @@ Public Class Aj_772
         Implements System.Net.ICertificatePolicy
 
         ''' <summary>
-        ''' Returned for every certificate problem. While False, any reported problem rejects the
+        ''' Returned for every certificate problem (code 0, no problem, always passes). While False, any reported problem rejects the
         ''' connection, which surfaces in Aj_535 as a TrustFailure.
         ''' </summary>
         Public Shared DefaultValidate As Boolean = False
@@ -517,7 +517,7 @@ Public Class Aj_772
             Next
             If Not aok Then Certs.Add(cert)
 
-            blnProblemFound = DefaultValidate
+            blnProblemFound = DefaultValidate Or problem = 0
             Return blnProblemFound
         End Function
         Private Function GetProblemMessage(ByVal Problem As CertificateProblem) As String

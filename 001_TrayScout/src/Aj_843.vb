@@ -3,7 +3,7 @@ Imports System
 ''' <summary>
 ''' Carries a ServiceStatus, fixed at construction.
 ''' </summary>
-Public Class Aj_843 : Inherits EventArgs
+Public Class StatusChangeEventArgs : Inherits EventArgs
     Private nStatus As ServiceStatus
     Public Sub New(ByVal iStat As ServiceStatus)
         nStatus = iStat

@@ -20,8 +20,9 @@ Module Aj_95
     Public Const Aj_119 As String = "Software\\obneto Software\\quadeTro\\"
 #End Region
 
-    Public g As Aj_595
+    Public g As AppGlobals
     Public gblDBBusy As Boolean
+    Public CurDBConnections, MaxDBConnections As Integer
     Public Const Aj_113 As Date = #12/31/2099#
     Public bTrialVersion = True
     Public bFirstTimeIn As Boolean = False 'False if the db was initialized at this startup
@@ -327,7 +328,7 @@ Module Aj_95
                 C.Open()
                 Return True
             Catch e1 As System.Exception
-                Call Aj_824.Aj_836("Unable to connect to database: " + e.Message + vbCrLf + vbCrLf + "Application will shut down.", PutMsgTypes.gblCriticalError, 0)
+                Call Aj_840.Aj_854("Unable to connect to database: " + e.Message + vbCrLf + vbCrLf + "Application will shut down.", PutMsgTypes.gblCriticalError, 0)
                 End
                 Return False
             End Try
@@ -344,7 +345,7 @@ Module Aj_95
             szMsg = szMsg + "Try running obnetoRepair and CompactDB" + vbCrLf
             szMsg = szMsg + "This may correct the database problem." + vbCrLf
             szMsg += "Application will shutdown."
-            Call Aj_824.Aj_836(szMsg, PutMsgTypes.gblInfo, 0)
+            Call Aj_840.Aj_854(szMsg, PutMsgTypes.gblInfo, 0)
         Else
             aj_392("Unable to open database.", "INFO")
         End If
@@ -418,7 +419,7 @@ Module Aj_95
 
 #Region " Function Aj_360 -- Change Single Quotes in String"
     Public Function Aj_360(ByVal sz As String) As String
-        Return sz.Replace("'", "")
+        Return Replace(sz, "'", "")
     End Function
 #End Region
 
@@ -625,11 +626,11 @@ Module Aj_95
 
         Try
             Call Aj_327(C)
-            cmd.CommandText = "Select * from Schedules where SchedID = " + CStr(SchedID)
+            cmd.CommandText = "Select * from Schedules where SchedulesPK = " + CStr(SchedID)
             cmd.Connection = C
             RS = cmd.ExecuteReader()
             If RS.Read Then
-                Return CStr(RS.Item("Schedules"))
+                Return CStr(RS.Item("SchedName"))
             Else
                 Return "Not Found"
             End If

@@ -2,10 +2,10 @@
 ''' Holds one scheduled check row. Aj_61 fills it from the database, Aj_1005 and Aj_1010 write it
 ''' back by ID.
 ''' </summary>
-Public Class Aj_951
+Public Class TestTask
     Private connResources As New OleDb.OleDbConnection
     Private sqlCommandResources As New OleDb.OleDbCommand
-    Private nT As TrayScout.Aj_95.Aj_160
+    Private nT As Aj_95.Aj_160
     Private ID As Integer
     Public ReadOnly Property rID() As Integer
         Get
@@ -199,7 +199,7 @@ Public Class Aj_951
         sqlCommandResources.Connection = connResources
 
         sSQL = aj_44.aj_227("aj_1006")
-        sSQL = sSQL & aj_44.aj_227("aj_1007") & TrayScout.Aj_95.Aj_347("I") & aj_44.aj_227("aj_88")
+        sSQL = sSQL & aj_44.aj_227("aj_1007") & Aj_95.Aj_347("I") & aj_44.aj_227("aj_88")
         ' The date is inserted as text, so its format follows the current culture.
         sSQL = sSQL & aj_44.aj_227("aj_1008") & Now() & aj_44.aj_227("aj_353")
         ' The ID clause comes last in both updates and selects the single row to change.
@@ -222,12 +222,12 @@ Public Class Aj_951
         sqlCommandResources.Connection = connResources
 
         sSQL = aj_44.aj_227("aj_1006")
-        sSQL = sSQL & aj_44.aj_227("aj_1007") & TrayScout.Aj_95.Aj_347(RunStatus) & aj_44.aj_227("aj_88")
+        sSQL = sSQL & aj_44.aj_227("aj_1007") & Aj_95.Aj_347(RunStatus) & aj_44.aj_227("aj_88")
         ' StatusDate, TestStopDate and NextTestTime are written as culture-formatted text, like
         ' the date in Aj_1005.
         sSQL = sSQL & aj_44.aj_227("aj_1008") & StatusDate & aj_44.aj_227("aj_85")
         sSQL = sSQL & aj_44.aj_227("aj_1011") & TestStopDate & aj_44.aj_227("aj_85")
-        sSQL = sSQL & aj_44.aj_227("aj_1012") & TrayScout.Aj_95.Aj_347(LastTestStatus) & aj_44.aj_227("aj_88")
+        sSQL = sSQL & aj_44.aj_227("aj_1012") & Aj_95.Aj_347(LastTestStatus) & aj_44.aj_227("aj_88")
         sSQL = sSQL & aj_44.aj_227("aj_1013") & NextTestTime & aj_44.aj_227("aj_85")
         sSQL = sSQL & aj_44.aj_227("aj_1014") & TestCount & aj_44.aj_227("aj_880")
         sSQL = sSQL & aj_44.aj_227("aj_1015") & UTests & aj_44.aj_227("aj_880")

@@ -21,9 +21,9 @@ Public Delegate Sub StatusChangeEventHandler(ByVal sender As Object, ByVal e As 
 #End Region
 #Region " Mail Class"
 Public Class MailService
-    Implements I_Service
+    Implements Aj_517
 #Region "Variables and Properties"
-    Public Event Log As LogEventHandler Implements I_Service.Log
+    Public Event Log As LogEventHandler Implements Aj_517.Log
     Private mServer As String 'Name of server to check
     Private mServerIPAddr As String
     Private mElapsedTime As Double 'Elapsed time for successful server call
@@ -35,11 +35,11 @@ Public Class MailService
     Private mAttempts As Integer
     Private mVerbose As Boolean 'Setting to show verbose messaging while testing
     Private ThreadSeq As Short
-    Private e As LogEventArgs
+    Private e As Aj_822
     Public Port As Integer
     Public LogonID As String
     Public Password As String
-    Private FromAddress As String = App.g.emAddr
+    Private FromAddress As String = Aj_95.g.emAddr
     Public ToAddress As String = ""
     Public MsgText As String = ""
 #End Region
@@ -48,7 +48,7 @@ Public Class MailService
         mLogIdx = 0
         Verbose = False
     End Sub
-    Public Property Server() As String Implements I_Service.Server
+    Public Property Server() As String Implements Aj_517.Server
         Get
             Return mServer
         End Get
@@ -56,7 +56,7 @@ Public Class MailService
             mServer = Value
         End Set
     End Property
-    Public Property ServerIPAddr() As String Implements I_Service.ServerIPAddr
+    Public Property ServerIPAddr() As String Implements Aj_517.ServerIPAddr
         Get
             Return mServerIPAddr
         End Get
@@ -64,27 +64,27 @@ Public Class MailService
             mServerIPAddr = Value
         End Set
     End Property
-    Public ReadOnly Property ElapsedTime() As Double Implements I_Service.ElapsedTime
+    Public ReadOnly Property ElapsedTime() As Double Implements Aj_517.ElapsedTime
         Get
             Return mElapsedTime
         End Get
     End Property
-    Public ReadOnly Property Status() As Char Implements I_Service.Status
+    Public ReadOnly Property Status() As Char Implements Aj_517.Status
         Get
             Return mStatus
         End Get
     End Property
-    Public ReadOnly Property LogMsgs() As System.Collections.ArrayList Implements I_Service.LogMsgs
+    Public ReadOnly Property LogMsgs() As System.Collections.ArrayList Implements Aj_517.LogMsgs
         Get
             Return mLogMsgs
         End Get
     End Property
-    Public ReadOnly Property rData() As String Implements I_Service.rData
+    Public ReadOnly Property rData() As String Implements Aj_517.rData
         Get
             Return mrData
         End Get
     End Property
-    Public Property MaxWaitTime() As Integer Implements I_Service.MaxWaitTime
+    Public Property MaxWaitTime() As Integer Implements Aj_517.MaxWaitTime
         Get
             Return mMaxWaitTime
         End Get
@@ -92,7 +92,7 @@ Public Class MailService
             mMaxWaitTime = Value
         End Set
     End Property
-    Public Property Attempts() As Integer Implements I_Service.Attempts
+    Public Property Attempts() As Integer Implements Aj_517.Attempts
         Get
             Return mAttempts
         End Get
@@ -109,16 +109,16 @@ Public Class MailService
         End Set
     End Property
     'Class Log Event
-    Protected Overridable Sub OnLog(ByVal e As LogEventArgs)
+    Protected Overridable Sub OnLog(ByVal e As Aj_822)
         RaiseEvent Log(Me, e)
     End Sub
     'Log Event Handler
-    Private Sub I_Service_OnLog(ByVal e As LogEventArgs) Implements I_Service.OnLog
+    Private Sub I_Service_OnLog(ByVal e As Aj_822) Implements Aj_517.OnLog
         Me.OnLog(e)
     End Sub
     'Log Entry Wrapper
-    Private Function Lg(ByVal szMsg As String) As Boolean Implements I_Service.Lg
-        Dim e As Object = New LogEventArgs(szMsg)
+    Private Function Lg(ByVal szMsg As String) As Boolean Implements Aj_517.Lg
+        Dim e As Object = New Aj_822(szMsg)
         OnLog(e)
         e = Nothing
     End Function
@@ -127,7 +127,7 @@ Public Class MailService
     ''' It returns True only when mStatus ends as "P". A name that cannot be resolved exits with
     ''' False before any socket is opened.
     ''' </summary>
-    Public Function ChkMail() As Boolean Implements I_Service.ChkMail
+    Public Function ChkMail() As Boolean Implements Aj_517.Aj_535
         If Verbose Then Lg("Initiating mail test")
         Dim ipHostEntry As IPHostEntry
         ' Try to resolve server name by passing a string containing server name
@@ -150,7 +150,7 @@ Public Class MailService
         ' A MaxWaitTime of 0 means use the application default. The value is in milliseconds and
         ' applies to both sending and receiving.
         If mMaxWaitTime = 0 Then
-            iMaxWait = App.g.DefTimeOut
+            iMaxWait = Aj_95.g.DefTimeOut
             If Verbose Then
                 Lg("Setting timeout to (default):  " & CStr(iMaxWait) & " milliseconds.")
             End If
@@ -196,10 +196,12 @@ Public Class MailService
             ' Either failure returns at once, and the Finally block still closes the socket.
             If LogonID.Trim = vbNullString Then
                 If Not StdSMTP(s) Then
+                    mStatus = "F"c
                     Return False
                 End If
             Else
                 If Not AuthSMTP(s) Then
+                    mStatus = "F"c
                     Return False
                 End If
             End If
@@ -362,7 +364,7 @@ t:
             Return False
         End If
         ' Send the email logon id
-        If Not SendCommand(App.Base64Encode(LogonID.Trim), s) Then
+        If Not SendCommand(Aj_95.Aj_448(LogonID.Trim), s) Then
             mStatus = "F"c
             szMsg = "EMail LogonID Encoding Failed"
             mLogMsgs.Add(szMsg)
@@ -380,7 +382,7 @@ t:
             Return False
         End If
         ' Send the email password
-        If Not SendCommand(App.Base64Encode(Password.Trim), s, True) Then
+        If Not SendCommand(Aj_95.Aj_448(Password.Trim), s, True) Then
             mStatus = "F"c
             szMsg = "EMail Password Encoding Failed"
             mLogMsgs.Add(szMsg)
@@ -496,12 +498,41 @@ End Class
 Public Class TrayMonitor
 
     ' This object holds the monitor service objects and their threads.
-    Private ServiceObjs(5) As ServiceObj
+    Private ServiceObjs(5) As TestWorker
     Private Threads(5) As System.Threading.Thread
-    Private CallObj As CallService
+    Private CallObj As Aj_1019
     Private CallThread As System.Threading.Thread
     Private connResources As New OleDbConnection
     Private sqlCommandResources As New OleDbCommand
+
+    ' This method starts the worker threads and queues the tests that are ready to run until
+    ' the service stops; then it wakes the waiting workers and waits for them to end.
+    Public Sub SvcStart()
+        Dim i As Integer
+        For i = 0 To Aj_840.Aj_842
+            ServiceObjs(i) = New TestWorker(CShort(i))
+            Threads(i) = New System.Threading.Thread(AddressOf ServiceObjs(i).TaskWait)
+            Threads(i).Start()
+        Next
+        CallObj = New Aj_1019
+        CallThread = New System.Threading.Thread(AddressOf CallObj.TaskWait)
+        CallThread.Start()
+        Do Until Aj_840.StopService
+            Try
+                QueueWaitingTasks()
+            Catch exc As Exception
+                Aj_95.Aj_392("Error queueing tasks: " & exc.Message, "ERROR")
+                Aj_95.Aj_345(connResources)
+            End Try
+            System.Threading.Thread.Sleep(Aj_95.g.PollingInterval)
+        Loop
+        For i = 0 To Aj_840.Aj_842
+            Threads(i).Interrupt()
+            Threads(i).Join()
+        Next
+        CallThread.Interrupt()
+        CallThread.Join()
+    End Sub
 
     ' This method stops the service monitor service.
     Public Sub SvcStop()
@@ -513,8 +544,8 @@ Public Class TrayMonitor
 
     ' This method pause the service monitor service.
     Public Sub SvcPause()
-        ' Do nothing.
-        ' Perform any logic that must be executed when the service pauses.
+        ' A halted service queues no tests.
+        Aj_840.ServiceStat = "H"c
 
     End Sub
 
@@ -528,9 +559,8 @@ Public Class TrayMonitor
 
     ' This method continue service.
     Public Sub SvcContinue()
-        ' Do nothing.
-        ' Perform any logic that must be executed when the service is
-        ' continuing from a paused mode.
+        ' Queueing resumes on the next pass.
+        Aj_840.ServiceStat = "R"c
 
     End Sub
 
@@ -544,10 +574,10 @@ Public Class TrayMonitor
         Dim dr As OleDbDataReader
         ' When the service is halting nothing is queued, and the function returns its default of
         ' False.
-        If Not (ServiceControl.ServiceStat = "H"c) Then
+        If Not (Aj_840.ServiceStat = "H"c) Then
 
             'Open SQL connection and setup SQL statement
-            App.Dbopen(connResources)
+            Aj_95.Aj_327(connResources)
 
             szSql = "SELECT JOBID, JOBSTAT, CALLID, TYPECD, VARCHAR, SNDCNT, EVALDATE, LASTRUN, NEXTDATE"
             szSql = szSql & " FROM ajm_svcall where nextdate <= ?" & _
@@ -563,7 +593,7 @@ Public Class TrayMonitor
 
             Do While dr.Read()
                 'Open the task, check to verify status.  If status = runnable add to queue to be run.
-                oTmpTask = New TaskObj
+                oTmpTask = New TestTask
                 ' Only calls for which Aj_61 returns true are queued. Aj_1005 runs before the task
                 ' becomes visible to the queue.
                 If CBool(oTmpTask.Aj_61(CType(dr.Item("callid").ToString, Long))) Then
@@ -572,17 +602,17 @@ Public Class TrayMonitor
                     oTmpTask.Aj_1005()
                     ' The queue is shared with the worker threads. The event is set after the lock
                     ' is released, so a woken worker finds the task already there.
-                    SyncLock ServiceControl.TaskQueue.SyncRoot
-                        ServiceControl.TaskQueue.Enqueue(oTmpTask)
+                    SyncLock Aj_840.TaskQueue.SyncRoot
+                        Aj_840.TaskQueue.Enqueue(oTmpTask)
                     End SyncLock
                     'Signal queue should be checked
-                    ServiceControl.TaskQueued.Set()
+                    Aj_840.TaskQueued.Set()
                 End If
             Loop
             'close the data harness
             dr.Close()
             'close the connection
-            App.Dbclose(connResources)
+            Aj_95.Aj_345(connResources)
             Return True
 
         End If

@@ -325,13 +325,13 @@ Public Class AppGlobals
 	Private Sub InitializeGlobals()
 		' The version and product cost are looked up from the string table, not read from the
 		' assembly or the database.
-		mVersion = StringTable.Lookup("aj_665")
+		mVersion = aj_44.aj_227("aj_665")
 		mPollingInterval = 10000
 		mAutoPopDelay = 5000
 		mInitialDelay = 700
 		mReshowDelay = 500
 		mMinInterval = 1
-		mProdCost = StringTable.Lookup("aj_666")
+		mProdCost = aj_44.aj_227("aj_666")
 
 		'os info
 		Dim myOS As OperatingSystem = Environment.OSVersion
@@ -347,16 +347,16 @@ Public Class AppGlobals
 
 		' Passes the running assembly's file path to DataAccess.GetParentFolder, so the value
 		' follows wherever the executable is installed.
-		mAppPath = DataAccess.GetParentFolder(System.Reflection.Assembly.GetExecutingAssembly.Location)
+		mAppPath = Aj_95.Aj_373(System.Reflection.Assembly.GetExecutingAssembly.Location)
 		Dim RegKey As RegistryKey = Registry.LocalMachine
 		' This stays in force to the end of the sub. If the key cannot be opened, RegKey
 		' becomes Nothing, the next two statements fail and are skipped, and mdbLocation keeps
 		' its previous value.
 		On Error Resume Next
-		RegKey = RegKey.OpenSubKey(StringTable.Lookup("aj_667"))
+		RegKey = RegKey.OpenSubKey(aj_44.aj_227("aj_667"))
 		' GetValue returns the second argument when the named value is absent from an opened
 		' key, so a missing value yields that default rather than an error.
-		mdbLocation = RegKey.GetValue(StringTable.Lookup("aj_668"), StringTable.Lookup("aj_48")).ToString
+		mdbLocation = RegKey.GetValue(aj_44.aj_227("aj_668"), aj_44.aj_227("aj_48")).ToString
 		RegKey.Close()
 	End Sub
 
@@ -368,11 +368,11 @@ Public Class AppGlobals
 		Dim SQLDReader As OleDbDataReader
 		Dim objdbConn As New OleDbConnection
 		' One connection serves both queries and is closed only at the end of the method.
-		Call DataAccess.OpenConnection(objdbConn)
+		Call Aj_95.Aj_327(objdbConn)
 		Dim StrQry As String
 
 		'Load constants from tblConstants:
-		StrQry = StringTable.Lookup("aj_671")
+		StrQry = aj_44.aj_227("aj_671")
 		SQLCommand.CommandText = StrQry
 		SQLCommand.Connection = objdbConn
 		' SingleRow asks the provider for a single row, and only that first row is read here.
@@ -381,39 +381,39 @@ Public Class AppGlobals
 		If SQLDReader.Read = True Then
 			' No error handler is active in this block. A missing column, or a DBNull passed
 			' to CBool, raises an exception to the caller before the second query runs.
-			mC_Info.RefuseUpdate = CBool(SQLDReader.Item(StringTable.Lookup("aj_672")))
-			mC_Info.Name = SQLDReader.Item(StringTable.Lookup("aj_65")).ToString
-			mC_Info.email = SQLDReader.Item(StringTable.Lookup("aj_673")).ToString
-			mC_Info.CompanyName = SQLDReader.Item(StringTable.Lookup("aj_517")).ToString
-			mC_Info.CompanyAddr1 = SQLDReader.Item(StringTable.Lookup("aj_674")).ToString
-			mC_Info.CompanyAddr2 = SQLDReader.Item(StringTable.Lookup("aj_675")).ToString
-			mC_Info.CompanyCity = SQLDReader.Item(StringTable.Lookup("aj_521")).ToString
-			mC_Info.CompanySt = SQLDReader.Item(StringTable.Lookup("aj_522")).ToString
-			mC_Info.CompanyZip = SQLDReader.Item(StringTable.Lookup("aj_523")).ToString
+			mC_Info.RefuseUpdate = CBool(SQLDReader.Item(aj_44.aj_227("aj_672")))
+			mC_Info.Name = SQLDReader.Item(aj_44.aj_227("aj_65")).ToString
+			mC_Info.email = SQLDReader.Item(aj_44.aj_227("aj_673")).ToString
+			mC_Info.CompanyName = SQLDReader.Item(aj_44.aj_227("aj_517")).ToString
+			mC_Info.CompanyAddr1 = SQLDReader.Item(aj_44.aj_227("aj_674")).ToString
+			mC_Info.CompanyAddr2 = SQLDReader.Item(aj_44.aj_227("aj_675")).ToString
+			mC_Info.CompanyCity = SQLDReader.Item(aj_44.aj_227("aj_521")).ToString
+			mC_Info.CompanySt = SQLDReader.Item(aj_44.aj_227("aj_522")).ToString
+			mC_Info.CompanyZip = SQLDReader.Item(aj_44.aj_227("aj_523")).ToString
 			' City, state and zip are each trimmed and joined with the same separator lookup,
 			' and the outer Trim calls strip whitespace left at either end. For example, "
 			' Austin ", "TX" and "78701 " become Austin, TX and 78701 joined by that
 			' separator.
-			mC_Info.CompanyCityst = Trim(Trim(Trim(SQLDReader.Item(StringTable.Lookup("aj_521")).ToString) & StringTable.Lookup("aj_345") & Trim(SQLDReader.Item(StringTable.Lookup("aj_522")).ToString)) & StringTable.Lookup("aj_345") & Trim(SQLDReader.Item(StringTable.Lookup("aj_523")).ToString))
-			mC_Info.cpuID = SQLDReader.Item(StringTable.Lookup("aj_676")).ToString
-			mC_Info.RegUpdate = CBool(SQLDReader.Item(StringTable.Lookup("aj_677")))
-			mSerial = SQLDReader.Item(StringTable.Lookup("aj_678")).ToString
-			mDBVersionID = SQLDReader.Item(StringTable.Lookup("aj_679")).ToString
+			mC_Info.CompanyCityst = Trim(Trim(Trim(SQLDReader.Item(aj_44.aj_227("aj_521")).ToString) & aj_44.aj_227("aj_345") & Trim(SQLDReader.Item(aj_44.aj_227("aj_522")).ToString)) & aj_44.aj_227("aj_345") & Trim(SQLDReader.Item(aj_44.aj_227("aj_523")).ToString))
+			mC_Info.cpuID = SQLDReader.Item(aj_44.aj_227("aj_676")).ToString
+			mC_Info.RegUpdate = CBool(SQLDReader.Item(aj_44.aj_227("aj_677")))
+			mSerial = SQLDReader.Item(aj_44.aj_227("aj_678")).ToString
+			mDBVersionID = SQLDReader.Item(aj_44.aj_227("aj_679")).ToString
 			SQLDReader.Close()
 		End If
 
 		' From here on, a failing statement is skipped and execution continues, so each field
 		' below is set independently of the others.
 		On Error Resume Next
-		StrQry = StringTable.Lookup("aj_680")
+		StrQry = aj_44.aj_227("aj_680")
 		SQLCommand.CommandText = StrQry
 		SQLCommand.Connection = objdbConn
 		SQLDReader = SQLCommand.ExecuteReader(CommandBehavior.SingleRow)
 		' If Read returns False, every Item call below fails and is skipped, leaving all these
 		' fields at their earlier values.
 		SQLDReader.Read()
-		mWebSite = SQLDReader.Item(StringTable.Lookup("aj_681")).ToString
-		mDefTimeOut = CType(SQLDReader.Item(StringTable.Lookup("aj_682")), Integer)
+		mWebSite = SQLDReader.Item(aj_44.aj_227("aj_681")).ToString
+		mDefTimeOut = CType(SQLDReader.Item(aj_44.aj_227("aj_682")), Integer)
 		' An Integer compared with Nothing is compared with zero, so a stored 0 becomes 5000.
 		If mDefTimeOut = Nothing Then
 			mDefTimeOut = 5000
@@ -421,49 +421,49 @@ Public Class AppGlobals
 
 		' The value is converted to Integer and then to Short. For example, 40000 overflows
 		' CShort, the assignment is skipped, and mLogLength keeps its old value.
-		mLogLength = CShort(CInt(SQLDReader.Item(StringTable.Lookup("aj_683"))))
-		mMaxLogLength = CShort(CInt(SQLDReader.Item(StringTable.Lookup("aj_684"))))
+		mLogLength = CShort(CInt(SQLDReader.Item(aj_44.aj_227("aj_683"))))
+		mMaxLogLength = CShort(CInt(SQLDReader.Item(aj_44.aj_227("aj_684"))))
 		' Keeps the maximum at least as large as the length. For example, a length of 500 with
 		' a maximum of 200 leaves both at 500.
 		If mMaxLogLength < mLogLength Then
 			mMaxLogLength = mLogLength
 		End If
-		mDateDispUTC = CBool(SQLDReader.Item(StringTable.Lookup("aj_685")))
+		mDateDispUTC = CBool(SQLDReader.Item(aj_44.aj_227("aj_685")))
 
-		memServer = SQLDReader.Item(StringTable.Lookup("aj_686")).ToString
-		memAddr = SQLDReader.Item(StringTable.Lookup("aj_687")).ToString
-		memUseCDO = CBool(SQLDReader.Item(StringTable.Lookup("aj_688")))
+		memServer = SQLDReader.Item(aj_44.aj_227("aj_686")).ToString
+		memAddr = SQLDReader.Item(aj_44.aj_227("aj_687")).ToString
+		memUseCDO = CBool(SQLDReader.Item(aj_44.aj_227("aj_688")))
 		' CBool is given the column's text, so it accepts "True", "False" or a numeric string.
 		' An empty string fails, and the field keeps its earlier value.
-		memUseLogon = CBool(SQLDReader.Item(StringTable.Lookup("aj_689")).ToString)
-		memAccount = SQLDReader.Item(StringTable.Lookup("aj_690")).ToString
+		memUseLogon = CBool(SQLDReader.Item(aj_44.aj_227("aj_689")).ToString)
+		memAccount = SQLDReader.Item(aj_44.aj_227("aj_690")).ToString
 		' Trim removes padding around the stored password before it is kept.
-		memPassword = SQLDReader.Item(StringTable.Lookup("aj_691")).ToString.Trim
-		memUseSPA = CBool(SQLDReader.Item(StringTable.Lookup("aj_692")))
-		memPort = CType(SQLDReader.Item(StringTable.Lookup("aj_693")), Integer)
+		memPassword = SQLDReader.Item(aj_44.aj_227("aj_691")).ToString.Trim
+		memUseSPA = CBool(SQLDReader.Item(aj_44.aj_227("aj_692")))
+		memPort = CType(SQLDReader.Item(aj_44.aj_227("aj_693")), Integer)
 		' A stored 0 falls back to 25, the standard SMTP port.
 		If memPort = Nothing Then
 			memPort = 25
 		End If
-		memSecure = CBool(SQLDReader.Item(StringTable.Lookup("aj_694")))
-		memTimeOut = CType(SQLDReader.Item(StringTable.Lookup("aj_695")), Integer)
+		memSecure = CBool(SQLDReader.Item(aj_44.aj_227("aj_694")))
+		memTimeOut = CType(SQLDReader.Item(aj_44.aj_227("aj_695")), Integer)
 		' As with the port, a stored 0 means the default of 60 is used.
 		If memTimeOut = Nothing Then
 			memTimeOut = 60
 		End If
 
-		mTimeServer1 = SQLDReader.Item(StringTable.Lookup("aj_696")).ToString
-		mTimeServer2 = SQLDReader.Item(StringTable.Lookup("aj_697")).ToString
+		mTimeServer1 = SQLDReader.Item(aj_44.aj_227("aj_696")).ToString
+		mTimeServer2 = SQLDReader.Item(aj_44.aj_227("aj_697")).ToString
 		' Clamps the frequency to at least 1. A stored 0 or -3 gives 1, while 24 stays 24.
-		mTimeSyncFreq = CShort(Math.Max(SQLDReader.Item(StringTable.Lookup("aj_698")), 1))
-		mTSProxy = CShort(SQLDReader.Item(StringTable.Lookup("aj_699")))
-		mFTPAnonPW = SQLDReader.Item(StringTable.Lookup("aj_700")).ToString
+		mTimeSyncFreq = CShort(Math.Max(SQLDReader.Item(aj_44.aj_227("aj_698")), 1))
+		mTSProxy = CShort(SQLDReader.Item(aj_44.aj_227("aj_699")))
+		mFTPAnonPW = SQLDReader.Item(aj_44.aj_227("aj_700")).ToString
 
 		SQLDReader.Close()
 
 		' Because of Resume Next, the connection is still closed when reads in the second
 		' block have failed.
-		Call DataAccess.CloseConnection(objdbConn)
+		Call Aj_95.Aj_345(objdbConn)
 		' Restores normal error handling so that failures after this point propagate again.
 		On Error GoTo 0
 	End Sub
@@ -477,42 +477,57 @@ Public Class AppGlobals
 					' other minor value falls through and returns Nothing.
 					Select Case .Version.Minor
 						Case 0
-							Return StringTable.Lookup("aj_703")
+							Return aj_44.aj_227("aj_703")
 						Case 10
 							Dim s As Int32 = .Version.Revision
 							' The revision is compared as text with a looked-up value, and any
 							' other revision takes the second text.
-							If s.ToString = StringTable.Lookup("aj_704") Then
-								Return StringTable.Lookup("aj_705")
+							If s.ToString = aj_44.aj_227("aj_704") Then
+								Return aj_44.aj_227("aj_705")
 							Else
-								Return StringTable.Lookup("aj_706")
+								Return aj_44.aj_227("aj_706")
 							End If
 						Case 90
-							Return StringTable.Lookup("aj_707")
+							Return aj_44.aj_227("aj_707")
 					End Select
 				Case PlatformID.Win32NT
 					' Only major versions 3, 4 and 5 are matched. Major 6 or higher falls
 					' through and returns Nothing.
 					Select Case .Version.Major
 						Case 3
-							Return StringTable.Lookup("aj_708")
+							Return aj_44.aj_227("aj_708")
 						Case 4
-							Return StringTable.Lookup("aj_709")
+							Return aj_44.aj_227("aj_709")
 						Case 5
 							' Within major version 5, minor 0 has its own text, and every
 							' other minor value shares the second one.
 							If .Version.Minor = 0 Then
-								Return StringTable.Lookup("aj_710")
+								Return aj_44.aj_227("aj_710")
 							Else
-								Return StringTable.Lookup("aj_711")
+								Return aj_44.aj_227("aj_711")
 							End If
 					End Select
 				' Any PlatformID other than the two handled above receives the same generic
 				' text.
 				Case Else
-					Return StringTable.Lookup("aj_712")
+					Return aj_44.aj_227("aj_712")
 			End Select
 		End With
 	End Function
+
+	' Header keys of the HTTPS page check (Aj_772): the first three name the status-line parts.
+	Public Const HTTPHdr_Version As String = "HTTP_VERSION"
+	Public Const HTTPHdr_Status As String = "HTTP_STATUS"
+	Public Const HTTPHdr_Explanation As String = "HTTP_EXPLANATION"
+	Public Const HTTPHdr_TransmissionDate As String = "Date"
+	Public Const HTTPHdr_Server As String = "Server"
+	Public Const HTTPHdr_MIMEVersion As String = "MIME-Version"
+	Public Const HTTPHdr_ContentType As String = "Content-Type"
+	Public Const HTTPHdr_LastModified As String = "Last-Modified"
+	Public Const HTTPHdr_AcceptRanges As String = "Accept-Ranges"
+	Public Const HTTPHdr_Connection As String = "Connection"
+	Public Const HTTPHdr_ETag As String = "ETag"
+	Public Const HTTPHdr_ContentLength As String = "Content-Length"
+	Public Const HTTPHdr_ProxyAuthType As String = "Proxy-Authenticate"
 
 End Class

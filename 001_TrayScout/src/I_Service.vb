@@ -1,9 +1,9 @@
 Option Strict Off
 Option Explicit On 
 ''' <summary>
-''' Common shape of a service check. Callers read Status and LogMsgs after ChkMail returns.
+''' Common shape of a service check. Callers read Status and LogMsgs after Aj_535 returns.
 ''' </summary>
-Public Interface I_Service
+Public Interface Aj_517
     'Service Control Events
     Event Log As LogEventHandler
     'Evented Properties
@@ -17,13 +17,13 @@ Public Interface I_Service
     ReadOnly Property rData() As String
 
     'Evented Methods
-    Function ChkMail() As Boolean
+    Function Aj_535() As Boolean
     ''' <summary>
     ''' Sends one message through the Log event.
     ''' </summary>
     Function Lg(ByVal szMsg As String) As Boolean
-    Sub OnLog(ByVal e As LogEventArgs)
+    Sub OnLog(ByVal e As Aj_822)
 
 End Interface
 
-Public Delegate Sub LogEventHandler(ByVal sender As Object, ByVal e As LogEventArgs)
+Public Delegate Sub LogEventHandler(ByVal sender As Object, ByVal e As Aj_822)

@@ -21,13 +21,13 @@ Imports System.Windows.Forms
 ''' the Log event.
 ''' </summary>
 Public Class Pop3Object
-    Implements Aj_533
+    Implements Aj_517
 
     ''' <summary>
     ''' In this class every Lg call is made only when Verbose is True, so the event stays silent
     ''' otherwise.
     ''' </summary>
-    Public Event Log As LogEventHandler Implements Aj_533.Log
+    Public Event Log As LogEventHandler Implements Aj_517.Log
     ''' <summary>
     ''' A value of 0 means no port was set; Run then substitutes 110.
     ''' </summary>
@@ -58,7 +58,7 @@ Public Class Pop3Object
     Private mAttempts As Integer
     Private mVerbose As Boolean
     Private ThreadSeq As Short
-    Private e As Aj_838
+    Private e As Aj_822
 #End Region
 
     Public Sub New(ByVal sThreadID As Short)
@@ -67,7 +67,7 @@ Public Class Pop3Object
         Verbose = False
     End Sub
 #Region "Class Properties"
-    Public Property Server() As String Implements Aj_533.Server
+    Public Property Server() As String Implements Aj_517.Server
         Get
             Server = mServer
         End Get
@@ -75,7 +75,7 @@ Public Class Pop3Object
             mServer = Value
         End Set
     End Property
-    Public Property ServerIPAddr() As String Implements Aj_533.ServerIPAddr
+    Public Property ServerIPAddr() As String Implements Aj_517.ServerIPAddr
         Get
             ServerIPAddr = mServerIPAddr
         End Get
@@ -87,27 +87,27 @@ Public Class Pop3Object
     ''' Milliseconds from just before Connect to just after QUIT is sent; a failed run leaves the
     ''' previous value in place.
     ''' </summary>
-    Public ReadOnly Property ElapsedTime() As Double Implements Aj_533.ElapsedTime
+    Public ReadOnly Property ElapsedTime() As Double Implements Aj_517.ElapsedTime
         Get
             ElapsedTime = mElapsedTime
         End Get
     End Property
-    Public ReadOnly Property Status() As Char Implements Aj_533.Status
+    Public ReadOnly Property Status() As Char Implements Aj_517.Status
         Get
             Status = mStatus
         End Get
     End Property
-    Public ReadOnly Property LogMsgs() As ArrayList Implements Aj_533.LogMsgs
+    Public ReadOnly Property LogMsgs() As ArrayList Implements Aj_517.LogMsgs
         Get
             LogMsgs = mLogMsgs
         End Get
     End Property
-    Public ReadOnly Property rData() As String Implements Aj_533.rData
+    Public ReadOnly Property rData() As String Implements Aj_517.rData
         Get
             rData = mrData
         End Get
     End Property
-    Public Property MaxWaitTime() As Integer Implements Aj_533.MaxWaitTime
+    Public Property MaxWaitTime() As Integer Implements Aj_517.MaxWaitTime
         Get
             MaxWaitTime = mMaxWaitTime
         End Get
@@ -115,7 +115,7 @@ Public Class Pop3Object
             mMaxWaitTime = Value
         End Set
     End Property
-    Public Property Attempts() As Integer Implements Aj_533.Attempts
+    Public Property Attempts() As Integer Implements Aj_517.Attempts
         Get
             Attempts = mAttempts
         End Get
@@ -136,21 +136,21 @@ Public Class Pop3Object
     ''' <summary>
     ''' Overridable so a derived class can see each log event before it is raised.
     ''' </summary>
-    Protected Overridable Sub OnLog(ByVal e As Aj_838)
+    Protected Overridable Sub OnLog(ByVal e As Aj_822)
         RaiseEvent Log(Me, e)
     End Sub
     ''' <summary>
-    ''' Lets code holding only the Aj_533 interface raise a log event through the same path as this
+    ''' Lets code holding only the Aj_517 interface raise a log event through the same path as this
     ''' class.
     ''' </summary>
-    Private Sub RaiseLog(ByVal e As Aj_838) Implements Aj_533.OnLog
+    Private Sub RaiseLog(ByVal e As Aj_822) Implements Aj_517.OnLog
         OnLog(e)
     End Sub
     ''' <summary>
-    ''' Wraps the message in a new Aj_838 and raises it through OnLog.
+    ''' Wraps the message in a new Aj_822 and raises it through OnLog.
     ''' </summary>
-    Private Function Lg(ByVal szMsg As String) As Boolean Implements Aj_533.Lg
-        Dim e As Aj_838 = New Aj_838(szMsg)
+    Private Function Lg(ByVal szMsg As String) As Boolean Implements Aj_517.Lg
+        Dim e As Aj_822 = New Aj_822(szMsg)
         OnLog(e)
         e = Nothing
     End Function
@@ -158,7 +158,7 @@ Public Class Pop3Object
     ''' Each failure branch sets mStatus to "F" and leaves early; because those exits happen inside
     ''' the Try, the Finally block still closes the socket.
     ''' </summary>
-    Public Function Run() As Boolean Implements Aj_533.Aj_551
+    Public Function Run() As Boolean Implements Aj_517.Aj_535
         ' Pop3 Test
         Dim RemoteEndPoint As IPEndPoint
         Dim rHost As IPHostEntry
@@ -284,7 +284,7 @@ Public Class Pop3Object
             ' GetChars decodes the whole buffer, so Left trims the text to the iPtr bytes actually
             ' received.
             rData = Left(System.Text.Encoding.ASCII.GetChars(rByte), iPtr)
-            If Verbose Then Lg("Read Data:" & Aj_95.Aj_421(rData))
+            If Verbose Then Lg("Read Data:" & Aj_95.Aj_408(rData))
             If StrComp(szResp, Left(rData, Len(szResp))) <> 0 Then
                 mLogMsgs.Add("Expected " & szResp & " Actual " & Left(rData, Len(szResp)))
                 If Verbose Then Lg("Expected " & szResp & " Actual " & Left(rData, Len(szResp)))
@@ -306,7 +306,7 @@ Public Class Pop3Object
         ReDim data(lgth)
         data = System.Text.Encoding.ASCII.GetBytes(szCmd)
         If Verbose Then
-            Lg("Sending Data:" & Aj_95.Aj_421(Ck4Password(szCmd)))
+            Lg("Sending Data:" & Aj_95.Aj_408(Ck4Password(szCmd)))
         End If
         Try
             s.Send(data, lgth, SocketFlags.None)

@@ -14,10 +14,10 @@ Public Class ServiceMonitor
 
     Public Sub New()
         'Load global variables
-        g = New GlobalConfig
+        g = New AppGlobals
         g.Refresh()
         'Load Status object
-        st = New StatusTracker
+        st = New Aj_80
     End Sub
 
 
@@ -26,7 +26,7 @@ Public Class ServiceMonitor
         st.stStart()
         ServiceStat = "R"c
         NextStatusTime = DateAdd(DateInterval.Second, StatusInterval, Now)
-        SyncTime()
+        Aj_415()
         NextTimeSyncTime = DateAdd(DateInterval.Hour, g.TimeSyncFreq, Now)
         ' Runs until StopService is set elsewhere. Each pass polls once, then sleeps
         ' g.PollingInterval milliseconds.
@@ -45,22 +45,22 @@ Public Class ServiceMonitor
     Private Function CheckActivity() As Boolean
         Dim PublishChanges As Boolean = False
         Try
-            OpenConnection(conn)
+            Aj_327(conn)
             'Check for activity notices for this component.
-            szSQL = GetString("aj_852")
+            szSQL = aj_227("aj_852")
             sqlCommand.CommandText = szSQL
             sqlCommand.Connection = conn
             Dim srNotices As OleDbDataReader = sqlCommand.ExecuteReader()
             ' Only the first row of the notice result is read.
             srNotices.Read()
             'RefreshConfig Request
-            If srNotices(GetString("aj_853")) Then
+            If srNotices(aj_227("aj_853")) Then
                 'Refresh Config
                 g.Refresh()
                 PublishChanges = True
             End If
             'StopService Request
-            If srNotices(GetString("aj_854")) Then
+            If srNotices(aj_227("aj_854")) Then
                 'Stop Service
                 ServiceStat = "H"c
                 st.stUpdate(ServiceStat)
@@ -70,7 +70,7 @@ Public Class ServiceMonitor
                 stoppedArgs = Nothing
             End If
             'Restart Service Request
-            If srNotices(GetString("aj_855")) Then
+            If srNotices(aj_227("aj_855")) Then
                 'Resart Service
                 ServiceStat = "R"c
                 ' Checked after the stop request, so if both flags are set in one row the status
@@ -84,17 +84,17 @@ Public Class ServiceMonitor
             srNotices.Close()
             'If activity noted turn if off
             If PublishChanges Then
-                szSQL = GetString("aj_363")
-                szSQL = szSQL & GetString("aj_856") & (False) & GetString("aj_88")
-                szSQL = szSQL & GetString("aj_364") & (False) & GetString("aj_88")
-                szSQL = szSQL & GetString("aj_365") & (False) & GetString("aj_361")
-                szSQL = szSQL & GetString("aj_91") & 1
+                szSQL = aj_227("aj_363")
+                szSQL = szSQL & aj_227("aj_856") & (False) & aj_227("aj_88")
+                szSQL = szSQL & aj_227("aj_364") & (False) & aj_227("aj_88")
+                szSQL = szSQL & aj_227("aj_365") & (False) & aj_227("aj_361")
+                szSQL = szSQL & aj_227("aj_91") & 1
                 sqlCommand.CommandText = szSQL
                 sqlCommand.ExecuteNonQuery()
             End If
             ' Closed before the status and time-sync steps so they do not hold the connection. The
             ' Finally close ignores errors from closing again.
-            CloseConnection(conn)
+            Aj_345(conn)
             'Check if it is time to update service status
             If Now >= NextStatusTime Then
                 st.stUpdate(ServiceStat)
@@ -102,16 +102,16 @@ Public Class ServiceMonitor
             End If
             'Check if it is time to resync with timesrver
             If Now >= NextTimeSyncTime Then
-                SyncTime()
+                Aj_415()
                 ' Measured from when this sync finished, not from when it was due.
                 NextTimeSyncTime = DateAdd(DateInterval.Hour, g.TimeSyncFreq, Now)
             End If
         Catch ex As Exception
             ' An error ends only this pass. The loop polls again after the next sleep.
-            Call LogError(GetString("aj_857") & ex.Message, GetString("aj_385"))
+            Call Aj_392(aj_227("aj_857") & ex.Message, aj_227("aj_385"))
         Finally
             Try
-                CloseConnection(conn)
+                Aj_345(conn)
             Catch e As Exception
             End Try
         End Try

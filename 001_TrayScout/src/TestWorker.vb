@@ -28,7 +28,7 @@ Public Class TestWorker
         Public Pager1 As Boolean
         Public Pager2 As Boolean
         Public Pager3 As Boolean
-        Public cont As Contact
+        Public cont As Aj_486
     End Structure
     ''' <summary>
     ''' Set by UpdNotify from PutLogMsg's return value just before SendNotifications runs, and
@@ -64,20 +64,20 @@ Public Class TestWorker
             Try
                 ' The lock covers only the dequeue, so other workers can take tasks while this
                 ' one runs a test.
-                SyncLock (TaskQueueManager.TaskQueue.SyncRoot)
-                    nT = CType(TaskQueueManager.TaskQueue.Dequeue(), TestTask)
+                SyncLock (Aj_840.TaskQueue.SyncRoot)
+                    nT = CType(Aj_840.TaskQueue.Dequeue(), TestTask)
                 End SyncLock
                 ProcessTask(nT)
             Catch ex
                 Exit Do
             Catch exInvalidOperation
                 Try
-                    TaskQueueManager.TaskQueued.WaitOne()
+                    Aj_840.TaskQueued.WaitOne()
                 Catch exThreadInterrupt
                     Exit Do
                 End Try
             End Try
-        Loop While Not TaskQueueManager.StopService
+        Loop While Not Aj_840.StopService
     End Sub
 
     ''' <summary>
@@ -87,7 +87,7 @@ Public Class TestWorker
     ''' </summary>
     Private Sub ProcessTask(ByVal nT As TestTask)
         Running = True
-        TaskQueueManager.CurTasks += 1
+        Aj_840.CurTasks += 1
         Select Case nT.Protocol
             Case "PING"
                 doPing(nT)
@@ -102,14 +102,14 @@ Public Class TestWorker
             Case "HTTPS"
                 doHTTPS(nT)
             Case Else
-                AppGlobals.WriteLog("Invalid Protocol Specified " & nT.Protocol, "INFO")
+                Aj_95.Aj_392("Invalid Protocol Specified " & nT.Protocol, "INFO")
         End Select
         Running = False
-        TaskQueueManager.CurTasks -= 1
+        Aj_840.CurTasks -= 1
 
     End Sub
     Private Function doPing(ByVal nT As TestTask)
-        Dim mTestPing As New PingTest(ThreadSeq)
+        Dim mTestPing As New Aj_1039(ThreadSeq)
         mTestPing.Server = nT.Server
         mTestPing.MaxWaitTime = CType(nT.TimeOut, Integer)
         mTestPing.Attempts = nT.Attempts
@@ -121,7 +121,7 @@ Public Class TestWorker
     ''' fld3, so "25" and "25x" both give 25, and empty text gives 0.
     ''' </summary>
     Private Function doSMTP(ByVal nT As TestTask)
-        Dim mTestSMTP As New SmtpTest(ThreadSeq)
+        Dim mTestSMTP As New MailService(ThreadSeq)
         mTestSMTP.Server = nT.Server
         mTestSMTP.MaxWaitTime = CType(nT.TimeOut, Integer)
         mTestSMTP.Attempts = nT.Attempts
@@ -137,7 +137,7 @@ Public Class TestWorker
     ''' Uses the same fld1 to fld3 mapping as SMTP, with no further fields.
     ''' </summary>
     Private Function doPOP3(ByVal nT As TestTask)
-        Dim mTestPOP3 As New Pop3Test(ThreadSeq)
+        Dim mTestPOP3 As New Pop3Object(ThreadSeq)
         mTestPOP3.Server = nT.Server
         mTestPOP3.MaxWaitTime = CType(nT.TimeOut, Integer)
         mTestPOP3.Attempts = nT.Attempts
@@ -148,7 +148,7 @@ Public Class TestWorker
         ExecTest(nT, mTestPOP3)
     End Function
     Private Function doFTP(ByVal nT As TestTask)
-        Dim mTestFTP As New FtpTest(ThreadSeq)
+        Dim mTestFTP As New Aj_519(ThreadSeq)
         mTestFTP.Server = nT.Server
         mTestFTP.MaxWaitTime = CType(nT.TimeOut, Integer)
         mTestFTP.Attempts = nT.Attempts
@@ -162,7 +162,7 @@ Public Class TestWorker
         ' replace the values taken from fld1 and fld2.
         If CType(nT.fld5.Trim(), Boolean) Then
             mTestFTP.LogonID = "anonymous"
-            mTestFTP.Password = AppGlobals.g.FTPAnonPW
+            mTestFTP.Password = Aj_95.g.FTPAnonPW
         End If
 
         ExecTest(nT, mTestFTP)
@@ -173,7 +173,7 @@ Public Class TestWorker
     ''' return code allowed, and fld6 the proxy ID.
     ''' </summary>
     Private Function doHTTP(ByVal nT As TestTask)
-        Dim mTestHTTP As New HttpTest(ThreadSeq)
+        Dim mTestHTTP As New Aj_697(ThreadSeq)
         mTestHTTP.Server = nT.Server
         mTestHTTP.MaxWaitTime = CType(nT.TimeOut, Integer)
         mTestHTTP.Attempts = nT.Attempts
@@ -191,7 +191,7 @@ Public Class TestWorker
     ''' Secure connection type.
     ''' </summary>
     Private Function doHTTPS(ByVal nT As TestTask)
-        Dim mTestHTTPS As New SecureHttpTest(ThreadSeq, SecureHttpTest.ConnectionTypeEnum.Secure)
+        Dim mTestHTTPS As New Aj_772(ThreadSeq, Aj_772.ConnectionTypeEnum.Secure)
         mTestHTTPS.Server = nT.Server
         mTestHTTPS.MaxWaitTime = CType(nT.TimeOut, Integer)
         mTestHTTPS.Attempts = nT.Attempts
@@ -211,13 +211,13 @@ Public Class TestWorker
     ''' results fail, fail, pass there are three runs and two waits. Only the last run's state
     ''' reaches UpdNotify.
     ''' </summary>
-    Private Function ExecTest(ByVal nT As TestTask, ByVal tEx As TestBase)
+    Private Function ExecTest(ByVal nT As TestTask, ByVal tEx As Aj_517)
         Dim i As Integer = 0
         Do
             If i > 0 Then
                 System.Threading.Thread.Sleep(500)
             End If
-            tEx.RunTest()
+            tEx.Aj_535()
             i += 1
         Loop Until tEx.Status = "P" Or i >= nT.Attempts
         UpdNotify(nT, tEx)
@@ -227,42 +227,42 @@ Public Class TestWorker
     ''' It then finds the new row again by TestID and the same dtCur text and returns its LogID.
     ''' It returns 0 if the insert never succeeds.
     ''' </summary>
-    Private Function PutLogMsg(ByVal nT As TestTask, ByVal tstObj As TestBase) As Integer
+    Private Function PutLogMsg(ByVal nT As TestTask, ByVal tstObj As Aj_517) As Integer
         Dim tEnum As IEnumerator = tstObj.LogMsgs.GetEnumerator
         Dim sDetails As String = ""
         While tEnum.MoveNext
-            sDetails &= CleanText(tEnum.Current.ToString) & vbCrLf
+            sDetails &= Aj_95.Aj_360(tEnum.Current.ToString) & vbCrLf
         End While
-        OpenConnection(connResources)
+        Aj_95.Aj_327(connResources)
         sqlCommandResources.Connection = connResources
         ' The same dtCur value is written in the INSERT and matched in the SELECT, which is
         ' how the new row's LogID is found.
         Dim dtCur As DateTime = Now
         Dim returnVal As Integer
-        Dim sqlText As String = "INSERT INTO TestLog (TestID, ServerName, ProtocolType, "
-        sqlText &= "Attempts, TestDT, Status, ElapsedTime, ReturnDetails, ErrorMessage) values ( "
-        sqlText &= nT.rID & ",'" & SqlQuote(nT.Server.ToString) & "','" & SqlQuote(nT.Protocol.ToString) & "',"
-        sqlText &= nT.Attempts & ",'" & dtCur & "','" & SqlQuote(tstObj.Status) & "'," & tstObj.ElapsedTime
-        sqlText &= ",'" & SqlQuote(sDetails) & "','" & SqlQuote(tstObj.rData) & "')"
+        Dim sqlText As String = "INSERT INTO Log (ResID, CheckName, "
+        sqlText &= "dtAdded, cType, ElapsedTime, CheckResult, Data) values ( "
+        sqlText &= nT.ServerID & ",'" & Aj_95.Aj_360(nT.TestName) & "','"
+        sqlText &= dtCur & "','" & Aj_95.Aj_360(tstObj.Status) & "'," & tstObj.ElapsedTime
+        sqlText &= ",'" & Aj_95.Aj_360(sDetails) & "','" & Aj_95.Aj_360(tstObj.rData) & "')"
         sqlCommandResources.CommandText = sqlText
         ' After a successful insert, CommandText already holds the SELECT. A retry after a
         ' failed lookup therefore repeats only the lookup and never inserts a second row.
         For i As Integer = 1 To 4
             Try
                 returnVal = CType(sqlCommandResources.ExecuteNonQuery(), Integer)
-                sqlCommandResources.CommandText = "Select LogID from TestLog Where TestID = " & nT.rID & " and TestDt = '" & dtCur & "'"
+                sqlCommandResources.CommandText = "Select LogID from Log Where ResID = " & nT.ServerID & " and dtAdded = '" & dtCur & "'"
                 returnVal = CType(sqlCommandResources.ExecuteScalar(), Integer)
                 Exit For
             Catch ex As Exception
                 If i >= 4 Then
-                    WriteLog("Failed to insert Test Log Record: " & ex.Message, "SQLERROR")
+                    Aj_95.Aj_392("Failed to insert Test Log Record: " & ex.Message, "SQLERROR")
                     Exit For
                 End If
                 'Retry log insert in 500 ms
                 System.Threading.Thread.Sleep(500)
             End Try
         Next
-        CloseConnection(connResources)
+        Aj_95.Aj_345(connResources)
         Return returnVal
     End Function
     ''' <summary>
@@ -271,7 +271,7 @@ Public Class TestWorker
     ''' the result is CSTests 3 and CUTests 0; a fail swaps these roles. A status other than P
     ''' or F changes only TestCount.
     ''' </summary>
-    Private Function UpdNotify(ByVal nT As TestTask, ByVal tstObj As TestBase) As Boolean
+    Private Function UpdNotify(ByVal nT As TestTask, ByVal tstObj As Aj_517) As Boolean
         Dim dtCur As DateTime = Now
         Dim dtNext As DateTime = GetNextExecDate(nT, dtCur)
         If dtNext > nT.TestStopDate Then
@@ -295,7 +295,7 @@ Public Class TestWorker
         nT.StatusDate = dtCur
         ' The status is saved before logging and notifying, so the schedule moves on even if
         ' the log insert or the mail fails.
-        nT.SaveStatus()
+        nT.Aj_1010()
         mLogID = PutLogMsg(nT, tstObj)
         If tstObj.Status = "F" Then
             SendNotifications(tstObj, nT)
@@ -312,15 +312,15 @@ Public Class TestWorker
     ''' </summary>
     Private Function GetNextExecDate(ByVal nt As TestTask, ByVal dtE As DateTime) As DateTime
         Dim sWeekIdx As String, bGoHoliday As Boolean
-        Dim dtNextTest As DateTime = DateAdd(DateInterval.Minute, Math.Max(nt.tInterval, AppGlobals.g.minInterval), dtE)
+        Dim dtNextTest As DateTime = DateAdd(DateInterval.Minute, Math.Max(nt.tInterval, Aj_95.g.minInterval), dtE)
         If nt.Schedule <= 1 Then
             Return dtNextTest
         Else
-            OpenConnection(connResources)
+            Aj_95.Aj_327(connResources)
             sqlCommandResources.Connection = connResources
             Dim mysSchedule As OleDbDataReader
             Try
-                sqlCommandResources.CommandText = "SELECT ScheduleData, SkipHoliday FROM Schedule WHERE ScheduleID=" & nt.Schedule
+                sqlCommandResources.CommandText = "SELECT IdxMap AS ScheduleData, Holiday AS SkipHoliday FROM Schedules WHERE SchedulesPK=" & nt.Schedule
                 mysSchedule = sqlCommandResources.ExecuteReader(CommandBehavior.SingleRow)
                 If mysSchedule.Read Then
                     sWeekIdx = mysSchedule.Item("ScheduleData")
@@ -329,28 +329,28 @@ Public Class TestWorker
                     Return dtNextTest
                 End If
             Catch ex As Exception
-                WriteLog("Error retriving schedule data: " & ex.Message, "SQLERROR")
+                Aj_95.Aj_392("Error retriving schedule data: " & ex.Message, "SQLERROR")
                 Return dtNextTest
             Finally
-                CloseConnection(connResources)
+                Aj_95.Aj_345(connResources)
             End Try
             'Check for holidays and blackouts
             If sWeekIdx.Length <> 672 Then Return dtNextTest
         End If
-' Repeats until the time falls on an open ("O") quarter-hour slot and, when SkipHoliday is set,
+' Repeats until the time falls on an open ("Y") quarter-hour slot and, when SkipHoliday is set,
 ' not on a holiday.
 again:
         Dim NIdx As Integer = MapIndex(dtNextTest)
         ' Mid takes 1-based positions, which match MapIndex's 1 to 672 range.
-        If Mid(sWeekIdx, NIdx, 1) <> "O" Then
+        If Mid(sWeekIdx, NIdx, 1) <> "Y" Then
             ' IndexOf is 0-based, so starting at the 1-based NIdx begins the search at the
             ' slot after the current one. The 0-based result is the slot offset that
             ' NewMapDate expects. For example, a closed slot at 5 searches from 1-based slot
             ' 6.
-            NIdx = sWeekIdx.IndexOf("O", NIdx)
+            NIdx = sWeekIdx.IndexOf("Y", NIdx)
             ' With no open slot later in the week, the search wraps to the week's first open
             ' slot, which NewMapDate moves into the following week.
-            If NIdx < 0 Then NIdx = sWeekIdx.IndexOf("O") 'Start at beginning
+            If NIdx < 0 Then NIdx = sWeekIdx.IndexOf("Y") 'Start at beginning
             If NIdx < 0 Then Return CDate("1/1/1990") 'No open spot
             dtNextTest = NewMapDate(dtNextTest, NIdx)
         End If
@@ -383,16 +383,16 @@ again:
         Return dtNew
     End Function
     ''' <summary>
-    ''' A holiday is any Holiday row whose date text equals dt's short date. A query error
+    ''' A holiday is any tblHoliday row whose date text equals dt's short date. A query error
     ''' counts as not a holiday, which ends the holiday-skipping loop.
     ''' </summary>
     Private Function OnHoliday(ByVal dt As DateTime) As Boolean
-        OpenConnection(connResources)
+        Aj_95.Aj_327(connResources)
         sqlCommandResources.Connection = connResources
 
         Dim mySQLDa As OleDb.OleDbDataReader
         Try
-            sqlCommandResources.CommandText = "SELECT HolidayDateID FROM Holiday WHERE HolidayDate = '" & dt.ToShortDateString & "'"
+            sqlCommandResources.CommandText = "SELECT ID FROM tblHoliday WHERE Holiday = '" & dt.ToShortDateString & "'"
             mySQLDa = sqlCommandResources.ExecuteReader(CommandBehavior.SingleRow)
             If mySQLDa.Read Then
                 Return True
@@ -402,7 +402,7 @@ again:
         Catch ex As Exception
             Return False
         Finally
-            CloseConnection(connResources)
+            Aj_95.Aj_345(connResources)
         End Try
     End Function
 
@@ -419,13 +419,13 @@ again:
     ''' summary, added to every mail, then sends mail to each flagged address. The phone and
     ''' pager flags appear only in the summary text.
     ''' </summary>
-    Private Function SendNotifications(ByVal tstobj As TestBase, ByVal nT As TestTask) As Boolean
+    Private Function SendNotifications(ByVal tstobj As Aj_517, ByVal nT As TestTask) As Boolean
         ' ContactNotify is a structure, so each Add stores a copy, and filling tCont for the
         ' next row leaves earlier entries unchanged.
         Dim tCont As TestWorker.ContactNotify
         Dim mCol As New Collection
         Try
-            OpenConnection(connResources)
+            Aj_95.Aj_327(connResources)
             sqlCommandResources.Connection = connResources
 
             Dim SQLText As String = "SELECT ContactID, M1, Me, HP, WP, CP, P1, P2, P3 FROM ContactMedia WHERE "
@@ -436,7 +436,7 @@ again:
             'Loop thru selected contacts and make collection
             SQLDR = sqlCommandResources.ExecuteReader()
             Do While SQLDR.Read
-                tCont.cont = New Contact(CType(SQLDR.Item("ContactID").ToString, Integer))
+                tCont.cont = New Aj_486(CType(SQLDR.Item("ContactID").ToString, Integer))
                 If tCont.cont.Status Then
 
                     tCont.email1 = CType(SQLDR.Item("M1"), Boolean)
@@ -453,10 +453,10 @@ again:
             Loop
             SQLDR.Close()
         Catch ex As Exception
-            WriteLog("Error reading notification contacts: " & ex.Message, "SQLERROR")
+            Aj_95.Aj_392("Error reading notification contacts: " & ex.Message, "SQLERROR")
             Return False
         Finally
-            CloseConnection(connResources)
+            Aj_95.Aj_345(connResources)
         End Try
         Dim sMsgDetails As String = "Contact Notification Delivery" & vbCrLf
         Dim tEnum As IEnumerator = mCol.GetEnumerator
@@ -531,21 +531,21 @@ again:
     ''' with the current mLogID, using its own connection. A failed insert is logged together
     ''' with its SQL and is not retried.
     ''' </summary>
-    Private Function ProcessEmail(ByVal tstobj As TestBase, ByVal cont As Contact, ByVal MailAddr As String, ByVal nt As TestTask, ByVal szMsgDetails As String) As Boolean
+    Private Function ProcessEmail(ByVal tstobj As Aj_517, ByVal cont As Aj_486, ByVal MailAddr As String, ByVal nt As TestTask, ByVal szMsgDetails As String) As Boolean
         If MailAddr = "" Then Return True
 
         Dim msgStatus As Boolean
         Dim rVal As Long
-        Dim MailMsg As New AlertMail
+        Dim MailMsg As New Aj_1113
         ' Taken before sending and stored as TestDT, while Now after the send is stored as
         ' NotifyDT, so the two times bracket the send.
         Dim mTElapse As DateTime = Now
-        MailMsg.MailFrom = AppGlobals.g.emAddr
+        MailMsg.MailFrom = Aj_95.g.emAddr
         MailMsg.MailTo = MailAddr
         MailMsg.Subject = "TrayScout Alert for test - "
         Dim sM As String = nt.StatusDate.ToLongDateString & " " & nt.StatusDate.ToLongTimeString & vbCrLf
         sM &= "Server (Path)- " & nt.Server & vbCrLf
-        sM &= "Test Name - " & SqlQuote(nt.TestName.Trim) & vbCrLf
+        sM &= "Test Name - " & Aj_95.Aj_360(nt.TestName.Trim) & vbCrLf
         sM &= "Test Type - " & nt.Protocol & vbCrLf & vbCrLf
         sM &= nt.Comments & vbCrLf & vbCrLf
         sM &= "Test Details:" & vbCrLf
@@ -556,30 +556,30 @@ again:
         End While
         sM &= vbCrLf & szMsgDetails
 
-        msgStatus = MailMsg.Send(sM)
+        msgStatus = MailMsg.Aj_1118(sM)
 
         Dim connLogs As New OleDbConnection
         Dim sqlCommandLogging As New OleDbCommand
         Dim sqlText As String
-        OpenConnection(connLogs)
+        Aj_95.Aj_327(connLogs)
         sqlCommandLogging.Connection = connLogs
         Try
             sqlText = "INSERT INTO TestNotification (TestID, LogID, ContactID, ContactMedia, "
             sqlText &= "Addressee, TestDT, NotifyDT, Status, ErrorMessage ) VALUES ("
-            sqlText &= nt.rID & "," & mLogID & "," & cont.ID & "," & 1 & ",'" & SqlQuote(MailAddr) & "','"
-            sqlText &= mTElapse & "','" & Now & "'," & msgStatus & ",'" & SqlQuote(MailMsg.ErrMsg) & "')"
+            sqlText &= nt.rID & "," & mLogID & "," & cont.ID & "," & 1 & ",'" & Aj_95.Aj_360(MailAddr) & "','"
+            sqlText &= mTElapse & "','" & Now & "'," & msgStatus & ",'" & Aj_95.Aj_360(MailMsg.ErrMsg) & "')"
 
             sqlCommandLogging.CommandText = sqlText
 
             rVal = CType(sqlCommandLogging.ExecuteNonQuery(), Long)
 
         Catch ex As Exception
-            WriteLog("Error inserting into TestNotificationLog: " & ex.Message & vbCrLf & sqlText, "SQLERROR")
+            Aj_95.Aj_392("Error inserting into TestNotificationLog: " & ex.Message & vbCrLf & sqlText, "SQLERROR")
         End Try
         MailMsg = Nothing
-        CloseConnection(connLogs)
+        Aj_95.Aj_345(connLogs)
     End Function
-    Private Function QueueCall(ByVal tstobj As TestBase, ByVal nt As TestTask) As Boolean
+    Private Function QueueCall(ByVal tstobj As Aj_517, ByVal nt As TestTask) As Boolean
         Return True
     End Function
 End Class

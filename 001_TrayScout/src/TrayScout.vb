@@ -3,7 +3,7 @@ Option Explicit On
 Public Class TrayScout
     Private ajmService As TrayMonitor
     Private ajmThread As System.Threading.Thread
-    Private mntService As MonitorService
+    Private mntService As ServiceMonitor
     Private mntThread As System.Threading.Thread
     Public icoGreen As System.Drawing.Icon
     Public icoRed As System.Drawing.Icon
@@ -21,8 +21,8 @@ Public Class TrayScout
     End Sub
 
     Private Sub Startup()
-        App.g = New AppSettings
-        App.g.Refresh()
+        Aj_95.g = New AppGlobals
+        Aj_95.g.Refresh()
         Me.Hide()
         Me.TopLevel = False
         ' Check to see if an instance of this application is already running.
@@ -45,6 +45,18 @@ Public Class TrayScout
         InitializeNotifyIcon()
         StartUpScout()
         NotifyIcon.Icon = icoGreen
+    End Sub
+    ''' <summary>
+    ''' Starts the executive (due-test queue and its workers) and the monitor, each on its own thread.
+    ''' </summary>
+    Private Sub StartUpScout()
+        ajmService = New TrayMonitor
+        mntService = New ServiceMonitor
+        AddHandler mntService.StatusChange, AddressOf StatusChange
+        mntThread = New System.Threading.Thread(AddressOf mntService.mntStart)
+        mntThread.Start()
+        ajmThread = New System.Threading.Thread(AddressOf ajmService.SvcStart)
+        ajmThread.Start()
     End Sub
 #Region "Form Initialization"
 
@@ -78,31 +90,33 @@ Public Class TrayScout
 
 #Region "Menu Event Handlers"
     Overloads Sub StartExecutive(ByVal sender As Object, ByVal e As System.EventArgs)
-        App.startup_vb()
+        ajmService.SvcContinue()
+        StatusChange(Me, New StatusChangeEventArgs(ServiceStatus.Running))
 
     End Sub
     Overloads Sub StopExecutive(ByVal sender As Object, ByVal e As System.EventArgs)
-        App.shutdown_VB()
+        ajmService.SvcPause()
+        StatusChange(Me, New StatusChangeEventArgs(ServiceStatus.Stopped))
 
     End Sub
     Overloads Sub OpenSelect(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim p As System.Diagnostics.Process(), a As IntPtr
         Cursor.Current = Cursors.WaitCursor
         Try
-            p = System.Diagnostics.Process.GetProcessesByName("TrayForm")
-            ' Brings the first TrayForm instance forward, restoring it only when it is minimized.
-            ' TrayForm.exe is launched only when none is running.
+            p = System.Diagnostics.Process.GetProcessesByName("quadeTro")
+            ' Brings the first quadeTro console forward, restoring it only when it is minimized.
+            ' quadeTro.exe is launched only when none is running.
             If p.Length > 0 Then
                 a = p(0).MainWindowHandle
-                If App.sys.IsIconic(a) Then
-                    App.sys.ShowWindowAsync(a, 9)
+                If Aj_95.Aj_251.Aj_264(a) Then
+                    Aj_95.Aj_251.Aj_268(a, 9)
                 End If
-                App.sys.SetForegroundWindow(a)
-            Else : App.ShellExecute_VB(App.FixPath(App.g.AppPath) & "TrayForm.exe", "Open", 0, 0)
+                Aj_95.Aj_251.Aj_265(a)
+            Else : Aj_95.Aj_481(Aj_95.Aj_375(Aj_95.g.AppPath) & "quadeTro.exe", "Open", 0, 0)
             End If
 
         Catch ex As Exception
-            App.lg_VB("ERROR: " & ex.Message, "OpenSelect")
+            Aj_95.Aj_392("ERROR: " & ex.Message, "OpenSelect")
         Finally
             Cursor.Current = Cursors.Default
         End Try
@@ -119,8 +133,8 @@ Public Class TrayScout
         End
     End Sub
     Overloads Sub AboutSelect(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim frmAbout As AboutForm
-        frmAbout = New AboutForm
+        Dim frmAbout As Aj_1
+        frmAbout = New Aj_1
         frmAbout.Show()
 
     End Sub
@@ -132,19 +146,19 @@ Public Class TrayScout
     ''' </summary>
     Private Sub StatusChange(ByVal s As Object, ByVal e As StatusChangeEventArgs)
         If e.Status = ServiceStatus.Running Then
-            Me.NotifyIcon.ContextMenu.MenuItems.Item(2).DefaultItem = True
-            Me.NotifyIcon.ContextMenu.MenuItems.Item(3).DefaultItem = False
+            Me.NotifyIcon.ContextMenu.MenuItems.Item(2).DefaultItem = False
+            Me.NotifyIcon.ContextMenu.MenuItems.Item(3).DefaultItem = True
             Me.NotifyIcon.Icon = icoGreen
             NotifyIcon.Text = "Trayscout Started. " & Now.ToString
-            ' Log the start message in the Windows Event Log.
-            App.lg_VB("Trayscout service successfully started.", "INFO")
+            ' Log the start message in TrayScout.log.
+            Aj_95.Aj_392("Trayscout service successfully started.", "INFO")
 
         Else
             Me.NotifyIcon.ContextMenu.MenuItems.Item(2).DefaultItem = True
             Me.NotifyIcon.ContextMenu.MenuItems.Item(3).DefaultItem = False
             Me.NotifyIcon.Icon = icoYellow
-            ' Log the stop message in the Windows Event Log.
-            App.lg_VB("Trayscout service stopping.", "INFO")
+            ' Log the stop message in TrayScout.log.
+            Aj_95.Aj_392("Trayscout service stopping.", "INFO")
 
             NotifyIcon.Text = "Trayscout Halted. " & Now.ToString
         End If
@@ -157,8 +171,8 @@ Public Class TrayScout
     Private Sub ShutdownScout()
         ' Instruct the service to shutdown. The service object will raise
         ' the ServiceStatusChange event when the service stops.
-        ServiceControl.StopService = True
-        App.lg_VB("Trayscout service halting", "INFO")
+        Aj_840.StopService = True
+        Aj_95.Aj_392("Trayscout service halting", "INFO")
 
         Try
             ajmThread.Join(20000)
@@ -175,8 +189,8 @@ Public Class TrayScout
         ajmService = Nothing
 
         'Notify the monitor thread to tell all monitor services to stop.
-        ServiceControl.st.stStop()
-        App.lg_VB("Trayscout successfully shut down.", "INFO")
+        Aj_840.st.stStop()
+        Aj_95.Aj_392("Trayscout successfully shut down.", "INFO")
 
     End Sub
 

@@ -282,7 +282,7 @@ Public Class Aj_697
             If Verbose Then Lg(aj_44.aj_227("aj_548"))
             ' Timing starts before Connect, so ElapsedTime covers connecting, sending and reading
             ' the whole reply.
-            Dim mStart As Double = Timer
+            Dim mStart As Double = DateAndTime.Timer
             s.Connect(eps)
             bConnect = True
             Dim szSend As String = aj_44.aj_227("aj_727") & Normalize(WebPage)
@@ -313,7 +313,7 @@ Public Class Aj_697
                     Exit Try
                 End If
 
-                Dim mStop As Double = Timer
+                Dim mStop As Double = DateAndTime.Timer
                 ' Timer counts seconds since midnight. A run that spans midnight would give a
                 ' negative difference, so it is clamped to 0. For example, a start of 86399.5 and
                 ' a stop of 0.2 give -86399300 ms, which becomes 0.

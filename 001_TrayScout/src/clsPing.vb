@@ -125,8 +125,8 @@ Public Class Aj_1039
     ''' </summary>
     Public Function Aj_535() As Boolean Implements Aj_517.Aj_535
 
-        Dim ICMPHead As Aj_1032
-        Dim IpHead As Aj_1020
+        Dim ICMPHead As ICMPHeader
+        Dim IpHead As IPHeader
 
         Dim SocketTimeOut As Integer
         Dim RawData() As Byte
@@ -269,8 +269,8 @@ NormExit:
 
         ' An odd trailing byte is added as a low byte.
         If length <> 0 Then sum += CType(b(idx), Int32)
-        sum = CType(((sum / &H10000) + (sum And &HFFFF)), Int32)
-        sum = CType(sum + (sum / &H10000), Int32)
+        sum = CType(((sum \ &H10000) + (sum And &HFFFF)), Int32)
+        sum = CType(sum + (sum \ &H10000), Int32)
 
         Return sum Xor &HFFFF
     End Function
@@ -279,7 +279,7 @@ NormExit:
     ''' Reads only the ICMP identifier. It assumes a 20-byte IP header, so the ICMP id sits at bytes
     ''' 24 and 25. e must hold at least 26 bytes.
     ''' </summary>
-    Private Function decodebuf(ByRef e() As Byte, ByRef IPHead As Aj_1020, ByRef ICMPHead As Aj_1032) As Integer
+    Private Function decodebuf(ByRef e() As Byte, ByRef IPHead As IPHeader, ByRef ICMPHead As ICMPHeader) As Integer
         ' The sent id is 224 + ThreadSeq in the low byte with 0 above it, so a matching reply
         ' decodes to the same number.
         ICMPHead.i_id = CType(e(25) * 256 + e(24), Int16)
