@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Module RegTools
-Public g As Aj_1378
+Public g As ScoutSettings
 
 Public Structure TestInfo
     Dim ID As Long
@@ -298,7 +298,7 @@ Public Function OpenDB(ByVal c As OleDb.OleDbConnection) As Boolean
         Catch ex2 As Exception
             ' A second failure shows a critical message and ends the process, so callers get False
             ' only from the busy check.
-            Aj_1905.Aj_1937(aj_44.aj_227("aj_892") & ex.Message & vbCrLf & vbCrLf & _
+            Aj_1921.Aj_1953(aj_44.aj_227("aj_892") & ex.Message & vbCrLf & vbCrLf & _
             aj_44.aj_227("aj_893"), PutMsgTypes.gblCriticalError, 0)
             End
             Return False
@@ -315,7 +315,7 @@ Public Function EndProgram(ByVal bInd As Boolean)
         s &= aj_44.aj_227("aj_897") & vbCrLf
         s &= aj_44.aj_227("aj_898") & vbCrLf
         s &= aj_44.aj_227("aj_899")
-        Aj_1905.Aj_1937(s, PutMsgTypes.gblInfo, 0)
+        Aj_1921.Aj_1953(s, PutMsgTypes.gblInfo, 0)
     Else
         WriteLog(aj_44.aj_227("aj_900"), "INFO")
     End If
@@ -573,9 +573,9 @@ Public Function ReplaceCrLf(ByVal szMsg As String) As String
     s = szMsg
     n = InStr(s, vbCrLf)
     While n
-        ' The Mid statement overwrites in place and the loop repeats until no CR LF is left, so
-        ' the replacement must not itself form one.
-        Mid(s, n, 2) = aj_44.aj_227("aj_955")
+        ' The CR LF is cut out and the replacement put in its place; the loop repeats until no CR
+        ' LF is left, so the replacement must not itself form one.
+        s = Left(s, n - 1) & aj_44.aj_227("aj_955") & Mid(s, n + 2)
         n = InStr(s, vbCrLf)
     End While
     ReplaceCrLf = s
@@ -961,4 +961,29 @@ Public Sub RunShellExecute(ByRef sTopic As String, ByRef sFile As Object, ByRef 
         Shell(aj_44.aj_227("aj_1024") & sFile, AppWinStyle.NormalFocus)
     End If
 End Sub
+' Test editor (Aj_2544): the "no firewall/proxy" entry, the check mark of a notify cell (a check in
+' the symbol font of txtWingding), the anonymous FTP logon, and the prompt on closing unsaved.
+Public Const NODEFINED As String = "(not defined)"
+Public ReadOnly USEER_CHECK As String = Chr(252)
+Public Const CANONLOG As String = "anonymous"
+Public Const CLOSE_WINDOW_SAVE_CHANGES As String = "Do you want to save your changes?"
+' The provider's errors of ex, one line each (clsTestData.UpdateRec).
+Public Function FormatOleDbError(ByVal ex As OleDb.OleDbException) As String
+    Dim s As String = ""
+    For Each er As OleDb.OleDbError In ex.Errors
+        s &= er.SQLState & ": " & er.Message & vbCrLf
+    Next
+    Return s
+End Function
+' The start's database backup (Aj_1620 Load, as the trial runs short; gblBackupDatabase in the
+' Aj_1604 copy): the database file copied beside itself under the .bak name of the repair (Aj_1959).
+Public Function BackupDatabase() As Boolean
+    Try
+        FileCopy(g.dbLocation, g.dbLocation + ".bak")
+        Return True
+    Catch ex As Exception
+        WriteLog("Backup failed: " & ex.Message, "WARNING")
+        Return False
+    End Try
+End Function
 End Module

@@ -1,4 +1,4 @@
-Public Class AboutForm
+Public Class Aj_1
 
     Public StartUp As Boolean
 
@@ -154,4 +154,14 @@ Friend Module ResourceStrings
 
     End Function
 
+End Module
+
+''' <summary>
+''' The string-table reader under the name that most files call (aj_44.aj_227): it hands each token
+''' on to ResourceStrings.GetString.
+''' </summary>
+Friend Module aj_44
+    Public Function aj_227(ByVal token As String) As String
+        Return ResourceStrings.GetString(token)
+    End Function
 End Module

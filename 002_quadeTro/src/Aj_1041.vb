@@ -82,9 +82,9 @@ Public Class Aj_1041
         Else
             iUpdateType = UPD_TYPE
             'get contact information
-            c.Aj_309(iContactID)
+            c.GetById(iContactID)
             'if everything is ok then fill the groups
-            If c.Status() Then
+            If c.Status Then
                 Me.txtcName.Text = c.cName
                 Me.txtOrg.Text = c.Org
                 Me.txtAddr1.Text = c.Addr1
@@ -148,14 +148,14 @@ Public Class Aj_1041
         c.email1 = txtemail1.Text
         c.email2 = txtemail2.Text
         c.PrefContact = cmbPrefContact.Text
-        If c.Aj_327(iContactID) Then
+        If c.Save(iContactID) Then
             Me.Text = "Properties of " & c.cName
             Aj_1921.obnetoMainref.StatusBar1.Panels(0).Text = "Contact properties successfully updated"
             bDataChanged = False
             iUpdateType = UPD_TYPE
             ' The ID is looked up again by name, so a first Apply on a new contact (ID 0) gives a
             ' later Apply or Save the stored record's ID instead of 0.
-            iContactID = c.Aj_325(c.cName)
+            iContactID = c.GetByName(c.cName)
             Return True
         Else
             Return False
@@ -183,7 +183,7 @@ Public Class Aj_1041
         If bDataChanged Then
             ' Yes saves and keeps the form open if saving fails, No closes without saving, and
             ' Cancel keeps the form open and skips Epilogue.
-            Select Case Aj_1921.Aj_1953("Do you want to save your changes?", Aj_714.PutMsgTypes.gblCancelOk, 3)
+            Select Case Aj_1921.Aj_1953("Do you want to save your changes?", RegTools.PutMsgTypes.gblCancelOk, 3)
                 Case vbYes
                     If Not lclUpdate() Then
                         e.Cancel = True
@@ -216,7 +216,7 @@ Public Class Aj_1041
     ''' </summary>
     Private Function ValidateData() As Boolean
         If txtcName.Text.Trim = "" Then
-            Aj_1921.Aj_1953("No name entered", Aj_714.PutMsgTypes.gblError, 0)
+            Aj_1921.Aj_1953("No name entered", RegTools.PutMsgTypes.gblError, 0)
             txtcName.Focus()
             Exit Function
         End If

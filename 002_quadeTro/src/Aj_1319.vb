@@ -2,13 +2,13 @@ Option Strict Off
 Option Explicit On
 
 Public Class Aj_1319
-    Implements Aj_1106
+    Implements IServerQuery
 
     ''' <summary>
     ''' Raised once per message that Lg sends through OnLog; handlers get this object as sender and
     ''' the message wrapped in an Aj_1618.
     ''' </summary>
-    Public Event Log As LogEventHandler Implements Aj_1106.Log
+    Public Event Log As LogEventHandler Implements IServerQuery.Log
     Private mServer As String
     Private mServerIPAddr As String
     ''' <summary>
@@ -65,7 +65,7 @@ Public Class Aj_1319
         Verbose = False
     End Sub
 
-    Public Property Server() As String Implements Aj_1106.Server
+    Public Property Server() As String Implements IServerQuery.Server
         Get
             Server = mServer
         End Get
@@ -74,7 +74,7 @@ Public Class Aj_1319
         End Set
     End Property
 
-    Public Property ServerIPAddr() As String Implements Aj_1106.ServerIPAddr
+    Public Property ServerIPAddr() As String Implements IServerQuery.ServerIPAddr
         Get
             ServerIPAddr = mServerIPAddr
         End Get
@@ -83,32 +83,32 @@ Public Class Aj_1319
         End Set
     End Property
 
-    Public ReadOnly Property ElapsedTime() As Double Implements Aj_1106.ElapsedTime
+    Public ReadOnly Property ElapsedTime() As Double Implements IServerQuery.ElapsedTime
         Get
             ElapsedTime = mElapsedTime
         End Get
     End Property
 
-    Public ReadOnly Property Status() As Char Implements Aj_1106.Status
+    Public ReadOnly Property Status() As Char Implements IServerQuery.Status
         Get
             Status = mStatus
         End Get
     End Property
 
-    Public ReadOnly Property LogMsgs() As ArrayList Implements Aj_1106.LogMsgs
+    Public ReadOnly Property LogMsgs() As ArrayList Implements IServerQuery.LogMsgs
         Get
             LogMsgs = mLogMsgs
         End Get
     End Property
 
-    Public ReadOnly Property rData() As String Implements Aj_1106.rData
+    Public ReadOnly Property rData() As String Implements IServerQuery.rData
         Get
             rData = mrData
         End Get
     End Property
 
 
-    Public Property MaxWaitTime() As Integer Implements Aj_1106.MaxWaitTime
+    Public Property MaxWaitTime() As Integer Implements IServerQuery.MaxWaitTime
         Get
             MaxWaitTime = mMaxWaitTime
         End Get
@@ -117,7 +117,7 @@ Public Class Aj_1319
         End Set
     End Property
 
-    Public Property Attempts() As Integer Implements Aj_1106.Attempts
+    Public Property Attempts() As Integer Implements IServerQuery.Attempts
         Get
             Attempts = mAttempts
         End Get
@@ -126,7 +126,7 @@ Public Class Aj_1319
         End Set
     End Property
 
-    Public Property Verbose() As Boolean
+    Public Property Verbose() As Boolean Implements IServerQuery.Verbose
         Get
             Verbose = mVerbose
         End Get
@@ -146,7 +146,7 @@ Public Class Aj_1319
     ''' Implements the interface's OnLog by forwarding to the overridable OnLog, so both paths raise
     ''' the same event.
     ''' </summary>
-    Protected Sub Aj_1106_OnLog(ByVal e As quadeTro.Aj_1618) Implements Aj_1106.OnLog
+    Protected Sub Aj_1106_OnLog(ByVal e As quadeTro.Aj_1618) Implements IServerQuery.OnLog
         OnLog(e)
     End Sub
 
@@ -154,7 +154,7 @@ Public Class Aj_1319
     ''' Wraps the text in a new Aj_1618 and raises Log through OnLog; every verbose trace in this
     ''' class goes through here, while mLogMsgs is filled separately.
     ''' </summary>
-    Private Function Lg(ByVal szMsg As String) As Boolean Implements Aj_1106.Lg
+    Private Function Lg(ByVal szMsg As String) As Boolean Implements IServerQuery.Lg
         Dim Emsg As quadeTro.Aj_1618
         Emsg = New quadeTro.Aj_1618(szMsg)
         OnLog(Emsg)
@@ -166,7 +166,7 @@ Public Class Aj_1319
     ''' settings, hands off to TestThruProxy when their Addr differs from the aj_46 value, and
     ''' otherwise runs the fixed login sequence itself.
     ''' </summary>
-    Public Function Aj_1335() As Boolean Implements Aj_1106.Aj_1335
+    Public Function Aj_1335() As Boolean Implements IServerQuery.Execute
         Dim localEndPoint As System.Net.IPEndPoint
         Dim hostinfo As System.Net.IPHostEntry
         Dim iTimeOut As Integer
@@ -199,7 +199,7 @@ Public Class Aj_1319
         If Verbose Then Lg(aj_44.aj_227("aj_1340") & hostinfo.AddressList(0).ToString)
 
         If mMaxWaitTime = 0 Then
-            iTimeOut = Aj_714.g.DefTimeOut
+            iTimeOut = RegTools.g.DefTimeOut
             If Verbose Then Lg(aj_44.aj_227("aj_1343") & CStr(iTimeOut) & aj_44.aj_227("aj_1344"))
         Else
             iTimeOut = mMaxWaitTime
@@ -332,7 +332,7 @@ Public Class Aj_1319
         If Verbose Then Lg(aj_44.aj_227("aj_1363") & hostinfo.AddressList(0).ToString)
 
         If mMaxWaitTime = 0 Then
-            iTimeOut = Aj_714.g.DefTimeOut
+            iTimeOut = RegTools.g.DefTimeOut
             If Verbose Then Lg(aj_44.aj_227("aj_1343") & CStr(iTimeOut) & aj_44.aj_227("aj_1344"))
         Else
             iTimeOut = mMaxWaitTime
@@ -381,7 +381,7 @@ Public Class Aj_1319
                     Exit For
                 ElseIf Cmd = aj_44.aj_227("aj_1368") Then
                     mStatus = "F"
-                    Exit For
+                    Exit Try
                 End If
             Next i
             SendCommand(aj_44.aj_227("aj_1357"), sock)
@@ -557,7 +557,7 @@ Public Class Aj_1319
             End If
         End If
 
-        If Verbose Then Lg(aj_44.aj_227("aj_1384") & Aj_714.Aj_966(netBuffer))
+        If Verbose Then Lg(aj_44.aj_227("aj_1384") & RegTools.ReplaceCrLf(netBuffer))
         If nocheck Then
             If szResp <> Left$(netBuffer, Len(szResp)) Then
                 mLogMsgs.Add(aj_44.aj_227("aj_1385") & szResp & aj_44.aj_227("aj_1386") & Left$(netBuffer, Len(szResp)))
@@ -587,7 +587,7 @@ Public Class Aj_1319
         outbuff = System.Text.Encoding.ASCII.GetBytes(szCmd)
         ' The logged copy passes through Ck4Password, so a matching command's argument is replaced
         ' before it is logged.
-        If Verbose Then Lg(aj_44.aj_227("aj_1388") & Aj_714.Aj_966(Ck4Password(szCmd)))
+        If Verbose Then Lg(aj_44.aj_227("aj_1388") & RegTools.ReplaceCrLf(Ck4Password(szCmd)))
         Try
             s.Send(outbuff, Outlen, 0)
         Catch Excep As Exception

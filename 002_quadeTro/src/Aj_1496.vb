@@ -1,16 +1,16 @@
 Imports System.Net
 Imports System.Net.Sockets
 Public Class Aj_1496
-    Implements Aj_1106
+    Implements IServerQuery
 
-    Public Event Log As LogEventHandler Implements Aj_1106.Log
+    Public Event Log As LogEventHandler Implements IServerQuery.Log
     Protected Overridable Sub OnLog(ByVal e As Aj_1618)
         RaiseEvent Log(Me, e)
     End Sub
-    Private Sub _OnLog(ByVal e As Aj_1618) Implements Aj_1106.OnLog
+    Private Sub _OnLog(ByVal e As Aj_1618) Implements IServerQuery.OnLog
         Me.OnLog(e)
     End Sub
-    Private Function Lg(ByVal szMsg As String) As Boolean Implements Aj_1106.Lg
+    Private Function Lg(ByVal szMsg As String) As Boolean Implements IServerQuery.Lg
         Dim e As New Aj_1618(szMsg)
         OnLog(e)
         e = Nothing
@@ -87,7 +87,7 @@ Public Class Aj_1496
         ConnType = sConnType
         Verbose = False
     End Sub
-    Public Property Server() As String Implements Aj_1106.Server
+    Public Property Server() As String Implements IServerQuery.Server
         Get
             Server = mServer
         End Get
@@ -95,7 +95,7 @@ Public Class Aj_1496
             mServer = Value
         End Set
     End Property
-    Public Property ServerIPAddr() As String Implements Aj_1106.ServerIPAddr
+    Public Property ServerIPAddr() As String Implements IServerQuery.ServerIPAddr
         Get
             ServerIPAddr = mServerIPAddr
         End Get
@@ -103,27 +103,27 @@ Public Class Aj_1496
             mServerIPAddr = Value
         End Set
     End Property
-    Public ReadOnly Property ElapsedTime() As Double Implements Aj_1106.ElapsedTime
+    Public ReadOnly Property ElapsedTime() As Double Implements IServerQuery.ElapsedTime
         Get
             ElapsedTime = mElapsedTime
         End Get
     End Property
-    Public ReadOnly Property Status() As Char Implements Aj_1106.Status
+    Public ReadOnly Property Status() As Char Implements IServerQuery.Status
         Get
             Status = mStatus
         End Get
     End Property
-    Public ReadOnly Property LogMsgs() As ArrayList Implements Aj_1106.LogMsgs
+    Public ReadOnly Property LogMsgs() As ArrayList Implements IServerQuery.LogMsgs
         Get
             LogMsgs = mLogMsgs
         End Get
     End Property
-    Public ReadOnly Property rData() As String Implements Aj_1106.rData
+    Public ReadOnly Property rData() As String Implements IServerQuery.rData
         Get
             rData = mrData
         End Get
     End Property
-    Public Property MaxWaitTime() As Integer Implements Aj_1106.MaxWaitTime
+    Public Property MaxWaitTime() As Integer Implements IServerQuery.MaxWaitTime
         Get
             MaxWaitTime = mMaxWaitTime
         End Get
@@ -131,7 +131,7 @@ Public Class Aj_1496
             mMaxWaitTime = Value
         End Set
     End Property
-    Public Property Attempts() As Integer Implements Aj_1106.Attempts
+    Public Property Attempts() As Integer Implements IServerQuery.Attempts
         Get
             Attempts = mAttempts
         End Get
@@ -139,7 +139,7 @@ Public Class Aj_1496
             mAttempts = Value
         End Set
     End Property
-    Public Property Verbose() As Boolean
+    Public Property Verbose() As Boolean Implements IServerQuery.Verbose
         Get
             Verbose = mVerbose
         End Get
@@ -148,7 +148,7 @@ Public Class Aj_1496
         End Set
     End Property
     '---------------------------------------------------------------------
-    Public Function Aj_1335() As Boolean Implements Aj_1106.Aj_1335
+    Public Function Aj_1335() As Boolean Implements IServerQuery.Execute
         Dim Myport As Integer 'This is a local port, so the variable of Port is not changed
         Dim tmpTimeout As Integer
 
@@ -232,7 +232,7 @@ Public Class Aj_1496
             Dim msg As String
 
             If Verbose Then Lg(aj_227("aj_1348"))
-            start = Timer
+            start = Microsoft.VisualBasic.DateAndTime.Timer
 
             'Open the conneciton
             s.Connect(myIPEP)
@@ -242,7 +242,7 @@ Public Class Aj_1496
             msg = aj_227("aj_1526") & Normalize(WebPage)
 
             If UseProxy Then
-                If p.Login.Trim <> aj_227("aj_46") Then msg &= vbCrLf & aj_227("aj_986") & Aj_714.Aj_1000(p.Login.Trim & aj_227("aj_943") & p.Password.Trim)
+                If p.Login.Trim <> aj_227("aj_46") Then msg &= vbCrLf & aj_227("aj_986") & RegTools.Base64Encode(p.Login.Trim & aj_227("aj_943") & p.Password.Trim)
                 msg &= vbCrLf & aj_227("aj_987") & Server
                 msg &= vbCrLf & aj_227("aj_988")
             End If
@@ -264,7 +264,7 @@ Public Class Aj_1496
                 Exit Try
             End If
 
-            [end] = Timer
+            [end] = Microsoft.VisualBasic.DateAndTime.Timer
 
             mElapsedTime = Math.Max(([end] * 1000) - (start * 1000), 0)
 
@@ -307,7 +307,7 @@ Public Class Aj_1496
         ' Check for the authentication process
 
         If Mid(H.ProxyAuthType, 1, 5).ToUpper = aj_227("aj_1532") Then
-            newMsg = szMsg & vbCrLf & aj_227("aj_986") & Aj_714.Aj_1000(p.Login.Trim & aj_227("aj_943") & p.Password.Trim) & vbCrLf
+            newMsg = szMsg & vbCrLf & aj_227("aj_986") & RegTools.Base64Encode(p.Login.Trim & aj_227("aj_943") & p.Password.Trim) & vbCrLf
             szMsg = newMsg & vbCrLf
             If Not SendHTTPCommand(szMsg, s) Then
                 mStatus = "F"c
@@ -351,7 +351,7 @@ Public Class Aj_1496
                     Lg(aj_227("aj_1384") & tmpChars)
                     tmpChars = aj_227("aj_46")
                 Else
-                    Lg(aj_227("aj_1384") & aj_966(Microsoft.VisualBasic.Left(tmpChars, pos + 1)))
+                    Lg(aj_227("aj_1384") & ReplaceCrLf(Microsoft.VisualBasic.Left(tmpChars, pos + 1)))
                     tmpChars = Right(tmpChars, Len(tmpChars) - (pos + 1))
                 End If
             End While
@@ -369,7 +369,7 @@ Public Class Aj_1496
         ReDim packet(mLen)
         packet = System.Text.Encoding.ASCII.GetBytes(szCmd)
 
-        If Verbose Then Lg(aj_227("aj_1388") & Aj_714.Aj_966(Ck4Password(szCmd)))
+        If Verbose Then Lg(aj_227("aj_1388") & RegTools.ReplaceCrLf(Ck4Password(szCmd)))
         Try
             s.Send(packet, mLen, SocketFlags.None)
         Catch exc As Exception
@@ -429,7 +429,7 @@ Public Class Aj_1496
         tmpUser = aj_227("aj_46")
 
         If LogonID.Trim <> aj_227("aj_46") Then
-            tmpUser = vbCrLf & aj_227("aj_1542") & Aj_714.Aj_1000(LogonID.Trim & aj_227("aj_943") & Password.Trim)
+            tmpUser = vbCrLf & aj_227("aj_1542") & RegTools.Base64Encode(LogonID.Trim & aj_227("aj_943") & Password.Trim)
         End If
 
         Normalize = result & szMsg & aj_227("aj_985") & vbCrLf & aj_227("aj_1543") & g.Version & tmpUser

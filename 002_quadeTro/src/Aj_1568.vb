@@ -11,12 +11,12 @@ Imports System.Security.Cryptography
 ''' ProxyID must be set before that call.
 ''' </summary>
 Public Class Aj_1568
-    Implements Aj_1106 ' implements the Interface IAJLog (basic logging)
+    Implements IServerQuery ' implements the Interface IAJLog (basic logging)
     ''' <summary>
     ''' OnLog raises this for every message passed to Lg. Aj_1335 calls Lg only when Verbose is
     ''' True, so with Verbose off listeners receive nothing.
     ''' </summary>
-    Public Event Log As LogEventHandler Implements Aj_1106.Log
+    Public Event Log As LogEventHandler Implements IServerQuery.Log
     Enum ConnectionTypeEnum
         Std = 1
         Secure = 2
@@ -84,7 +84,7 @@ Public Class Aj_1568
         Verbose = False
     End Sub
 
-    Property Server() As String Implements Aj_1106.Server
+    Property Server() As String Implements IServerQuery.Server
         Get
             Return mServer
         End Get
@@ -93,7 +93,7 @@ Public Class Aj_1568
         End Set
     End Property
 
-    Property ServerIPAddr() As String Implements Aj_1106.ServerIPAddr
+    Property ServerIPAddr() As String Implements IServerQuery.ServerIPAddr
         Get
             Return mServerIPAddr
         End Get
@@ -102,7 +102,7 @@ Public Class Aj_1568
         End Set
     End Property
 
-    Property MaxWaitTime() As Integer Implements Aj_1106.MaxWaitTime
+    Property MaxWaitTime() As Integer Implements IServerQuery.MaxWaitTime
         Get
             Return mMaxWaitTime
         End Get
@@ -111,7 +111,7 @@ Public Class Aj_1568
         End Set
     End Property
 
-    Property Attempts() As Integer Implements Aj_1106.Attempts
+    Property Attempts() As Integer Implements IServerQuery.Attempts
         Get
             Return mAttempts
         End Get
@@ -120,7 +120,7 @@ Public Class Aj_1568
         End Set
     End Property
 
-    Property Verbose() As Boolean
+    Property Verbose() As Boolean Implements IServerQuery.Verbose
         Get
             Return mVerbose
         End Get
@@ -129,28 +129,28 @@ Public Class Aj_1568
         End Set
     End Property
 
-    ReadOnly Property ElapsedTime() As Double Implements Aj_1106.ElapsedTime
+    ReadOnly Property ElapsedTime() As Double Implements IServerQuery.ElapsedTime
         Get
             Return mElapsedTime
         End Get
     End Property
 
 
-    ReadOnly Property Status() As Char Implements Aj_1106.Status
+    ReadOnly Property Status() As Char Implements IServerQuery.Status
         ' a read only property
         Get
             Return mStatus
         End Get
     End Property
 
-    ReadOnly Property LogMsgs() As ArrayList Implements Aj_1106.LogMsgs
+    ReadOnly Property LogMsgs() As ArrayList Implements IServerQuery.LogMsgs
         ' a read only property
         Get
             Return mLogMsgs
         End Get
     End Property
 
-    ReadOnly Property rData() As String Implements Aj_1106.rData
+    ReadOnly Property rData() As String Implements IServerQuery.rData
         ' read only, contains raw data
         Get
             Return mrData
@@ -162,7 +162,7 @@ Public Class Aj_1568
         RaiseEvent Log(Me, e)
     End Sub
 
-    Private Sub Interface_OnLog(ByVal e As Aj_1618) Implements Aj_1106.OnLog
+    Private Sub Interface_OnLog(ByVal e As Aj_1618) Implements IServerQuery.OnLog
         OnLog(e)
     End Sub
 
@@ -170,7 +170,7 @@ Public Class Aj_1568
     ''' Wraps the message in an Aj_1618 and raises Log through OnLog. No value is assigned, so the
     ''' Boolean result is always False.
     ''' </summary>
-    Private Function Lg(ByVal szMsg As String) As Boolean Implements Aj_1106.Lg
+    Private Function Lg(ByVal szMsg As String) As Boolean Implements IServerQuery.Lg
         Dim eArgs As New Aj_1618(szMsg)
         OnLog(eArgs)
         eArgs = Nothing
@@ -180,7 +180,7 @@ Public Class Aj_1568
     ''' whose status code is compared with MaxReturnCode. Every Exit Function before the end leaves
     ''' the result at its default of False.
     ''' </summary>
-    Public Function Aj_1335() As Boolean Implements Aj_1106.Aj_1335
+    Public Function Aj_1335() As Boolean Implements IServerQuery.Execute
         ' a pared down version that doesn't mess with the BuildGETRequest() junk we were using before
         ' and is far less awkward to implement
         Dim iPort As Integer = Me.Port
@@ -188,9 +188,9 @@ Public Class Aj_1568
         mStatus = CChar(vbNullChar)
         p = New Aj_378
         p.Aj_309(Me.ProxyID)
-        ' A proxy record whose Addr is vbNullChar means no proxy, and the host in Server is
+        ' A proxy record whose Addr is empty means no proxy, and the host in Server is
         ' resolved instead.
-        If p.Addr <> vbNullChar Then UseProxy = True
+        If p.Addr <> "" Then UseProxy = True
         Dim IPHE As System.Net.IPHostEntry
         If UseProxy Then
             If Verbose = True Then Call Lg("Resolving " & p.Addr)
@@ -233,7 +233,7 @@ Public Class Aj_1568
         Dim TimeOut As Integer
         ' Zero means unset, so the application-wide default from Aj_714.g is used instead.
         If MaxWaitTime = 0 Then
-            TimeOut = Aj_714.g.DefTimeOut
+            TimeOut = RegTools.g.DefTimeOut
             If Verbose = True Then
                 Lg("Setting Max Wait Time to " & TimeOut & " seconds")
             End If
@@ -324,7 +324,7 @@ Public Class Aj_1568
         'Create the web request.  WebPage does not contain the Protocol at this point.
         Wreq = WebRequest.Create(u)
         Wreq.Method = "GET"
-        Wreq.UserAgent = "FenriTor On-Demand Scout Version " & Aj_714.g.Version
+        Wreq.UserAgent = "FenriTor On-Demand Scout Version " & RegTools.g.Version
         ' With a limit above 300 a redirect status can count as a pass, so redirects are not
         ' followed and the 3xx code itself is compared.
         If CDbl(MaxReturnCode) > 300 Then 'don't allow auto redirect
@@ -527,7 +527,7 @@ skipend:
 
         'first, make sure it starts with a "/"
         szMsg = Trim(szMsg)
-        If szMsg = vbNullChar Then
+        If szMsg = "" Then
             szMsg = "/" & szMsg
         Else
             If szMsg.Substring(0, 1) <> "/" Then

@@ -43,7 +43,7 @@ Public Class Aj_1620
     ''' Created in the Load handler from the root node tagged "A". Run-now, cancel and the per-row
     ''' completion callback in LoadLog all go through this instance.
     ''' </summary>
-    Private rct As quadeTro.Aj_405
+    Private rct As quadeTro.clsTests_Active
 
     ''' <summary>
     ''' Alias of the designer's ListViewLog, used by LoadLog, DropOldestLogEntry and the log
@@ -139,11 +139,11 @@ Public Class Aj_1620
             Else
                 hWnd = Processes(0).MainWindowHandle
             End If
-            If Aj_816.Aj_829(hWnd) Then
-                Aj_816.Aj_833(hWnd, 9)
+            If NativeMethods.IsIconic(hWnd) Then
+                NativeMethods.ShowWindowAsync(hWnd, 9)
             End If
             'Send this instances window to the top of the z-order
-            Aj_816.Aj_830(hWnd)
+            NativeMethods.SetForegroundWindow(hWnd)
             'terminate the application
             End
         End If
@@ -275,7 +275,7 @@ Public Class Aj_1620
         ' it.
         nwNode = TreeView1.Nodes.Add("aj_1738")
         nwNode.Tag = "A"
-        rct = New quadeTro.Aj_405(nwNode)
+        rct = New quadeTro.clsTests_Active(nwNode)
         nwNode = TreeView1.Nodes.Add("aj_1175")
         nwNode.Tag = "R"
         rt = New quadeTro.Aj_597(nwNode)
@@ -320,17 +320,17 @@ Public Class Aj_1620
         Me.BuildReportItems()
         Me.MyPrologue()
 
-        Aj_714.Aj_970()
+        RegTools.SyncTime()
         Me.Cursor = Cursors.Default
 
         'If first time running display registration tip
         If bFirstTimeIn Then
             ' On a first run the about dialog is shown modally and disposed before help opens at a
             ' fixed topic of the setup help file in the application folder.
-            Dim aboutDialog As New Aj_3243
+            Dim aboutDialog As New Welcome
             aboutDialog.ShowDialog(Me)
             aboutDialog.Dispose()
-            Help.ShowHelp(Me, Aj_714.Aj_937(g.AppPath) & "ajmsetup.chm", HelpNavigator.Topic, "aj_1814")
+            Help.ShowHelp(Me, RegTools.AddSlash(g.AppPath) & "ajmsetup.chm", HelpNavigator.Topic, "aj_1814")
         End If
         'If still not registered prompt for registration
         If bFirstTimeIn Then
@@ -338,7 +338,7 @@ Public Class Aj_1620
             ' check below acts on that value.
             Dim RegisterDLG As New Aj_2238
             RegisterDLG.ShowDialog(Me)
-            bDBVersionID = Aj_714.Aj_844("")
+            bDBVersionID = RegTools.IsVersionValid("")
             RegisterDLG.Dispose()
         End If
 
@@ -348,7 +348,7 @@ Public Class Aj_1620
             ' registration dialog again; if bDBVersionID is still false afterwards, the process
             ' ends at once with End.
             If Aj_1921.Aj_1953("Invalid database structure detected." & vbCrLf & "Do you wish to replace this database with an empty default one?", PutMsgTypes.gblCancelOk, 0) <> vbOK Then
-                Aj_714.Aj_907(True)
+                RegTools.EndProgram(True)
             Else
                 Dim RegisterDLG As New Aj_2238
                 RegisterDLG.ShowDialog(Me)
@@ -360,12 +360,13 @@ Public Class Aj_1620
         End If
 
         Dim iVerMajor As Long
+        Const iVerDug As Long = 30   ' the trial's length in days (TrialDaysLeft: key date + 30)
         ' iVerMajor takes iVersionKey before the timer starts. It is compared with 27 here and
         ' later shown in the trial message as the actions left out of iVerDug.
         iVerMajor = iVersionKey
         If Not g.C_Info.RegUpdate Then
             If iVerMajor <= 27 Then
-                Aj_714.Aj_852()
+                RegTools.BackupDatabase()
             End If
         End If
 
@@ -480,7 +481,7 @@ Public Class Aj_1620
                         iSelectedID = CInt(Val(Mid(nTreeNode.Tag.ToString, 2)))
                         If iSelectedID <> 0 Then
                             windows.Forms.Cursor.Current = Windows.Forms.Cursors.WaitCursor
-                            Dim objLogDetailDLGref = New Aj_3191(iSelectedID)
+                            Dim objLogDetailDLGref = New ViewExecLog(iSelectedID)
                             objLogDetailDLGref.showdialog(Me)
                             bNoLogShown = False
                         End If
@@ -497,7 +498,7 @@ Public Class Aj_1620
                 bNoLogShown = False
 
                 windows.Forms.Cursor.Current = Windows.Forms.Cursors.WaitCursor
-                Dim objLogDetailDLGref = New Aj_3142(iSelectedID)
+                Dim objLogDetailDLGref = New ViewExecDtl(iSelectedID)
                 objLogDetailDLGref.showdialog(Me)
             Case "ListView1"
                 If Me.listView1.SelectedItems.Count = 0 Then Exit Select
@@ -511,7 +512,7 @@ Public Class Aj_1620
                         iSelectedID = CInt(Val(Mid(nItem.Tag, 2)))
                         bNoLogShown = False
                         windows.Forms.Cursor.Current = Windows.Forms.Cursors.WaitCursor
-                        Dim objLogDetailDLGref = New Aj_3191(iSelectedID)
+                        Dim objLogDetailDLGref = New ViewExecLog(iSelectedID)
                         objLogDetailDLGref.showdialog(Me)
                 End Select
         End Select
@@ -523,7 +524,7 @@ Public Class Aj_1620
 
     Private Sub mnuTools_Options_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuTools_Options.Click
         Windows.Forms.Cursor.Current = Cursors.WaitCursor
-        Dim RunDLGref As New Aj_2011()
+        Dim RunDLGref As New Options()
         RunDLGref.ShowDialog(Me)
     End Sub
 
@@ -613,7 +614,7 @@ Public Class Aj_1620
                 cSelectedType = Mid(nTreeNode.Tag.ToString, 1, 1)
                 iSelectedID = CInt(Val(Mid(nTreeNode.Tag.ToString, 2)))
         End Select
-        rct.Exec_Now(iSelectedID)
+        rct.ResumeTest(iSelectedID)
         Me.StatusBar1.Panels(0).Text = "Check is queued for execution."
     End Sub
 
@@ -642,7 +643,7 @@ Public Class Aj_1620
                 cSelectedType = Mid(nTreeNode.Tag.ToString, 1, 1)
                 iSelectedID = CInt(Val(Mid(nTreeNode.Tag.ToString, 2)))
         End Select
-        Me.rct.Cancel_Now(iSelectedID)
+        Me.rct.StopTest(iSelectedID)
         Me.StatusBar1.Panels(0).Text = "Cancel order has been requested."
 
     End Sub
@@ -665,12 +666,12 @@ Public Class Aj_1620
 
     Private Sub mnuTools_ScheduleBuilder_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuTools_ScheduleBuilder.Click
         Windows.Forms.Cursor.Current = Cursors.WaitCursor
-        Dim HolidayDLGref As New Aj_2987
+        Dim HolidayDLGref As New ScheduleBuilder
         HolidayDLGref.ShowDialog(Me)
     End Sub
 
     Private Sub mnuTools_Holidays_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuTools_Holidays.Click
-        Dim HolidayDLGref As New Aj_1475
+        Dim HolidayDLGref As New Holiday
         HolidayDLGref.ShowDialog(Me)
     End Sub
 
@@ -850,13 +851,13 @@ Public Class Aj_1620
             blivecounter = 1
         End If
         If blivecounter Mod 4822 = 0 Then
-            bDBVersionID = Aj_714.Aj_844("")
+            bDBVersionID = RegTools.IsVersionValid("")
         End If
         'check for invalid DB
         If Not bDBVersionID Then
             ' While the flag is false, this hands off to Aj_714.Aj_907 with True on every tick
             ' until the flag is recomputed as true.
-            Aj_714.Aj_907(True)
+            RegTools.EndProgram(True)
         End If
 
         ' Re-enabling restarts the 5-second interval, so the next tick is measured from the end of
@@ -896,7 +897,7 @@ Public Class Aj_1620
             ' Held while the log list changes, so a timer tick and a UI handler never modify or
             ' sort it at the same time; the lock object is the list's Name string.
             SyncLock lLog.Name
-                If Aj_714.Aj_886(iConnection) Then
+                If RegTools.OpenDB(iConnection) Then
                     iCommand.Connection = iConnection
                     If CurrLogID = -1 Or bLogRefresh = True Then
                         lLog.Items.Clear()
@@ -938,7 +939,7 @@ Public Class Aj_1620
                         nItem.SubItems.Add(iDataReader.Item("Name").ToString)
                         nItem.SubItems.Add(iDataReader.Item("CheckName").ToString)
                         nItem.SubItems.Add(iDataReader.Item("cType").ToString)
-                        nItem.SubItems.Add(Aj_714.Aj_966(iDataReader.Item("CheckResult").ToString))
+                        nItem.SubItems.Add(RegTools.ReplaceCrLf(iDataReader.Item("CheckResult").ToString))
                         ' Entries with cType "F" are drawn red and all others green.
                         If iDataReader.Item("cType").ToString = "F" Then
                             nItem.ForeColor = Color.Red
@@ -949,12 +950,12 @@ Public Class Aj_1620
                         ' it back from the selected row.
                         nItem.Tag = iDataReader.Item("LogID")
                         CurrLogID = CLng(iDataReader.Item("LogID"))
-                        ' While the main list shows the "A" category, each new row's ResID is
-                        ' passed to rct under the same lock that BuildDisplay and the column-click
+                        ' While the main list shows the "A" category, the test named by each new
+                        ' row's CheckName is refreshed by rct under the same lock that BuildDisplay and the column-click
                         ' sort hold on listView1; full refreshes skip this.
                         If Aj_1921.gblcSelectedType = "A" And Not bLogRefresh Then
                             SyncLock listView1.Name
-                                rct.Log_Action_Completed(CInt(iDataReader.Item("ResID")))
+                                rct.UpdLViewTest(rct.GetIDByName(iDataReader.Item("CheckName").ToString))
                             End SyncLock
                         End If
                     Loop
@@ -966,7 +967,7 @@ Public Class Aj_1620
             End SyncLock
             ' Aj_913 receives the connection after the lock is released, whether or not Aj_886
             ' reported success.
-            Aj_714.Aj_913(iConnection)
+            RegTools.CloseDB(iConnection)
             ' When new rows arrive while the status icon is anything but green, the next status
             ' check is pulled in to now. The date test OnMainTimer makes right after LoadLog then
             ' passes, and panel3 is refreshed without waiting out the 90 seconds.
@@ -1060,7 +1061,7 @@ Public Class Aj_1620
                     Aj_1921.gbllDisplay.Columns.Add("aj_1857", 200, HorizontalAlignment.Left)
                     lvC.cTypes.Add(Aj_1909.ColTypeEnum.coltypetext)
 
-                    ct.BuildDisplay(Aj_1921.gbllDisplay)
+                    ct.GetAll(Aj_1921.gbllDisplay)
 
                 Case "R"    'RESOURCES
                     Aj_1921.gbllDisplay.Columns.Add("aj_1858", 120, HorizontalAlignment.Left)
@@ -1070,7 +1071,7 @@ Public Class Aj_1620
                     Aj_1921.gbllDisplay.Columns.Add("aj_603", 600, HorizontalAlignment.Left)
                     lvC.cTypes.Add(Aj_1909.ColTypeEnum.coltypetext)
 
-                    rt.BuildDisplay(Aj_1921.gbllDisplay)
+                    rt.Aj_372(Aj_1921.gbllDisplay)
                 Case "A"
                     Aj_1921.gbllDisplay.Columns.Add("aj_1859", 120, HorizontalAlignment.Left)
                     lvC.cTypes.Add(Aj_1909.ColTypeEnum.coltypetext)
@@ -1092,7 +1093,7 @@ Public Class Aj_1620
                     lvC.cTypes.Add(Aj_1909.ColTypeEnum.coltypenum)
                     Aj_1921.gbllDisplay.Columns.Add("aj_1865", 60, HorizontalAlignment.Left)
                     lvC.cTypes.Add(Aj_1909.ColTypeEnum.coltypenum)
-                    rct.BuildDisplay(Aj_1921.gbllDisplay)
+                    rct.LoadAllTests(Aj_1921.gbllDisplay)
             End Select
 
             ' Order 1 pairs with SortOrder.Ascending here, as in the column-click handler, where
@@ -1121,7 +1122,7 @@ Public Class Aj_1620
                     Dim resp As MsgBoxResult
                     resp = MsgBox("Delete Contact: " & szName & "?" & vbCrLf & "(Other contacts may be also deleted)" & vbCrLf & "Are you sure you want to delete this contact from the contact database?", MsgBoxStyle.OKCancel, "quadeTro Network Monitor")
                     If resp = MsgBoxResult.Ok Then
-                        ct.DeleteContact(intItemID)
+                        ct.Delete(intItemID)
                     End If
                 End If
             Case "R"
@@ -1129,7 +1130,7 @@ Public Class Aj_1620
                     Dim resp As MsgBoxResult
                     resp = MsgBox("Delete Resource '" & szName & "'?" & vbCrLf & "(Other Resources may be deleted also)" & vbCrLf & "Are you sure you want to delete this resource from the database?", MsgBoxStyle.OKCancel, "quadeTro Network Monitor")
                     If resp = MsgBoxResult.Ok Then
-                        rt.DeleteResource(intItemID)
+                        rt.Aj_360(intItemID)
                         Me.LoadLog(True)
                     End If
                 End If
@@ -1138,7 +1139,7 @@ Public Class Aj_1620
                     Dim resp As MsgBoxResult
                     resp = MsgBox("Delete Resource Test for: '" & szName & "'?" & vbCrLf & "(Other resources tests may be deleted also)" & vbCrLf & "Are you sure you want to delete this entry from the database?", MsgBoxStyle.OKCancel, "quadeTro Network Monitor")
                     If resp = MsgBoxResult.Ok Then
-                        rct.DeleteResourceCheck(intItemID)
+                        rct.DeleteTest(intItemID)
                         Me.LoadLog(True)
                     End If
                 End If
@@ -1316,9 +1317,9 @@ Public Class Aj_1620
     End Sub
 
     Private Sub mnuHelp_Support_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelp_Support.Click
-        Dim rc As Long = Aj_816.Aj_817()
+        Dim rc As Long = NativeMethods.GetDesktopWindow()
         Dim strURL As String = "aj_1873"
-        Aj_714.RunShellExecute("open", strURL, 0, 0, 1)
+        RegTools.RunShellExecute("open", strURL, 0, 0, 1)
     End Sub
 
     ''' <summary>
@@ -1341,11 +1342,11 @@ Public Class Aj_1620
             ' UBound of an empty array is -1, so a result of 0 or more means at least one match.
             bExeFound = (UBound(testy) >= 0)
             If Not bExeFound Then
-                Dim strCmd As String = Aj_714.Aj_937(g.AppPath) & "obnetoLLNX.exe"
+                Dim strCmd As String = RegTools.AddSlash(g.AppPath) & "obnetoLLNX.exe"
                 Process.Start(strCmd)
             End If
 
-            If Aj_714.Aj_925() Then
+            If RegTools.PauseScheduler() Then
                 NextStatCheckDate = DateAdd(DateInterval.Second, 10, Now)
                 Aj_1921.Aj_1953("Monitoring Service started.", PutMsgTypes.gblInfo, 0)
             Else
@@ -1360,7 +1361,7 @@ Public Class Aj_1620
     ''' A successful halt likewise brings the status check forward to 10 seconds from now.
     ''' </summary>
     Private Sub mnuTools_Halt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuTools_Halt.Click
-        If Aj_714.Aj_930() Then
+        If RegTools.ResumeScheduler() Then
             NextStatCheckDate = DateAdd(DateInterval.Second, 10, Now)
             Aj_1921.Aj_1953("Monitoring Service Stopped.", PutMsgTypes.gblInfo, 0)
         Else
@@ -1382,15 +1383,17 @@ Public Class Aj_1620
         Dim iConnection As New OleDbConnection
         Dim iDataReader As OleDbDataReader
         Dim iCommand As New OleDbCommand
+        Dim bRow As Boolean
 
         Try
-            Aj_714.Aj_886(iConnection)
+            RegTools.OpenDB(iConnection)
             iCommand.CommandText = "SELECT Status.StatusCode, Status.EqLogCode, Status.CreatedAt FROM Status WHERE (Status.Active = 1) ORDER BY CreatedAt DESC;"
             iCommand.Connection = iConnection
             ' SingleRow limits the reader to the first row of the descending order, which is the
             ' newest active status.
             iDataReader = iCommand.ExecuteReader(CommandBehavior.SingleRow)
-            If iDataReader.Read Then
+            bRow = iDataReader.Read
+            If bRow Then
                 If IsDBNull(iDataReader("StatusCode")) Then
                     mStatus = CChar("aj_46")
                 Else
@@ -1399,7 +1402,7 @@ Public Class Aj_1620
             End If
         Catch e As Exception
             NextStatCheckDate = DateAdd(DateInterval.Second, 90, Now)
-            Aj_714.Aj_913(iConnection)
+            RegTools.CloseDB(iConnection)
             Exit Sub
         End Try
 
@@ -1419,8 +1422,9 @@ Public Class Aj_1620
         End Select
 
         ' A Year of 1 means the field still holds its default, so the first check only records
-        ' CreatedAt.
-        If dateLastStat.Year = 1 Then
+        ' CreatedAt. With no active row (the monitor never ran) there is nothing to record.
+        If Not bRow Then
+        ElseIf dateLastStat.Year = 1 Then
             If Not IsDBNull(iDataReader("CreatedAt")) Then dateLastStat = CDate(iDataReader("CreatedAt"))
         Else
             If Not IsDBNull(iDataReader("StatusCode")) Then
@@ -1436,7 +1440,7 @@ Public Class Aj_1620
         ' Both the success path and the error path schedule the next check 90 seconds ahead and
         ' pass the connection to Aj_913.
         NextStatCheckDate = DateAdd(DateInterval.Second, 90, Now)
-        Aj_714.Aj_913(iConnection)
+        RegTools.CloseDB(iConnection)
     End Sub
 #End Region
 
@@ -1569,7 +1573,7 @@ Public Class Aj_1620
         nItem = Me.lLog.SelectedItems(0)
         Dim iSelectedID As Integer = CInt(Val(nItem.SubItems(1).Text.ToString))
 
-        Dim objLogHistoryDLGref = New Aj_3191(iSelectedID)
+        Dim objLogHistoryDLGref = New ViewExecLog(iSelectedID)
         objLogHistoryDLGref.showdialog(Me)
     End Sub
 
@@ -1592,7 +1596,7 @@ Public Class Aj_1620
         nItem = Me.lLog.SelectedItems(0)
         Dim iSelectedID As Integer = CInt(Val(nItem.Tag))
         Try
-            Aj_714.Aj_886(iConnection)
+            RegTools.OpenDB(iConnection)
             iCommand.Connection = iConnection
             Dim strCommand As String = "DELETE FROM Log WHERE Log.LogID =" & CStr(iSelectedID)
 
@@ -1604,7 +1608,7 @@ Public Class Aj_1620
         Catch ex As Exception
             Aj_1921.Aj_1953("Error reading from log." & vbCrLf & ex.Message, PutMsgTypes.gblError, 0)
         Finally
-            Aj_714.Aj_913(iConnection)
+            RegTools.CloseDB(iConnection)
         End Try
     End Sub
 
@@ -1616,7 +1620,7 @@ Public Class Aj_1620
 
 #Region " View "
     Private Sub mnuView_SysLog_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuView_SysLog.Click
-        Dim DLBlogConfig As New Aj_3228()
+        Dim DLBlogConfig As New ViewSysLog()
         DLBlogConfig.ShowDialog(Me)
     End Sub
 
@@ -1663,7 +1667,7 @@ Public Class Aj_1620
 
     Private Sub mnuFile_Export_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuFile_Export.Click
         Windows.Forms.Cursor.Current = Cursors.WaitCursor
-        Dim ExportDlgRef As New Aj_1108
+        Dim ExportDlgRef As New Export
         ExportDlgRef.ShowDialog(Me)
     End Sub
 
@@ -1674,7 +1678,7 @@ Public Class Aj_1620
     End Structure
 
     ''' <summary>
-    ''' Rebuilds the Reports submenu from the Reports rows with ShowOnMenu equal to 0, adding each
+    ''' Rebuilds the Reports submenu from the Reports rows with rptPlaceOnMenu set, adding each
     ''' name to fRpt and to the menu. It then always appends a final fixed item and, in Finally,
     ''' attaches mnuReportsItemClick to every item. If Aj_886 reports no connection, the submenu
     ''' stays empty.
@@ -1687,25 +1691,25 @@ Public Class Aj_1620
 
         Me.mnuReports.MenuItems.Clear()
 
-        If Aj_714.Aj_886(iconnection) Then
+        If RegTools.OpenDB(iconnection) Then
             Try
-                iCommand.CommandText = "SELECT * FROM Reports WHERE (ShowOnMenu = 0)"
+                iCommand.CommandText = "SELECT * FROM Reports WHERE (rptPlaceOnMenu <> 0)"
                 iCommand.Connection = iconnection
                 iDataReader = iCommand.ExecuteReader
                 Do While iDataReader.Read
-                    rptInfo.rptName = CStr(iDataReader.Item("rptName"))
+                    rptInfo.rptName = CStr(iDataReader.Item("rptDispName"))
                     fRpt.Add(rptInfo)
-                    Me.mnuReports.MenuItems.Add(iDataReader.Item("rptName"))
+                    Me.mnuReports.MenuItems.Add(iDataReader.Item("rptDispName"))
                 Loop
                 iDataReader.Close()
             Catch e As Exception
                 Aj_1921.Aj_1957(e, Me.Name.ToString, False)
             Finally
-                Aj_714.Aj_913(iconnection)
+                RegTools.CloseDB(iconnection)
                 Me.mnuReports.MenuItems.Add("aj_1906")
                 For i As Integer = 0 To Me.mnuReports.MenuItems.Count - 1
                     ' The handler tells items apart only by their text, so each report's menu text
-                    ' must equal its rptName.
+                    ' must equal its rptDispName.
                     AddHandler Me.mnuReports.MenuItems(i).Click, AddressOf mnuReportsItemClick
                 Next
             End Try
@@ -1769,19 +1773,19 @@ Public Class Aj_1620
     End Sub
 
     Private Sub mnuHelp_Contents_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuHelp_Contents.Click
-        Dim strHelpFile = Aj_714.Aj_937(g.AppPath) & "ajmsetup.chm"
+        Dim strHelpFile = RegTools.AddSlash(g.AppPath) & "ajmsetup.chm"
         Help.ShowHelp(Me, strHelpFile, HelpNavigator.TableOfContents)
     End Sub
 
     Private Sub mnuHelp_Search_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuHelp_Search.Click
-        Dim strHelpFile = Aj_714.Aj_937(g.AppPath) & "HelpTextFiles/help_pages/setup_the_system/odbc_config.htm"
+        Dim strHelpFile = RegTools.AddSlash(g.AppPath) & "HelpTextFiles/help_pages/setup_the_system/odbc_config.htm"
         Help.ShowHelp(Me, strHelpFile, HelpNavigator.TableOfContents)
     End Sub
 
     Private Sub MnuHelp_BugReport_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MnuHelp_BugReport.Click
-        Dim rc As Long = Aj_816.Aj_817()
+        Dim rc As Long = NativeMethods.GetDesktopWindow()
         Dim strURL As String = "aj_1908"
-        Aj_714.RunShellExecute("open", strURL, 0, 0, 1)
+        RegTools.RunShellExecute("open", strURL, 0, 0, 1)
     End Sub
 
     ''' <summary>

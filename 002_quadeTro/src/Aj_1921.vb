@@ -34,7 +34,7 @@ Friend Module Aj_1921
         If bStartup = False Then
             frmsplash.Dispose()
         ElseIf bStartup = cbStart Then
-            g = New Aj_1394
+            g = New ScoutSettings
             g.Refresh()
             frmsplash = New Aj_1
             frmsplash.Show()
@@ -72,8 +72,8 @@ Friend Module Aj_1921
     ''' </summary>
     Public Sub Prologue(ByVal f As Form)
         f.Icon = obnetoMainref.Icon
-        bDBVersionID = Aj_844("")
-        iVersionKey = Aj_849()
+        bDBVersionID = IsVersionValid("")
+        iVersionKey = TrialDaysLeft()
         'Have to setup Help here.....
         Dim namedhelp As New HelpProvider
         Dim t As New ToolTip
@@ -84,7 +84,7 @@ Friend Module Aj_1921
 
     Public Sub Epilogue(ByVal f As Form)
         If bDBVersionID = False Then
-            Aj_907(True)
+            EndProgram(True)
         End If
 
     End Sub
@@ -108,7 +108,7 @@ Friend Module Aj_1921
         Try
             Ref = CStr(o.tag.toupper)
         Catch e As Exception
-            Aj_953("Help Ref not defined on " & o.GetType.ToString, "INFO")
+            WriteLog("Help Ref not defined on " & o.GetType.ToString, "INFO")
         End Try
         ' Drops everything up to the first dot. Example: Tag "quadeTro.Options" becomes
         ' "QUADETRO.OPTIONS" and then "OPTIONS".
@@ -127,7 +127,7 @@ Friend Module Aj_1921
         End If
         ' This HTML text becomes the help keyword for every child control.
         Resource = "<HTML> <body bgcolor=" & Chr(34) & "#B9D5FF" & Chr(34) & ">" & Resource & " </body></HTML>"
-        hp.HelpNamespace = Aj_937(g.AppPath) & "\quadeTroHelp.chm"
+        hp.HelpNamespace = AddSlash(g.AppPath) & "\quadeTroHelp.chm"
         LoadHelp(o, t, hp, Resource, Topic)
     End Sub
     ''' <summary>
@@ -201,7 +201,7 @@ Friend Module Aj_1921
         ' Cancelling returns the default False.
         If iResult <> MsgBoxResult.Ok Then Exit Function
         Dim c As Char
-        c = Aj_949()
+        c = ReadConfigChar()
         ' When Aj_949 returns "R", the message treats a repair as already scheduled for next
         ' startup. Doing it now sets fromSel, which later triggers Aj_925.
         If c = "R"c Then
@@ -220,7 +220,7 @@ Friend Module Aj_1921
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
         Dim i As Int64
 
-        Aj_953("Starting Repair", "INFO")
+        WriteLog("Starting Repair", "INFO")
         Try
             Dim jetEngine As New JRO.JetEngineClass
             Dim destinationconnect As String
@@ -261,9 +261,9 @@ Friend Module Aj_1921
             Rename(g.dbLocation + ".tmp", g.dbLocation)
             obnetoMainref.StatusBar1.Panels(0).Text = "Repair Complete"
             szMsg = "Repair Complete"
-            Aj_953(szMsg, "INFO")
+            WriteLog(szMsg, "INFO")
             If fromSel = True Then
-                If Aj_925() = True Then
+                If PauseScheduler() = True Then
                     szMsg = szMsg & vbCrLf & "Remove repair schedule from Registry"
                 End If
             End If
@@ -284,7 +284,7 @@ Friend Module Aj_1921
                 End Try
             End If
             szMsg = szMsg & vbCrLf + ex.Message.ToString
-            Aj_953(szMsg, "WARNING")
+            WriteLog(szMsg, "WARNING")
             MsgBox(szMsg, MsgBoxStyle.OkOnly, "quadeTro Network Monitor")
             Aj_1959 = False
         Finally
@@ -293,4 +293,7 @@ Friend Module Aj_1921
         End Try
     End Function
 
+    ' Names of the pager and e-mail channels, offered as preferred contact methods (Aj_1041).
+    Public Const gblPagerTyp1 As String = "Pager 1", gblPagerTyp2 As String = "Pager 2", gblPagerTyp3 As String = "Pager 3"
+    Public Const gblEmailTyp1 As String = "Email 1", gblEmailTyp2 As String = "Email 2"
 End Module

@@ -19,11 +19,11 @@ End Structure
    ''' LogMsgs, and raises Log events only when Verbose is set.
    ''' </summary>
    Public Class Aj_2213
-       Implements Aj_1106
+       Implements IServerQuery
        '   Notification from the individual test to there listener that an event has occured and some action is 
        '   requested.
        '   Because it requires a listener, this event should generally not be used when testing in COM mode.
-       Public Event Log As LogEventHandler Implements Aj_1106.Log
+       Public Event Log As LogEventHandler Implements IServerQuery.Log
        Private mServer As String
        Private mServerIPAddr As String
        Private mElapsedTime As Double
@@ -58,7 +58,7 @@ End Structure
            Verbose = False
        End Sub
        'server name
-       Public Property Server() As String Implements Aj_1106.Server
+       Public Property Server() As String Implements IServerQuery.Server
            Get
                Return mServer
            End Get
@@ -67,7 +67,7 @@ End Structure
            End Set
        End Property
        'server ip address, used for socket operations
-       Public Property ServerIPAddr() As String Implements Aj_1106.ServerIPAddr
+       Public Property ServerIPAddr() As String Implements IServerQuery.ServerIPAddr
            Get
                Return mServerIPAddr
            End Get
@@ -76,32 +76,32 @@ End Structure
            End Set
        End Property
        'test run time (read only/private Set)
-       Public ReadOnly Property ElapsedTime() As Double Implements Aj_1106.ElapsedTime
+       Public ReadOnly Property ElapsedTime() As Double Implements IServerQuery.ElapsedTime
            Get
                Return mElapsedTime
            End Get
        End Property
        'last test status (private Set)
-       Public ReadOnly Property Status() As Char Implements Aj_1106.Status
+       Public ReadOnly Property Status() As Char Implements IServerQuery.Status
            Get
                Return mStatus
            End Get
        End Property
        'log/debug messages ArrayList
-       Public ReadOnly Property LogMsgs() As ArrayList Implements Aj_1106.LogMsgs
+       Public ReadOnly Property LogMsgs() As ArrayList Implements IServerQuery.LogMsgs
            Get
                Return mLogMsgs
            End Get
        End Property
        'server's response
-       Public ReadOnly Property rData() As String Implements Aj_1106.rData
+       Public ReadOnly Property rData() As String Implements IServerQuery.rData
            Get
                Return mrData
            End Get
        End Property
 
        'timeout
-       Public Property MaxWaitTime() As Integer Implements Aj_1106.MaxWaitTime
+       Public Property MaxWaitTime() As Integer Implements IServerQuery.MaxWaitTime
            Get
                Return mMaxWaitTime
            End Get
@@ -110,7 +110,7 @@ End Structure
            End Set
        End Property
        'response attempts
-       Public Property Attempts() As Integer Implements Aj_1106.Attempts
+       Public Property Attempts() As Integer Implements IServerQuery.Attempts
            Get
                Return mAttempts
            End Get
@@ -119,7 +119,7 @@ End Structure
            End Set
        End Property
        'verbose logging
-       Public Property Verbose() As Boolean
+       Public Property Verbose() As Boolean Implements IServerQuery.Verbose
            Get
                Return mVerbose
            End Get
@@ -133,7 +133,7 @@ End Structure
        End Sub
 
 
-       Private Sub ImplementedOnLog(ByVal e As Aj_1618) Implements Aj_1106.OnLog
+       Private Sub ImplementedOnLog(ByVal e As Aj_1618) Implements IServerQuery.OnLog
            Me.OnLog(e)
        End Sub
 
@@ -141,7 +141,7 @@ End Structure
        ''' Wraps the text in an Aj_1618 and raises it at once through OnLog; every caller in this
        ''' class checks mVerbose first.
        ''' </summary>
-       Private Function Lg(ByVal szMsg As String) As Boolean Implements Aj_1106.Lg
+       Private Function Lg(ByVal szMsg As String) As Boolean Implements IServerQuery.Lg
            Dim e As Object = New Aj_1618(szMsg)
            OnLog(CType(e, Aj_1618))
            e = Nothing
@@ -152,10 +152,10 @@ End Structure
        ''' until a reply with this instance's identifier arrives or a timeout throws; returns True
        ''' only when Status ends as P.
        ''' </summary>
-       Public Function Aj_1335() As Boolean Implements Aj_1106.Aj_1335    'run the test
+       Public Function Aj_1335() As Boolean Implements IServerQuery.Execute    'run the test
            Dim i_StatusCode As Integer
-           Dim u_Header As New Aj_2194
-           Dim ICMPHead As New Aj_2206
+           Dim u_Header As New IPHeader
+           Dim ICMPHead As New ICMPHeader
            Dim recv_data() As Byte
            Dim u_IPEndPoint As IPEndPoint
            Dim liPos As Integer
@@ -194,7 +194,7 @@ End Structure
            ' Zero means no timeout was given, so the shared default applies; the value is in
            ' milliseconds and bounds each send and each receive separately.
            If mMaxWaitTime = 0 Then
-               iTimeOut = Aj_714.g.DefTimeOut
+               iTimeOut = RegTools.g.DefTimeOut
                If mVerbose Then Lg("MaxWaitTime not set, using default: " & CStr(iTimeOut) & " milliseconds")
            Else
                iTimeOut = mMaxWaitTime
@@ -248,7 +248,7 @@ End Structure
                If mVerbose Then Lg("Ping sent...")
                ' Timer counts seconds since midnight, and reading it just before the send means
                ' the measured time also includes any unrelated packets skipped below.
-               dStartTm = CDbl(Timer)
+               dStartTm = CDbl(Microsoft.VisualBasic.DateAndTime.Timer)
                g_udpsock.SendTo(aryHeader, 0, 8 + Len(EchoString), 0, u_IPEndPoint)
 Recv:
                ' A raw ICMP socket also receives packets that are not replies to this request,
@@ -267,7 +267,7 @@ Recv:
                    ' Elapsed milliseconds are the difference of the two readings times 1000, e.g.
                    ' 100.25 s to 100.30 s gives 50; a run crossing midnight gives a negative
                    ' difference, which Max turns into 0.
-                   dEndTm = CDbl(Timer)
+                   dEndTm = CDbl(Microsoft.VisualBasic.DateAndTime.Timer)
                    '   BUG in safesup.vbp prior to version 3.0.6-3
                    mElapsedTime = System.Math.Max(((dEndTm * 1000) - (dStartTm * 1000)), 0)
                    mStatus = "P"c
@@ -337,7 +337,7 @@ Recv:
        ''' order Aj_1335 wrote it in. A value above 32767 makes CShort throw, which Aj_1335's Catch
        ''' records as a failed test.
        ''' </summary>
-       Private Function decodebuf(ByRef e() As Byte, ByRef IPHead As Aj_2194, ByRef ICMPHead As Aj_2206) As Integer
+       Private Function decodebuf(ByRef e() As Byte, ByRef IPHead As IPHeader, ByRef ICMPHead As ICMPHeader) As Integer
            ICMPHead.i_id = CShort((e(24 + 1) * 256) + e(24))
        End Function
 
@@ -349,11 +349,11 @@ Recv:
    ''' QUIT.
    ''' </summary>
    Public Class Aj_2229
-       Implements Aj_1106
+       Implements IServerQuery
        '   Notification from the individual test to there listener that an event has occured and some action is 
        '   requested.
        '   Because it requires a listener, this event should generally not be used when testing in COM mode.
-       Public Event Log As LogEventHandler Implements Aj_1106.Log
+       Public Event Log As LogEventHandler Implements IServerQuery.Log
        Private mServer As String
        Private mServerIPAddr As String
        Private mElapsedTime As Double
@@ -385,7 +385,7 @@ Recv:
            Verbose = False
        End Sub
        'server name
-       Public Property Server() As String Implements Aj_1106.Server
+       Public Property Server() As String Implements IServerQuery.Server
            Get
                Return mServer
            End Get
@@ -394,7 +394,7 @@ Recv:
            End Set
        End Property
        'server ip address, used for socket operations
-       Public Property ServerIPAddr() As String Implements Aj_1106.ServerIPAddr
+       Public Property ServerIPAddr() As String Implements IServerQuery.ServerIPAddr
            Get
                Return mServerIPAddr
            End Get
@@ -403,32 +403,32 @@ Recv:
            End Set
        End Property
        'test run time (read only/private Set)
-       Public ReadOnly Property ElapsedTime() As Double Implements Aj_1106.ElapsedTime
+       Public ReadOnly Property ElapsedTime() As Double Implements IServerQuery.ElapsedTime
            Get
                Return mElapsedTime
            End Get
        End Property
        'last test status (private Set)
-       Public ReadOnly Property Status() As Char Implements Aj_1106.Status
+       Public ReadOnly Property Status() As Char Implements IServerQuery.Status
            Get
                Return mStatus
            End Get
        End Property
        'log/debug messages ArrayList
-       Public ReadOnly Property LogMsgs() As ArrayList Implements Aj_1106.LogMsgs
+       Public ReadOnly Property LogMsgs() As ArrayList Implements IServerQuery.LogMsgs
            Get
                Return mLogMsgs
            End Get
        End Property
        'server's response
-       Public ReadOnly Property rData() As String Implements Aj_1106.rData
+       Public ReadOnly Property rData() As String Implements IServerQuery.rData
            Get
                Return mrData
            End Get
        End Property
 
        'timeout
-       Public Property MaxWaitTime() As Integer Implements Aj_1106.MaxWaitTime
+       Public Property MaxWaitTime() As Integer Implements IServerQuery.MaxWaitTime
            Get
                Return mMaxWaitTime
            End Get
@@ -437,7 +437,7 @@ Recv:
            End Set
        End Property
        'response attempts
-       Public Property Attempts() As Integer Implements Aj_1106.Attempts
+       Public Property Attempts() As Integer Implements IServerQuery.Attempts
            Get
                Return mAttempts
            End Get
@@ -446,7 +446,7 @@ Recv:
            End Set
        End Property
        'verbose logging
-       Public Property Verbose() As Boolean
+       Public Property Verbose() As Boolean Implements IServerQuery.Verbose
            Get
                Return mVerbose
            End Get
@@ -460,11 +460,11 @@ Recv:
        End Sub
 
 
-       Private Sub ImplementedOnLog(ByVal e As Aj_1618) Implements Aj_1106.OnLog
+       Private Sub ImplementedOnLog(ByVal e As Aj_1618) Implements IServerQuery.OnLog
            Me.OnLog(e)
        End Sub
 
-       Private Function Lg(ByVal szMsg As String) As Boolean Implements Aj_1106.Lg
+       Private Function Lg(ByVal szMsg As String) As Boolean Implements IServerQuery.Lg
            Dim e As Object = New Aj_1618(szMsg)
            OnLog(CType(e, Aj_1618))
            e = Nothing
@@ -475,7 +475,7 @@ Recv:
        ''' runs the Finally, so the socket is closed before the label is reached; returns True only
        ''' when Status ends as P.
        ''' </summary>
-       Public Function Aj_1335() As Boolean Implements Aj_1106.Aj_1335    'run the test
+       Public Function Aj_1335() As Boolean Implements IServerQuery.Execute    'run the test
            Dim s_socket As Socket  'winsock object
            Dim dStartTm As Double    'start time
            Dim dEndTm As Double      'end time
@@ -501,7 +501,7 @@ Recv:
            If mVerbose Then Lg("Server IP Address is : " & hostinfo.AddressList(0).ToString())
 
            If mMaxWaitTime = 0 Then
-               iTimeOut = Aj_714.g.DefTimeOut
+               iTimeOut = RegTools.g.DefTimeOut
                If mVerbose Then Lg("MaxWaitTime not set, using default: " & CStr(iTimeOut) & " milliseconds")
            Else
                iTimeOut = mMaxWaitTime
@@ -528,7 +528,7 @@ Recv:
                If mVerbose Then Lg("Connecting...")
                ' Timing starts before Connect, so the elapsed time covers the connection, the
                ' banner, both logon replies and the sending of QUIT, but not QUIT's reply.
-               dStartTm = CDbl(Timer)
+               dStartTm = CDbl(Microsoft.VisualBasic.DateAndTime.Timer)
                s_socket.Connect(remote_endpoint)
 
                '   changed to use non-Winsock client ValidResponse method
@@ -572,7 +572,7 @@ Recv:
                SendCommand("QUIT", s_socket)
                ' QUIT's result is ignored, so a failure to send it does not fail a check whose
                ' logon already succeeded.
-               dEndTm = CDbl(Timer)
+               dEndTm = CDbl(Microsoft.VisualBasic.DateAndTime.Timer)
                '   BUG in safesup.vbp prior to version 3.0.6-3
                mElapsedTime = System.Math.Max(((dEndTm * 1000) - (dStartTm * 1000)), 0)
                mStatus = "P"c
@@ -624,7 +624,7 @@ ShutDown:
                ' ASCII gives one character per byte, so keeping the first v characters drops the
                ' unused zero bytes of the buffer, e.g. a 16-byte greeting yields 16 characters.
                rcvData = Left(New String(Encoding.ASCII.GetChars(recv_data)), v)
-               If mVerbose Then Lg("Response : " & Aj_714.Aj_966(rcvData))
+               If mVerbose Then Lg("Response : " & RegTools.ReplaceCrLf(rcvData))
                ' The check is case-sensitive and prefix-only, e.g. a reply starting -ERR yields
                ' -ER, which fails against +OK.
                If szResp <> Left(rcvData, Len(szResp)) Then
@@ -655,7 +655,7 @@ ShutDown:
            aryBuf = Encoding.ASCII.GetBytes(szCmd)
            ' Ck4Password hides the password from both this verbose line and the error kept in
            ' LogMsgs below.
-           If mVerbose Then Lg("Send Command (*) : " & Aj_714.Aj_966(Ck4Password(szCmd)))
+           If mVerbose Then Lg("Send Command (*) : " & RegTools.ReplaceCrLf(Ck4Password(szCmd)))
            Try
                ' A send error, including the send timeout, is caught here and reported as False,
                ' so Aj_1335 marks the test F without reaching its own Catch.

@@ -30,7 +30,7 @@ Public Class Aj_2544
     ''' </summary>
     Dim iUpdateType As Integer
     Dim iLastTab As Integer
-    Dim rc As Aj_405
+    Dim rc As clsTests_Active
     Dim c As Aj_282
     Dim r As Aj_597
     ''' <summary>
@@ -68,7 +68,7 @@ Public Class Aj_2544
     ''' <summary>
     ''' Opens the form for a new record; iResCheckID stays 0, so Load takes the add path.
     ''' </summary>
-    Public Sub New(ByVal ResChecks As Aj_405, ByVal Contacts As Aj_282, ByVal Resources As Aj_597)
+    Public Sub New(ByVal ResChecks As clsTests_Active, ByVal Contacts As Aj_282, ByVal Resources As Aj_597)
         MyBase.New()
 
         'This call is required by the Windows Form Designer.
@@ -87,7 +87,7 @@ Public Class Aj_2544
     ''' Opens the form on an existing record. The Long ID is narrowed implicitly to the Integer
     ''' field, so a value outside the Integer range throws at this assignment.
     ''' </summary>
-    Public Sub New(ByVal ResChecks As Aj_405, ByVal Contacts As Aj_282, ByVal Resources As Aj_597, ByVal ID As Long)
+    Public Sub New(ByVal ResChecks As clsTests_Active, ByVal Contacts As Aj_282, ByVal Resources As Aj_597, ByVal ID As Long)
         MyBase.New()
 
         'This call is required by the Windows Form Designer.
@@ -112,7 +112,7 @@ Public Class Aj_2544
 
         ' Replaces the designer minimum of 1 with the global minimum interval; the designer
         ' maximum of 1440 stays.
-        numRepeat.Minimum = Aj_714.g.minInterval
+        numRepeat.Minimum = RegTools.g.minInterval
 
         ' Only names show in List view, but cmdAdd and SetupPanelData read subitems 1 to 9 from
         ' each row, so c.Aj_368 has to supply the eight contact fields and the ID on every row.
@@ -121,7 +121,7 @@ Public Class Aj_2544
         lvContacts.GridLines = True
         lvContacts.Sorting = SortOrder.Ascending
         lvContacts.BeginUpdate()
-        c.Aj_368(lvContacts)
+        c.GetMRUs(lvContacts)
         lvContacts.EndUpdate()
 
         lvNotify.View = View.Details
@@ -148,7 +148,7 @@ Public Class Aj_2544
 
         ' NODEFINED is added before p.Aj_367 appends its entries, so it heads the list; saving
         ' maps it to "-1".
-        cmbFTPFirewall.Items.Add(Aj_714.NODEFINED)
+        cmbFTPFirewall.Items.Add(RegTools.NODEFINED)
 
         cmbFTPFirewall.BeginUpdate()
         p.Aj_367(cmbFTPFirewall.Items)
@@ -170,7 +170,7 @@ Public Class Aj_2544
 
         ' This is the same NODEFINED entry as in the firewall list, but lclUpdate passes the proxy
         ' text, this entry included, straight to p.Aj_325.
-        cmbProxyName.Items.Add(Aj_714.NODEFINED)
+        cmbProxyName.Items.Add(RegTools.NODEFINED)
 
         cmbProxyName.BeginUpdate()
         p.Aj_367(cmbProxyName.Items)
@@ -192,12 +192,12 @@ Public Class Aj_2544
         If iResCheckID = 0 Then
             iUpdateType = ADD_TYPE
             Me.Text = "Add Network Test"
-            rc.Aj_309(0)
+            rc.GetTestsbyID(0)
             dtStartDate.MinDate = Now()
             dtEndDate.MinDate = Now()
         Else
             iUpdateType = UPD_TYPE
-            rc.Aj_309(iResCheckID)
+            rc.GetTestsbyID(iResCheckID)
             If rc.Status Then
                 Call SetupPanelData()
                 Me.Text = "Update Network Test: " & rc.Server & " "
@@ -275,7 +275,7 @@ Public Class Aj_2544
             rc.NotifyList.Remove(1)
         Next
 
-        Dim ClientPriveleges As Aj_714.Aj_783 = New Aj_714.Aj_783
+        Dim ClientPriveleges As RegTools.ContactAlerts = New RegTools.ContactAlerts
         Dim lvItem As ListViewItem = New ListViewItem
 
         ' Each row's Tag holds the contact ID as text. A row is added to NotifyList only if at
@@ -289,7 +289,7 @@ Public Class Aj_2544
             For ccbb = NCOL_FIRST To NCOL_LAST
                 Select Case ccbb
                     Case COL_HOME
-                        If (lvItem.SubItems(ccbb).Text.ToString = Aj_714.USEER_CHECK) Then
+                        If (lvItem.SubItems(ccbb).Text.ToString = RegTools.USEER_CHECK) Then
                             ClientPriveleges.HomePhone = True
                             bNotify = True
                         Else
@@ -297,7 +297,7 @@ Public Class Aj_2544
                         End If
 
                     Case COL_EMAIL1
-                        If (lvItem.SubItems(ccbb).Text.ToString = Aj_714.USEER_CHECK) Then
+                        If (lvItem.SubItems(ccbb).Text.ToString = RegTools.USEER_CHECK) Then
                             ClientPriveleges.email1 = True
                             bNotify = True
                         Else
@@ -305,7 +305,7 @@ Public Class Aj_2544
                         End If
 
                     Case COL_WORK
-                        If (lvItem.SubItems(ccbb).Text.ToString = Aj_714.USEER_CHECK) Then
+                        If (lvItem.SubItems(ccbb).Text.ToString = RegTools.USEER_CHECK) Then
                             ClientPriveleges.WorkPhone = True
                             bNotify = True
                         Else
@@ -313,7 +313,7 @@ Public Class Aj_2544
                         End If
 
                     Case COL_CELL
-                        If (lvItem.SubItems(ccbb).Text.ToString = Aj_714.USEER_CHECK) Then
+                        If (lvItem.SubItems(ccbb).Text.ToString = RegTools.USEER_CHECK) Then
                             ClientPriveleges.CellPhone = True
                             bNotify = True
                         Else
@@ -321,7 +321,7 @@ Public Class Aj_2544
                         End If
 
                     Case COL_PAGER1
-                        If (lvItem.SubItems(ccbb).Text.ToString = Aj_714.USEER_CHECK) Then
+                        If (lvItem.SubItems(ccbb).Text.ToString = RegTools.USEER_CHECK) Then
                             ClientPriveleges.Pager1 = True
                             bNotify = True
                         Else
@@ -329,7 +329,7 @@ Public Class Aj_2544
                         End If
 
                     Case COL_PAGER2
-                        If (lvItem.SubItems(ccbb).Text.ToString = Aj_714.USEER_CHECK) Then
+                        If (lvItem.SubItems(ccbb).Text.ToString = RegTools.USEER_CHECK) Then
                             ClientPriveleges.Pager2 = True
                             bNotify = True
                         Else
@@ -337,7 +337,7 @@ Public Class Aj_2544
                         End If
 
                     Case COL_PAGER3
-                        If (lvItem.SubItems(ccbb).Text.ToString = Aj_714.USEER_CHECK) Then
+                        If (lvItem.SubItems(ccbb).Text.ToString = RegTools.USEER_CHECK) Then
                             ClientPriveleges.Pager3 = True
                             bNotify = True
                         Else
@@ -345,7 +345,7 @@ Public Class Aj_2544
                         End If
 
                     Case COL_EMAIL2
-                        If (lvItem.SubItems(ccbb).Text.ToString = Aj_714.USEER_CHECK) Then
+                        If (lvItem.SubItems(ccbb).Text.ToString = RegTools.USEER_CHECK) Then
                             ClientPriveleges.email2 = True
                             bNotify = True
                         Else
@@ -381,7 +381,7 @@ Public Class Aj_2544
                 rc.fld3 = txtFTPPort.Text
                 ' Stores "-1" for the NODEFINED entry instead of looking it up; any other name is
                 ' turned into its ID by p.Aj_325.
-                If cmbFTPFirewall.Text.Trim = Aj_714.NODEFINED Then
+                If cmbFTPFirewall.Text.Trim = RegTools.NODEFINED Then
                     rc.fld4 = "-1"
                 Else
                     rc.fld4 = CStr(p.Aj_325(cmbFTPFirewall.Text.ToString))
@@ -409,13 +409,13 @@ Public Class Aj_2544
         ' Passes the current ID, which is 0 for a new record. On success the ID is fetched again
         ' by test name, so iResCheckID then holds the saved record's ID; this depends on the name
         ' finding the right record.
-        If rc.Aj_327(iResCheckID) Then
+        If rc.UpdateTest(iResCheckID) Then
             Me.Text = "Network Test Preferences: " & rc.Server
             bDataChanged = False
             ' Reports into the main window's status bar through the reference held by Aj_1921.
             Aj_1921.obnetoMainref.StatusBar1.Panels(0).Text = "Changes saved."
             iUpdateType = UPD_TYPE
-            iResCheckID = rc.Aj_325(rc.TestName)
+            iResCheckID = rc.GetIDByName(rc.TestName)
             Return True
         Else
             Return False
@@ -477,7 +477,7 @@ Public Class Aj_2544
                 ' drawn in that font; UseItemStyleForSubItems was set False so that per-cell fonts
                 ' and colours take effect.
                 newListItem.SubItems(i).Font = New Font(txtWingding.Font, newListItem.Font.Style)
-                If srcItem.SubItems(i).Text.ToString = "" Then
+                If srcItem.SubItems(i).Text.ToString = aj_44.aj_227("aj_370") Then
                     newListItem.SubItems(i).ForeColor = Color.LightGray
                 End If
             Next
@@ -494,8 +494,8 @@ Public Class Aj_2544
 
     ''' <summary>
     ''' Moves the selected lvNotify rows back to lvContacts in the layout the contact list uses: the
-    ''' name, eight blank subitems, and the ID from the Tag as subitem 9. The ticked state is not
-    ''' carried back.
+    ''' name, eight channel flags rebuilt from the grey cells (as c.GetMRUs writes them), and the ID
+    ''' from the Tag as subitem 9. The ticked state is not carried back.
     ''' </summary>
     Private Sub cmdRemove_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdRemove.Click
 
@@ -511,9 +511,9 @@ Public Class Aj_2544
 
             For i = 1 To 8
                 If srcItem.SubItems(i).ForeColor.ToString <> Color.LightGray.ToString Then
-                    newListItem.SubItems.Add("")
+                    newListItem.SubItems.Add(aj_44.aj_227("aj_371"))
                 Else
-                    newListItem.SubItems.Add("")
+                    newListItem.SubItems.Add(aj_44.aj_227("aj_370"))
                 End If
             Next i
             newListItem.SubItems.Add(srcItem.Tag.ToString)
@@ -553,6 +553,7 @@ Public Class Aj_2544
             cellWid = PtR.X + lvNotify.Columns(cellNo).Width
             While cellWid < e.X
                 cellNo += 1
+                If cellNo >= lvNotify.Columns.Count Then Exit Sub
                 cellWid = cellWid + lvNotify.Columns(cellNo).Width
             End While
             ' you have to translate index->column number ala subitems index->columns collum index 
@@ -562,7 +563,7 @@ Public Class Aj_2544
             ' lacks and always stay blank.
             If srcItem.SubItems(cellNo).ForeColor.ToString <> Color.LightGray.ToString Then
                 If srcItem.SubItems(cellNo).Text = "" Then
-                    srcItem.SubItems(cellNo).Text = Aj_714.USEER_CHECK
+                    srcItem.SubItems(cellNo).Text = RegTools.USEER_CHECK
                 Else
                     srcItem.SubItems(cellNo).Text = ""
                 End If
@@ -586,7 +587,7 @@ Public Class Aj_2544
 
         Dim i As Short
         Dim s As Short
-        Dim CL As New Aj_714.Aj_783
+        Dim CL As New RegTools.ContactAlerts
         Dim lvItem As New ListViewItem
         Dim nlvItem As New ListViewItem
 
@@ -643,26 +644,26 @@ Public Class Aj_2544
                         nlvItem.SubItems(s).Font = New Font(txtWingding.Font, nlvItem.Font.Style)
                         ' A blank contact field greys the cell and ignores the stored flag;
                         ' otherwise the marker appears only where the stored flag is True.
-                        If lvItem.SubItems(s).Text.ToString = "" Then
+                        If lvItem.SubItems(s).Text.ToString = aj_44.aj_227("aj_370") Then
                             nlvItem.SubItems(s).ForeColor = Color.LightGray
                         Else
                             Select Case s
                                 Case COL_HOME
-                                    If CL.HomePhone Then nlvItem.SubItems(s).Text = Aj_714.USEER_CHECK
+                                    If CL.HomePhone Then nlvItem.SubItems(s).Text = RegTools.USEER_CHECK
                                 Case COL_EMAIL1
-                                    If CL.email1 Then nlvItem.SubItems(s).Text = Aj_714.USEER_CHECK
+                                    If CL.email1 Then nlvItem.SubItems(s).Text = RegTools.USEER_CHECK
                                 Case COL_WORK
-                                    If CL.WorkPhone Then nlvItem.SubItems(s).Text = Aj_714.USEER_CHECK
+                                    If CL.WorkPhone Then nlvItem.SubItems(s).Text = RegTools.USEER_CHECK
                                 Case COL_CELL
-                                    If CL.CellPhone Then nlvItem.SubItems(s).Text = Aj_714.USEER_CHECK
+                                    If CL.CellPhone Then nlvItem.SubItems(s).Text = RegTools.USEER_CHECK
                                 Case COL_PAGER1
-                                    If CL.Pager1 Then nlvItem.SubItems(s).Text = Aj_714.USEER_CHECK
+                                    If CL.Pager1 Then nlvItem.SubItems(s).Text = RegTools.USEER_CHECK
                                 Case COL_PAGER2
-                                    If CL.Pager2 Then nlvItem.SubItems(s).Text = Aj_714.USEER_CHECK
+                                    If CL.Pager2 Then nlvItem.SubItems(s).Text = RegTools.USEER_CHECK
                                 Case COL_PAGER3
-                                    If CL.Pager3 Then nlvItem.SubItems(s).Text = Aj_714.USEER_CHECK
+                                    If CL.Pager3 Then nlvItem.SubItems(s).Text = RegTools.USEER_CHECK
                                 Case COL_EMAIL2
-                                    If CL.email2 Then nlvItem.SubItems(s).Text = Aj_714.USEER_CHECK
+                                    If CL.email2 Then nlvItem.SubItems(s).Text = RegTools.USEER_CHECK
                             End Select
                         End If
                     Next
@@ -707,7 +708,7 @@ Public Class Aj_2544
                 If p.Status Then
                     cmbFTPFirewall.Text = p.Name
                 Else
-                    cmbFTPFirewall.Text = Aj_714.NODEFINED
+                    cmbFTPFirewall.Text = RegTools.NODEFINED
                 End If
                 'Restore the status of the Anon FTP with the chkAnon control
                 If CBool(rc.fld5.Trim) Then
@@ -730,7 +731,7 @@ Public Class Aj_2544
                 If p.Status Then
                     cmbProxyName.Text = p.Name
                 Else
-                    cmbProxyName.Text = Aj_714.NODEFINED
+                    cmbProxyName.Text = RegTools.NODEFINED
                 End If
                 On Error GoTo 0
             Case "HTTPS"
@@ -742,12 +743,12 @@ Public Class Aj_2544
                 txtHTTPMaxReturn.Text = rc.fld5
                 ' The box is set to NODEFINED first, so it still has a value if the lookup below
                 ' errors and is skipped.
-                cmbProxyName.Text = Aj_714.NODEFINED
+                cmbProxyName.Text = RegTools.NODEFINED
                 p.Aj_309(CLng(rc.fld6))
                 If p.Status Then
                     cmbProxyName.Text = p.Name
                 Else
-                    cmbProxyName.Text = Aj_714.NODEFINED
+                    cmbProxyName.Text = RegTools.NODEFINED
                 End If
 
                 On Error GoTo 0
@@ -849,7 +850,7 @@ goback:
                 EditParameterTab = EditPOP3Tab(iParmTab)
             Case "FTP"
                 EditParameterTab = EditFTPTab(iParmTab)
-            Case "HTTP"
+            Case "HTTP", "HTTPS"
                 EditParameterTab = EditHTTPTab(iParmTab)
             Case Else
                 EditParameterTab = True
@@ -882,7 +883,7 @@ goback:
         If (Val(strVal) < 1) Or (Val(strVal) > 32767) Then
             gblReturn = True
         Else
-            If Not Aj_714.Aj_969(strVal) Then gblReturn = True
+            If Not RegTools.IsValidChars(strVal) Then gblReturn = True
         End If
         If gblReturn Then
             MsgBox("The port number must be numeric, and a positive value (1-32767)." & _
@@ -917,7 +918,7 @@ goback:
             If (Val(strVal) < 1) Or (Val(strVal) > 32767) Then
                 gblReturn = True
             Else
-                If Not Aj_714.Aj_969(strVal) Then gblReturn = True
+                If Not RegTools.IsValidChars(strVal) Then gblReturn = True
             End If
         End If
         If gblReturn Then
@@ -950,7 +951,7 @@ goback:
         If (Val(strVal) < 0) Or (Val(strVal) > 32767) Then
             gblReturn = True
         Else
-            If Not Aj_714.Aj_969(strVal) Then gblReturn = True
+            If Not RegTools.IsValidChars(strVal) Then gblReturn = True
         End If
         If gblReturn Then
             MsgBox("The port number must be numeric, and a valid value (1-32767)." & _
@@ -1004,7 +1005,7 @@ goback:
             If (Val(strVal) < 0) Or (Val(strVal) > 32767) Then
                 gblReturn = True
             Else
-                If Not Aj_714.Aj_969(strVal) Then gblReturn = True
+                If Not RegTools.IsValidChars(strVal) Then gblReturn = True
             End If
         End If
         If gblReturn Then
@@ -1022,7 +1023,7 @@ goback:
         If (Val(strVal) < 200) Or (Val(strVal) > 599) Then
             gblReturn = True
         Else
-            If Not Aj_714.Aj_969(strVal) Then gblReturn = True
+            If Not RegTools.IsValidChars(strVal) Then gblReturn = True
         End If
         If gblReturn Then
             MsgBox("The maximum return code number must be a valid HTTP return code, and numeric, ie. (200-599)." & _
@@ -1077,43 +1078,43 @@ goback:
             For pTab = NCOL_FIRST To NCOL_LAST
                 Select Case pTab
                     Case COL_HOME
-                        If lvItem.SubItems(pTab).Text.ToString = Aj_714.USEER_CHECK Then
+                        If lvItem.SubItems(pTab).Text.ToString = RegTools.USEER_CHECK Then
                             bNotify = True
                         End If
 
                     Case COL_EMAIL1
-                        If lvItem.SubItems(pTab).Text.ToString = Aj_714.USEER_CHECK Then
+                        If lvItem.SubItems(pTab).Text.ToString = RegTools.USEER_CHECK Then
                             bNotify = True
                             noAddr = True
                         End If
 
                     Case COL_WORK
-                        If lvItem.SubItems(pTab).Text.ToString = Aj_714.USEER_CHECK Then
+                        If lvItem.SubItems(pTab).Text.ToString = RegTools.USEER_CHECK Then
                             bNotify = True
                         End If
 
                     Case COL_CELL
-                        If lvItem.SubItems(pTab).Text.ToString = Aj_714.USEER_CHECK Then
+                        If lvItem.SubItems(pTab).Text.ToString = RegTools.USEER_CHECK Then
                             bNotify = True
                         End If
 
                     Case COL_PAGER1
-                        If lvItem.SubItems(pTab).Text.ToString = Aj_714.USEER_CHECK Then
+                        If lvItem.SubItems(pTab).Text.ToString = RegTools.USEER_CHECK Then
                             bNotify = True
                         End If
 
                     Case COL_PAGER2
-                        If lvItem.SubItems(pTab).Text.ToString = Aj_714.USEER_CHECK Then
+                        If lvItem.SubItems(pTab).Text.ToString = RegTools.USEER_CHECK Then
                             bNotify = True
                         End If
 
                     Case COL_PAGER3
-                        If lvItem.SubItems(pTab).Text.ToString = Aj_714.USEER_CHECK Then
+                        If lvItem.SubItems(pTab).Text.ToString = RegTools.USEER_CHECK Then
                             bNotify = True
                         End If
 
                     Case COL_EMAIL2
-                        If lvItem.SubItems(pTab).Text.ToString = Aj_714.USEER_CHECK Then
+                        If lvItem.SubItems(pTab).Text.ToString = RegTools.USEER_CHECK Then
                             bNotify = True
                             noAddr = True
                         End If
@@ -1132,17 +1133,17 @@ goback:
             strMsg = "No contacts selected!" & vbCrLf
             strMsg = strMsg & "Please select a contact to be notified." & vbCrLf
             strMsg = strMsg & "Would you like to try and save your changes anyway?"
-            pTab = Aj_1921.Aj_1953(strMsg, Aj_714.PutMsgTypes.gblCancelOk, 0)
+            pTab = Aj_1921.Aj_1953(strMsg, RegTools.PutMsgTypes.gblCancelOk, 0)
         ElseIf i_Notify Then
             strMsg = "Not all contacts have been granted access to receive notification." & vbCrLf
             strMsg = strMsg & "Please select a contacts you wish to be notified." & vbCrLf
             strMsg = strMsg & "Would you like to try and save your changes anyway?"
-            pTab = Aj_1921.Aj_1953(strMsg, Aj_714.PutMsgTypes.gblCancelOk, 0)
+            pTab = Aj_1921.Aj_1953(strMsg, RegTools.PutMsgTypes.gblCancelOk, 0)
         ElseIf Not noAddr Then
             strMsg = "You are using Email notifications, but have no email address assigned to your contact." & vbCrLf
             strMsg = strMsg & "Please select a contact to be notified." & vbCrLf
             strMsg = strMsg & "Would you like to try and save your changes anyway?"
-            pTab = Aj_1921.Aj_1953(strMsg, Aj_714.PutMsgTypes.gblCancelOk, 0)
+            pTab = Aj_1921.Aj_1953(strMsg, RegTools.PutMsgTypes.gblCancelOk, 0)
         End If
         If pTab = MsgBoxResult.Ok Then
             EditNotifyTab = True
@@ -1166,9 +1167,9 @@ goback:
         Dim i As Integer
 
         ' Open the database
-        Aj_714.Aj_886(cn)
+        RegTools.OpenDB(cn)
 
-        cmdReq.CommandText = "Select * From tblResCheckSchedule Order By cName"
+        cmdReq.CommandText = "Select SchedulesPK AS nID, SchedName AS cName From Schedules Order By SchedName"
         cmdReq.Connection = cn
         ' Aj_714.Aj_886 has to leave cn open; ExecuteReader throws on a closed connection.
         reader = cmdReq.ExecuteReader()
@@ -1183,7 +1184,7 @@ goback:
 
         reader.Close()
 
-        Aj_714.Aj_913(cn)
+        RegTools.CloseDB(cn)
 
     End Function
 
@@ -1198,21 +1199,21 @@ goback:
         Dim cn As New OleDb.OleDbConnection
         Dim cmdReq As New OleDb.OleDbCommand
         Dim reader As OleDb.OleDbDataReader
-        Dim frmSchedule As Aj_2987
+        Dim frmSchedule As ScheduleBuilder
         Dim CurrentItemCount As Integer
 
         ' Open the database
-        Aj_714.Aj_886(cn)
+        RegTools.OpenDB(cn)
 
         'Make sure that we're selecting a new item, and determine this by
         'counting the number of items currently in the list
-        cmdReq.CommandText = "Select Count(*) From tblResCheckSchedule"
+        cmdReq.CommandText = "Select Count(*) From Schedules"
         cmdReq.Connection = cn
         ' The connection stays open while the modal dialog runs and is reused for the query
         ' afterwards.
         CurrentItemCount = CType(cmdReq.ExecuteScalar(), Integer)
 
-        frmSchedule = New Aj_2987
+        frmSchedule = New ScheduleBuilder
         frmSchedule.ShowDialog(Me)
 
         'Select the newly added schedule, if any
@@ -1230,7 +1231,7 @@ goback:
 
         reader.Close()
 
-        Aj_714.Aj_913(cn)
+        RegTools.CloseDB(cn)
 
     End Sub
 
@@ -1245,9 +1246,9 @@ goback:
         Dim name As String
 
         ' Open the database
-        Aj_714.Aj_886(cn)
+        RegTools.OpenDB(cn)
 
-        cmdReq.CommandText = "Select * From tblResCheckSchedule Where nID = " & CStr(rID)
+        cmdReq.CommandText = "Select SchedulesPK AS nID, SchedName AS cName From Schedules Where SchedulesPK = " & CStr(rID)
         cmdReq.Connection = cn
         reader = cmdReq.ExecuteReader()
         If reader.Read Then
@@ -1258,7 +1259,7 @@ goback:
 
         reader.Close()
 
-        Aj_714.Aj_913(cn)
+        RegTools.CloseDB(cn)
 
         Return name
 
@@ -1279,9 +1280,9 @@ goback:
         End If
 
         ' Open the database
-        Aj_714.Aj_886(cn)
+        RegTools.OpenDB(cn)
 
-        cmdReq.CommandText = "Select nId From tblResCheckSchedule Where cName = ?"
+        cmdReq.CommandText = "Select SchedulesPK AS nID From Schedules Where SchedName = ?"
         cmdReq.Parameters.AddWithValue("cName", szName)
         cmdReq.Connection = cn
         reader = cmdReq.ExecuteReader()
@@ -1293,7 +1294,7 @@ goback:
 
         reader.Close()
 
-        Aj_714.Aj_913(cn)
+        RegTools.CloseDB(cn)
 
         Return rId
 
@@ -1366,7 +1367,7 @@ goback:
 
         ' start by Validating the general tab
         ' Do a stock validation, set up the common elements
-        nt = New Aj_1993
+        nt = New clsTestData
         If Not ValidateGeneral(nt) Then Exit Sub
 
 
@@ -1400,7 +1401,7 @@ goback:
     ''' Checks only that the server and protocol are not empty, then copies them and the timeout
     ''' into nt. No return type is declared, so the result is an Object.
     ''' </summary>
-    Private Function ValidateGeneral(ByVal nt As Aj_1993)
+    Private Function ValidateGeneral(ByVal nt As clsTestData)
         If cmbServer.Text = "" Then
             MsgBox("You must enter a valid server before testing.", MsgBoxStyle.OkOnly + MsgBoxStyle.Information, "quadeTro Network Monitor")
             Return False
@@ -1417,7 +1418,7 @@ goback:
         Return True
     End Function
 
-    Private Function ValidatePing(ByVal nT As Aj_1993) As Boolean
+    Private Function ValidatePing(ByVal nT As clsTestData) As Boolean
         Return True
     End Function
 
@@ -1425,7 +1426,7 @@ goback:
     ''' The timeout becomes MaxWaitTime through CInt; 0 is possible because numTimeOut's minimum is
     ''' 0.
     ''' </summary>
-    Private Function doPing(ByVal nT As Aj_1993)
+    Private Function doPing(ByVal nT As clsTestData)
         Dim pT As Aj_2213
         Dim iDummy As Integer = 0
 
@@ -1435,7 +1436,7 @@ goback:
         RunTest(pT)
     End Function
 
-    Private Function ValidateSMTP(ByVal nT As Aj_1993) As Boolean
+    Private Function ValidateSMTP(ByVal nT As clsTestData) As Boolean
         ' Reuses the save-time check, so Test and Save accept the same SMTP fields.
         If Not EditParameterTab() Then
             Return False
@@ -1449,7 +1450,7 @@ goback:
         Return True
     End Function
 
-    Private Function doSMTP(ByVal nT As Aj_1993)
+    Private Function doSMTP(ByVal nT As clsTestData)
         Dim pT As Aj_3086
         Dim iDummy As Integer = 0
 
@@ -1466,7 +1467,7 @@ goback:
         RunTest(pT)
     End Function
 
-    Private Function ValidatePOP3(ByVal nT As Aj_1993) As Boolean
+    Private Function ValidatePOP3(ByVal nT As clsTestData) As Boolean
         If Not EditParameterTab() Then
             Return False
         End If
@@ -1477,7 +1478,7 @@ goback:
         Return True
     End Function
 
-    Private Function doPOP3(ByVal nT As Aj_1993)
+    Private Function doPOP3(ByVal nT As clsTestData)
         Dim pT As Aj_2229
         Dim iDummy As Integer = 0
 
@@ -1489,7 +1490,7 @@ goback:
         pT.Port = CInt(Val(nT.fld3))
         RunTest(pT)
     End Function
-    Private Function ValidateFTP(ByVal nT As Aj_1993) As Boolean
+    Private Function ValidateFTP(ByVal nT As clsTestData) As Boolean
         If Not EditParameterTab() Then
             Return False
         End If
@@ -1498,7 +1499,7 @@ goback:
         nT.fld2 = txtFTPPassword.Text
         nT.fld3 = txtFTPPort.Text
         ' Uses the same firewall mapping as lclUpdate: NODEFINED becomes "-1".
-        If cmbFTPFirewall.Text.Trim = Aj_714.NODEFINED Then
+        If cmbFTPFirewall.Text.Trim = RegTools.NODEFINED Then
             nT.fld4 = "-1"
         Else
             nT.fld4 = CStr(p.Aj_325(cmbFTPFirewall.Text))
@@ -1508,7 +1509,7 @@ goback:
         Return True
     End Function
 
-    Private Function doFTP(ByVal nT As Aj_1993)
+    Private Function doFTP(ByVal nT As clsTestData)
         Dim pT As Aj_1319
         Dim iDummy As Integer = 0
 
@@ -1523,14 +1524,14 @@ goback:
         ' fld5 holds "True" or "False" from CStr. When it is True, the typed credentials are
         ' replaced by Aj_714.CANONLOG and the configured anonymous password.
         If CBool(nT.fld5.Trim) Then
-            pT.LogonID = Aj_714.CANONLOG
-            pT.Password = Aj_714.g.FTPAnonPW
+            pT.LogonID = RegTools.CANONLOG
+            pT.Password = RegTools.g.FTPAnonPW
         End If
 
         RunTest(pT)
     End Function
 
-    Private Function ValidateHTTP(ByVal nT As Aj_1993) As Boolean
+    Private Function ValidateHTTP(ByVal nT As clsTestData) As Boolean
         If Not EditParameterTab() Then
             Return False
         End If
@@ -1544,7 +1545,7 @@ goback:
         Return True
     End Function
 
-    Private Function doHTTP(ByVal nT As Aj_1993)
+    Private Function doHTTP(ByVal nT As clsTestData)
         Dim pT As Aj_1496
         Dim iDummy As Integer = 0
 
@@ -1563,7 +1564,7 @@ goback:
     End Function
 
 
-    Private Function ValidateHTTPS(ByVal nT As Aj_1993) As Boolean
+    Private Function ValidateHTTPS(ByVal nT As clsTestData) As Boolean
         If Not EditParameterTab() Then
             Return False
         End If
@@ -1578,7 +1579,7 @@ goback:
         Return True
     End Function
 
-    Private Function doHTTPS(ByVal nT As Aj_1993)
+    Private Function doHTTPS(ByVal nT As clsTestData)
         Dim pT As Aj_1568
         Dim iT As Integer = 0
 
@@ -1602,7 +1603,7 @@ goback:
     ''' mBox is fetched, all before Aj_1335 starts, so DisplayLog has a target for the first
     ''' message. It returns True whatever the outcome; success or failure is written only to mBox.
     ''' </summary>
-    Private Function RunTest(ByVal tEx As Aj_1106) As Boolean
+    Private Function RunTest(ByVal tEx As IServerQuery) As Boolean
 
         tEx.Verbose = True
         AddHandler tEx.Log, AddressOf DisplayLog
@@ -1611,14 +1612,14 @@ goback:
         Cursor = Cursors.WaitCursor
         ' Runs inside the click handler on the form's thread, so the form does not respond until
         ' it returns; the wait cursor shows in the meantime.
-        If tEx.Aj_1335() Then
+        If tEx.Execute() Then
             mBox.Items.Add("TEST SUCCESSFUL")
         Else
             mBox.Items.Add("TEST FAILED")
         End If
 
         Cursor = Cursors.Default
-        mBox.Tag = "DISPLAY"
+        mBox.Tag = "Done"
         Return True
     End Function
 
@@ -1640,7 +1641,7 @@ goback:
 
         ' There are Changes
         If bDataChanged Then
-            Answer = Aj_1921.Aj_1953(Aj_714.CLOSE_WINDOW_SAVE_CHANGES, Aj_714.PutMsgTypes.gblCancelOk, 3)
+            Answer = Aj_1921.Aj_1953(RegTools.CLOSE_WINDOW_SAVE_CHANGES, RegTools.PutMsgTypes.gblCancelOk, 3)
 
             Select Case Answer
                 Case MsgBoxResult.Yes

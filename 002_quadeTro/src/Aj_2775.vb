@@ -80,7 +80,7 @@ Partial Public Class Aj_2775
         Dim returnValue As Integer
 
         If bDataChanged Then
-            returnValue = Aj_1921.Aj_1953("Save your changes?", Aj_714.PutMsgTypes.gblCancelOk, 3)
+            returnValue = Aj_1921.Aj_1953("Save your changes?", RegTools.PutMsgTypes.gblCancelOk, 3)
 
             Select Case returnValue
                 ' Cancel keeps the dialog open and skips Epilogue, since the form is not closing.
@@ -114,7 +114,7 @@ Partial Public Class Aj_2775
         If r.Aj_327(iResourceID) Then
             Me.Text = "Update Resource: " & r.Server & aj_44.aj_227("aj_578")
             bDataChanged = False
-            Aj_1921.ajmMainref.StatusBar1.Panels(0).Text = "Updated successfully"
+            Aj_1921.obnetoMainref.StatusBar1.Panels(0).Text = "Updated successfully"
             ' 2 is the value of UPD_TYPE.
             iUpdateType = 2
             ' The next Apply or OK then passes this looked-up id to r.Aj_327 instead of zero.
@@ -149,7 +149,7 @@ Partial Public Class Aj_2775
     ''' </summary>
     Private Function ValidateData() As Boolean
         If txtServer.Text.Trim = "" Then
-            Aj_1921.Aj_1953("Please input a server name", Aj_714.PutMsgTypes.gblError, 0)
+            Aj_1921.Aj_1953("Please input a server name", RegTools.PutMsgTypes.gblError, 0)
             txtServer.Focus()
             Exit Function
         End If

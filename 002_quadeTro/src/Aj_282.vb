@@ -4,7 +4,7 @@
 ''' that exact string, so the prefix and format must stay the same everywhere.
 ''' </summary>
 Public Class Aj_282
-    Implements Aj_1089
+    Implements IRecordManager
     'Class for contacts
 
     'There are two interface methods for use by the lookup tree (see aj_1089 for property definitions).
@@ -59,7 +59,7 @@ Public Class Aj_282
         'Constructor.
         'First, use the support function to pass an open connection.
 
-        Call Aj_714.Aj_883(connContacts)
+        Call RegTools.OpenDB(connContacts)
 
         'Now populate the tree from the data store
         'Pass a reference to the tree
@@ -89,7 +89,7 @@ Public Class Aj_282
         dr.Close()
 
         'Close the connection
-        Call Aj_714.Aj_901(connContacts)
+        Call RegTools.CloseDB(connContacts)
         tv.Sorted = True
         tv.EndUpdate()
 
@@ -100,7 +100,7 @@ Public Class Aj_282
     ''' and every field gets the same aj_46 value, so values from an earlier lookup are not left
     ''' behind.
     ''' </summary>
-    Public Function GetById(ByVal ID As Int32) As Boolean Implements Aj_1089.Aj_309
+    Public Function GetById(ByVal ID As Int32) As Boolean Implements IRecordManager.Open
         'Interface method for use when clicking tree or opening from MRU list
         'Required method because all lookup classes use same method
 
@@ -108,7 +108,7 @@ Public Class Aj_282
         'Status is True if the record was found (don't throw error)
 
         'Make sure the connection is open
-        Call Aj_714.Aj_883(connContacts)
+        Call RegTools.OpenDB(connContacts)
 
         'use that ID parameter to get the record we need.
         sqlCommandContacts.CommandText = Aj_44.aj_227("aj_310") & ID
@@ -163,7 +163,7 @@ Public Class Aj_282
         End If
         dr.Close()
         'Close the connection
-        Call Aj_714.Aj_901(connContacts)
+        Call RegTools.CloseDB(connContacts)
         Return res
 
     End Function
@@ -172,21 +172,21 @@ Public Class Aj_282
     ''' Returns the ID the scalar query yields for this name. When no row matches, ExecuteScalar
     ''' returns Nothing and CInt turns that into 0, so 0 means not found.
     ''' </summary>
-    Public Function GetByName(ByVal szName As String) As Int32 Implements Aj_1089.Aj_325
+    Public Function GetByName(ByVal szName As String) As Int32 Implements IRecordManager.FindID
         'Interface method for use when adding a new node through the lookup tree
 
         'Look up the name in the datastore and return the ID.
 
-        Call Aj_714.Aj_883(connContacts)
+        Call RegTools.OpenDB(connContacts)
 
-        sqlCommandContacts.CommandText = Aj_44.aj_227("aj_326") & Aj_714.Aj_902(szName)
+        sqlCommandContacts.CommandText = Aj_44.aj_227("aj_326") & RegTools.QuoteText(szName)
         sqlCommandContacts.Connection = connContacts
         Dim iRes As Int32
 
         iRes = CInt(sqlCommandContacts.ExecuteScalar())
 
         'Close the connection
-        Call Aj_714.Aj_901(connContacts)
+        Call RegTools.CloseDB(connContacts)
 
         Return iRes
 
@@ -198,7 +198,7 @@ Public Class Aj_282
     ''' record. A negative ID skips the name check and goes to the insert branch. Returns False on
     ''' cancel or database error.
     ''' </summary>
-    Public Function Save(ByVal ID As Int32) As Boolean Implements Aj_1089.Aj_327
+    Public Function Save(ByVal ID As Int32) As Boolean Implements IRecordManager.Save
         'Interface method for use when closing a node text box and after double-click edit
         'ID = 0 always inserts a new record.
 
@@ -214,7 +214,7 @@ Public Class Aj_282
         Dim tv As System.Windows.Forms.TreeView = tNode.TreeView
 
         'Open the DB connection; get reference from the support module
-        Call Aj_714.Aj_883(connContacts)
+        Call RegTools.OpenDB(connContacts)
 
         'Check for a record with the same cName in the database.
         'If found, ask the user whether to go on
@@ -222,7 +222,7 @@ Public Class Aj_282
 
         ' The duplicate check reuses ID, so a match found here changes which branch runs below.
         If ID = 0 Then
-            sqlCommandContacts.CommandText = Aj_44.aj_227("aj_330") & Aj_714.Aj_902(cName)
+            sqlCommandContacts.CommandText = Aj_44.aj_227("aj_330") & RegTools.QuoteText(cName)
             ID = CInt(sqlCommandContacts.ExecuteScalar())
 
             If ID > 0 Then
@@ -231,9 +231,9 @@ Public Class Aj_282
                 & Aj_44.aj_227("aj_332")
                 ' Any answer but 1 abandons the save. The connection is closed here because this
                 ' return skips the close at the end of the function.
-                If Aj_1905.Aj_1937(strChoice, Aj_714.PutMsgTypes.gblCancelOk, 0) <> 1 Then
+                If Aj_1921.Aj_1953(strChoice, RegTools.PutMsgTypes.gblCancelOk, 0) <> 1 Then
                     ID = 0
-                    Call Aj_714.Aj_901(connContacts)
+                    Call RegTools.CloseDB(connContacts)
                     Return False
                 End If
             End If
@@ -251,22 +251,22 @@ Public Class Aj_282
             ' the ID closes the statement. A new column must go before the PrefContact line.
             sSql = Aj_44.aj_227("aj_333")
 
-            sSql &= Aj_44.aj_227("aj_334") & Aj_714.Aj_902(cName) & Aj_44.aj_227("aj_335")
-            sSql &= Aj_44.aj_227("aj_336") & Aj_714.Aj_902(Org) & Aj_44.aj_227("aj_335")
-            sSql &= Aj_44.aj_227("aj_337") & Aj_714.Aj_902(Addr1) & Aj_44.aj_227("aj_335")
-            sSql &= Aj_44.aj_227("aj_338") & Aj_714.Aj_902(Addr2) & Aj_44.aj_227("aj_335")
-            sSql &= Aj_44.aj_227("aj_339") & Aj_714.Aj_902(City) & Aj_44.aj_227("aj_335")
-            sSql &= Aj_44.aj_227("aj_340") & Aj_714.Aj_902(State) & Aj_44.aj_227("aj_335")
-            sSql &= Aj_44.aj_227("aj_341") & Aj_714.Aj_902(Zip) & Aj_44.aj_227("aj_335")
-            sSql &= Aj_44.aj_227("aj_342") & Aj_714.Aj_902(HomePhone) & Aj_44.aj_227("aj_335")
-            sSql &= Aj_44.aj_227("aj_343") & Aj_714.Aj_902(WorkPhone) & Aj_44.aj_227("aj_335")
-            sSql &= Aj_44.aj_227("aj_344") & Aj_714.Aj_902(CellPhone) & Aj_44.aj_227("aj_335")
-            sSql &= Aj_44.aj_227("aj_345") & Aj_714.Aj_902(Pager1) & Aj_44.aj_227("aj_335")
-            sSql &= Aj_44.aj_227("aj_346") & Aj_714.Aj_902(Pager2) & Aj_44.aj_227("aj_335")
-            sSql &= Aj_44.aj_227("aj_347") & Aj_714.Aj_902(Pager3) & Aj_44.aj_227("aj_335")
-            sSql &= Aj_44.aj_227("aj_348") & Aj_714.Aj_902(email1) & Aj_44.aj_227("aj_335")
-            sSql &= Aj_44.aj_227("aj_349") & Aj_714.Aj_902(email2) & Aj_44.aj_227("aj_335")
-            sSql &= Aj_44.aj_227("aj_350") & Aj_714.Aj_902(PrefContact) & Aj_44.aj_227("aj_137")
+            sSql &= Aj_44.aj_227("aj_334") & RegTools.QuoteText(cName) & Aj_44.aj_227("aj_335")
+            sSql &= Aj_44.aj_227("aj_336") & RegTools.QuoteText(Org) & Aj_44.aj_227("aj_335")
+            sSql &= Aj_44.aj_227("aj_337") & RegTools.QuoteText(Addr1) & Aj_44.aj_227("aj_335")
+            sSql &= Aj_44.aj_227("aj_338") & RegTools.QuoteText(Addr2) & Aj_44.aj_227("aj_335")
+            sSql &= Aj_44.aj_227("aj_339") & RegTools.QuoteText(City) & Aj_44.aj_227("aj_335")
+            sSql &= Aj_44.aj_227("aj_340") & RegTools.QuoteText(State) & Aj_44.aj_227("aj_335")
+            sSql &= Aj_44.aj_227("aj_341") & RegTools.QuoteText(Zip) & Aj_44.aj_227("aj_335")
+            sSql &= Aj_44.aj_227("aj_342") & RegTools.QuoteText(HomePhone) & Aj_44.aj_227("aj_335")
+            sSql &= Aj_44.aj_227("aj_343") & RegTools.QuoteText(WorkPhone) & Aj_44.aj_227("aj_335")
+            sSql &= Aj_44.aj_227("aj_344") & RegTools.QuoteText(CellPhone) & Aj_44.aj_227("aj_335")
+            sSql &= Aj_44.aj_227("aj_345") & RegTools.QuoteText(Pager1) & Aj_44.aj_227("aj_335")
+            sSql &= Aj_44.aj_227("aj_346") & RegTools.QuoteText(Pager2) & Aj_44.aj_227("aj_335")
+            sSql &= Aj_44.aj_227("aj_347") & RegTools.QuoteText(Pager3) & Aj_44.aj_227("aj_335")
+            sSql &= Aj_44.aj_227("aj_348") & RegTools.QuoteText(email1) & Aj_44.aj_227("aj_335")
+            sSql &= Aj_44.aj_227("aj_349") & RegTools.QuoteText(email2) & Aj_44.aj_227("aj_335")
+            sSql &= Aj_44.aj_227("aj_350") & RegTools.QuoteText(PrefContact) & Aj_44.aj_227("aj_137")
             sSql &= Aj_44.aj_227("aj_351") & ID
 
             'Execute the built string
@@ -278,8 +278,8 @@ Public Class Aj_282
                 ' the tree and list are left unchanged.
                 iTemp = sqlCommandContacts.ExecuteNonQuery()
             Catch ex As Exception
-                Call Aj_1905.Aj_1937(Aj_44.aj_227("aj_352") & ex.Message, Aj_714.PutMsgTypes.gblError, 0)
-                Call Aj_714.Aj_901(connContacts)
+                Call Aj_1921.Aj_1953(Aj_44.aj_227("aj_352") & ex.Message, RegTools.PutMsgTypes.gblError, 0)
+                Call RegTools.CloseDB(connContacts)
                 Return False
             End Try
 
@@ -305,10 +305,10 @@ Public Class Aj_282
             Next
 
             ' The list view is only updated while it is showing contacts (type "C").
-            If Aj_1905.gblcSelectedType = "C" Then
+            If Aj_1921.gblcSelectedType = "C" Then
                 Dim lvWork As ListViewItem
 
-                For Each lvWork In Aj_1905.gbllDisplay.Items
+                For Each lvWork In Aj_1921.gbllDisplay.Items
                     ' Mid(tag, 2) drops the leading "C": "C42" leaves "42". SubItems 1 to 5 follow
                     ' the column order used by AddItemToList: home, work, cell, email1, email2.
                     If CInt(Mid(lvWork.Tag.ToString(), 2)) = CDbl(ID.ToString()) Then
@@ -324,7 +324,7 @@ Public Class Aj_282
                         If lvWork.Text = cName Then Exit For
 
                         lvWork.Text = cName
-                        Aj_1905.gbllDisplay.Sort()
+                        Aj_1921.gbllDisplay.Sort()
                         Exit For
                     End If
                 Next
@@ -346,22 +346,22 @@ Public Class Aj_282
             'HomePhone, WorkPhone, CellPhone, 
             'Pager1, Pager2, Pager3, Pref Contact, email1, email 2
 
-            sSql &= Aj_44.aj_227("aj_356") & Aj_714.Aj_902(Me.cName) & Aj_44.aj_227("aj_128")
-            sSql &= Aj_714.Aj_902(Me.Org) & Aj_44.aj_227("aj_128")
-            sSql &= Aj_714.Aj_902(Me.Addr1) & Aj_44.aj_227("aj_128")
-            sSql &= Aj_714.Aj_902(Me.Addr2) & Aj_44.aj_227("aj_128")
-            sSql &= Aj_714.Aj_902(Me.City) & Aj_44.aj_227("aj_128")
-            sSql &= Aj_714.Aj_902(Me.State) & Aj_44.aj_227("aj_128")
-            sSql &= Aj_714.Aj_902(Me.Zip) & Aj_44.aj_227("aj_128")
-            sSql &= Aj_714.Aj_902(Me.HomePhone) & Aj_44.aj_227("aj_128")
-            sSql &= Aj_714.Aj_902(Me.WorkPhone) & Aj_44.aj_227("aj_128")
-            sSql &= Aj_714.Aj_902(Me.CellPhone) & Aj_44.aj_227("aj_128")
-            sSql &= Aj_714.Aj_902(Me.Pager1) & Aj_44.aj_227("aj_128")
-            sSql &= Aj_714.Aj_902(Me.Pager2) & Aj_44.aj_227("aj_128")
-            sSql &= Aj_714.Aj_902(Me.Pager3) & Aj_44.aj_227("aj_128")
-            sSql &= Aj_714.Aj_902(Me.PrefContact) & Aj_44.aj_227("aj_128")
-            sSql &= Aj_714.Aj_902(Me.email1) & Aj_44.aj_227("aj_128")
-            sSql &= Aj_714.Aj_902(Me.email2) & Aj_44.aj_227("aj_357")
+            sSql &= Aj_44.aj_227("aj_356") & RegTools.QuoteText(Me.cName) & Aj_44.aj_227("aj_128")
+            sSql &= RegTools.QuoteText(Me.Org) & Aj_44.aj_227("aj_128")
+            sSql &= RegTools.QuoteText(Me.Addr1) & Aj_44.aj_227("aj_128")
+            sSql &= RegTools.QuoteText(Me.Addr2) & Aj_44.aj_227("aj_128")
+            sSql &= RegTools.QuoteText(Me.City) & Aj_44.aj_227("aj_128")
+            sSql &= RegTools.QuoteText(Me.State) & Aj_44.aj_227("aj_128")
+            sSql &= RegTools.QuoteText(Me.Zip) & Aj_44.aj_227("aj_128")
+            sSql &= RegTools.QuoteText(Me.HomePhone) & Aj_44.aj_227("aj_128")
+            sSql &= RegTools.QuoteText(Me.WorkPhone) & Aj_44.aj_227("aj_128")
+            sSql &= RegTools.QuoteText(Me.CellPhone) & Aj_44.aj_227("aj_128")
+            sSql &= RegTools.QuoteText(Me.Pager1) & Aj_44.aj_227("aj_128")
+            sSql &= RegTools.QuoteText(Me.Pager2) & Aj_44.aj_227("aj_128")
+            sSql &= RegTools.QuoteText(Me.Pager3) & Aj_44.aj_227("aj_128")
+            sSql &= RegTools.QuoteText(Me.PrefContact) & Aj_44.aj_227("aj_128")
+            sSql &= RegTools.QuoteText(Me.email1) & Aj_44.aj_227("aj_128")
+            sSql &= RegTools.QuoteText(Me.email2) & Aj_44.aj_227("aj_357")
 
             sqlCommandContacts.CommandText = sSql
 
@@ -371,8 +371,8 @@ Public Class Aj_282
                 iTemp = sqlCommandContacts.ExecuteNonQuery()
 
             Catch ex As Exception
-                Call Aj_1905.Aj_1937(Aj_44.aj_227("aj_352") & ex.Message, Aj_714.PutMsgTypes.gblError, 0)
-                Call Aj_714.Aj_901(connContacts)
+                Call Aj_1921.Aj_1953(Aj_44.aj_227("aj_352") & ex.Message, RegTools.PutMsgTypes.gblError, 0)
+                Call RegTools.CloseDB(connContacts)
                 Return False
             End Try
 
@@ -390,11 +390,11 @@ Public Class Aj_282
 
                 ' From here on, ID is the new record's ID.
                 ID = CInt(dr(Aj_44.aj_227("aj_308")).ToString)
-                If Aj_1905.gblcSelectedType = "C" Then
+                If Aj_1921.gblcSelectedType = "C" Then
                     ' AddItemToList reads the current row of dr, so it must run while dr is still
                     ' on that row.
-                    AddItemToList(Aj_1905.gbllDisplay, dr)
-                    Aj_1905.gbllDisplay.Sort()
+                    AddItemToList(Aj_1921.gbllDisplay, dr)
+                    Aj_1921.gbllDisplay.Sort()
 
                 End If
 
@@ -402,7 +402,7 @@ Public Class Aj_282
 
         End If
         'Close the connection
-        Call Aj_714.Aj_901(connContacts)
+        Call RegTools.CloseDB(connContacts)
         Return True
 
     End Function
@@ -413,13 +413,13 @@ Public Class Aj_282
     ''' or none do. It then removes the matching tree node and list item. An ID of 0 or less changes
     ''' nothing and returns True.
     ''' </summary>
-    Public Function Delete(ByVal ID As Int32) As Boolean Implements Aj_1089.Aj_360
+    Public Function Delete(ByVal ID As Int32) As Boolean Implements IRecordManager.Delete
         'Interface method for use when deleting from the lookup tree.
 
         'Now, delete the record if possible.
 
         'Open the DB connection; get reference from the support module
-        Call Aj_714.Aj_883(connContacts)
+        Call RegTools.OpenDB(connContacts)
         sqlCommandContacts.Connection = connContacts
 
         If ID > 0 Then
@@ -450,13 +450,13 @@ Public Class Aj_282
                 tx.Commit()
             Catch ex As Exception
                 tx.Rollback()
-                Call Aj_1905.Aj_1937(Aj_44.aj_227("aj_365") & ex.Message, Aj_714.PutMsgTypes.gblError, 0)
+                Call Aj_1921.Aj_1953(Aj_44.aj_227("aj_365") & ex.Message, RegTools.PutMsgTypes.gblError, 0)
                 ' The Finally block still closes the connection on this return.
                 Return False
 
             Finally
                 'Close the connection
-                Call Aj_714.Aj_901(connContacts)
+                Call RegTools.CloseDB(connContacts)
 
             End Try
 
@@ -476,7 +476,7 @@ Public Class Aj_282
 
             ' Unlike Save, this loop runs whatever type the list shows and matches on the full
             ' tag.
-            For Each lvWork In Aj_1905.gbllDisplay.Items
+            For Each lvWork In Aj_1921.gbllDisplay.Items
                 If CStr(lvWork.Tag.ToString()) = "C" & ID.ToString() Then
                     lvWork.Remove()
                     Exit For
@@ -492,7 +492,7 @@ Public Class Aj_282
     ''' obj is late bound: it must have an add method that takes a string, or the call fails at run
     ''' time. Each contact node's text is passed in tree order.
     ''' </summary>
-    Public Function PopChildren(ByVal obj As Object) As Boolean Implements Aj_1089.Aj_367
+    Public Function PopChildren(ByVal obj As Object) As Boolean Implements IRecordManager.Update
         'Interface method for use when expanding a selected table or tree tableItem
 
         'Required method for all classes that are children of a lookup class 
@@ -516,7 +516,7 @@ Public Class Aj_282
         'Method for use when expanding the MRU in a tree or table
 
         'Open a connection
-        Call Aj_714.Aj_883(connContacts)
+        Call RegTools.OpenDB(connContacts)
 
         'Get all the records
 
@@ -547,7 +547,7 @@ Public Class Aj_282
         dr.Close()
 
         'Close the connection
-        Call Aj_714.Aj_901(connContacts)
+        Call RegTools.CloseDB(connContacts)
 
         Return res
 
@@ -556,13 +556,13 @@ Public Class Aj_282
     ''' <summary>
     ''' Loads every record through AddItemToList, then sorts once after the loop.
     ''' </summary>
-    Public Function GetAll(ByVal lv As System.Windows.Forms.ListView) As Boolean Implements Aj_1089.Aj_372
+    Public Function GetAll(ByVal lv As System.Windows.Forms.ListView) As Boolean Implements IRecordManager.FillList
         'Interface method for use when expanding the MRU in a lookup table
 
         'Required for tables only
 
         'Open a connection
-        Call Aj_714.Aj_883(connContacts)
+        Call RegTools.OpenDB(connContacts)
 
         'Get all the records
 
@@ -581,7 +581,7 @@ Public Class Aj_282
         dr.Close()
 
         'Close the connection
-        Call Aj_714.Aj_901(connContacts)
+        Call RegTools.CloseDB(connContacts)
 
         Return res
 

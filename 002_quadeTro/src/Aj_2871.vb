@@ -21,7 +21,7 @@ Public Class Aj_2871 'Export Options
     Private sqlcommand As New OleDb.OleDbCommand 'Command Object
     Private bIncludeAll As Boolean  'global boolead - True if all servers are selected for report false if user picks
     Private bInclude As Boolean 'globabl variable- True if user is including selected servers; False if excluding
-    Private CurRpt As Aj_1921.Aj_1932 'Hold the selected Report type
+    Private CurRpt As Aj_1921.Rptinfo 'Hold the selected Report type
     Private fRpt As New Collection() ' Collection to hold the list of report types
     Private fDesc(0) As FieldDesc ' Array of FieldDesc structure
 
@@ -91,7 +91,7 @@ Public Class Aj_2871 'Export Options
     Private Sub Export_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
 
         If bDataChanged Then
-            Select Case Aj_1921.Aj_1953("aj_1103", Aj_714.PutMsgTypes.gblCancelOk, 3)
+            Select Case Aj_1921.Aj_1953("aj_1103", RegTools.PutMsgTypes.gblCancelOk, 3)
                 Case MsgBoxResult.Yes
                     If SaveOptions() = False Then
                         e.Cancel = True
@@ -110,7 +110,7 @@ Public Class Aj_2871 'Export Options
 
     Private Sub cmbrptname_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbRptName.SelectedIndexChanged
 
-        Dim i As Aj_1921.Aj_1932
+        Dim i As Aj_1921.Rptinfo
 
         ' If the report type has been changed, reload the field names.
         '
@@ -277,7 +277,7 @@ Public Class Aj_2871 'Export Options
                     txtReportPath.Text = OpenFileDialog1.FileName.ToString.Trim
                 Else
                     txtReportPath.Text = OpenFileDialog1.FileName.Substring(0, txtReportPath.MaxLength)
-                    Aj_1921.Aj_1953("aj_2174" & txtReportPath.MaxLength & "aj_2175" & vbNewLine & "aj_2918", Aj_714.PutMsgTypes.gblError, 0)
+                    Aj_1921.Aj_1953("aj_2174" & txtReportPath.MaxLength & "aj_2175" & vbNewLine & "aj_2918", RegTools.PutMsgTypes.gblError, 0)
 
                 End If
             End If
@@ -323,7 +323,7 @@ Public Class Aj_2871 'Export Options
         If ValidateInput() Then
             Me.Cursor = Cursors.WaitCursor
             If DoBuild() Then
-                Aj_1921.Aj_1953("aj_2496", Aj_714.PutMsgTypes.gblInfo, 0)
+                Aj_1921.Aj_1953("aj_2496", RegTools.PutMsgTypes.gblInfo, 0)
             End If
             Me.Cursor = Cursors.Default
         End If
@@ -337,9 +337,9 @@ Public Class Aj_2871 'Export Options
     Private Function LoadTemplates(ByVal cmb As ComboBox, Optional ByVal szText As String = "") As Boolean
 
         Dim sqldatareader As OleDb.OleDbDataReader
-        Dim r As New Aj_1921.Aj_1932
+        Dim r As New Aj_1921.Rptinfo
 
-        If Aj_714.Aj_886(conn) Then
+        If RegTools.OpenDB(conn) Then
             Try
 
                 sqlcommand.CommandText = "SELECT * FROM [aj_2925]"
@@ -372,7 +372,7 @@ Public Class Aj_2871 'Export Options
             Catch ex As Exception
                 Call Aj_1921.Aj_1957(ex, Me.Name.ToString, False)
             Finally
-                Call Aj_714.Aj_913(conn)
+                Call RegTools.CloseDB(conn)
             End Try
 
         End If
@@ -383,7 +383,7 @@ Public Class Aj_2871 'Export Options
     Private Function LoadServer(ByVal lst As ListBox) As Boolean
         Dim sqldatareader As OleDb.OleDbDataReader
 
-        If Aj_714.Aj_886(conn) Then
+        If RegTools.OpenDB(conn) Then
 
             Try
                 sqlcommand.CommandText = "SELECT * FROM [aj_1247]"
@@ -398,7 +398,7 @@ Public Class Aj_2871 'Export Options
             Catch ex As Exception
                 Call Aj_1921.Aj_1957(ex, Me.Name.ToString, False)
             Finally
-                Call Aj_714.Aj_913(conn)
+                Call RegTools.CloseDB(conn)
             End Try
         End If
     End Function
@@ -418,7 +418,7 @@ Public Class Aj_2871 'Export Options
 
         ' First, open a connection to the database
         '
-        If Aj_714.Aj_886(MySqlConnection) Then
+        If RegTools.OpenDB(MySqlConnection) Then
             ' Then use the data connection to read the columns of the report table
             '
             Try
@@ -450,7 +450,7 @@ Public Class Aj_2871 'Export Options
             Catch ex As Exception
                 Call Aj_1921.Aj_1957(ex, Me.Name.ToString, False)
             Finally
-                Call Aj_714.Aj_913(MySqlConnection)
+                Call RegTools.CloseDB(MySqlConnection)
                 bLoading = False
             End Try
 
@@ -467,7 +467,7 @@ Public Class Aj_2871 'Export Options
         ' build cycle via the fOpt class.
         '
         If Trim(cmbRptName.Text) = "aj_46" Then
-            Call Aj_1921.Aj_1953("aj_2927", Aj_714.PutMsgTypes.gblError, 0)
+            Call Aj_1921.Aj_1953("aj_2927", RegTools.PutMsgTypes.gblError, 0)
             TabControl1.SelectedIndex = 0
             cmbRptName.Focus()
             Return False
@@ -475,7 +475,7 @@ Public Class Aj_2871 'Export Options
 
 
         If Trim(txtReportTitle.Text) = "aj_46" Then
-            Call Aj_1921.Aj_1953("aj_2928", Aj_714.PutMsgTypes.gblError, 0)
+            Call Aj_1921.Aj_1953("aj_2928", RegTools.PutMsgTypes.gblError, 0)
             TabControl1.SelectedIndex = 0
             txtReportTitle.Focus()
             Return False
@@ -487,7 +487,7 @@ Public Class Aj_2871 'Export Options
             '
             If chkIncludeAll.Checked = False Then
                 If radioInclude.Checked = True And lstIncludeServers.Items.Count = 0 Then
-                    Call Aj_1921.Aj_1953("aj_2929", Aj_714.PutMsgTypes.gblError, 0)
+                    Call Aj_1921.Aj_1953("aj_2929", RegTools.PutMsgTypes.gblError, 0)
                     TabControl1.SelectedIndex = 1
                     lstIncludeServers.Focus()
                     Return False
@@ -500,13 +500,13 @@ Public Class Aj_2871 'Export Options
         If CurRpt.rptDateNeeded = True Then
             If clstDateRange.SelectedItems.Count = 0 Then
                 If dtStartDate.Value > Now() Then
-                    Call Aj_1921.Aj_1953("aj_1255", Aj_714.PutMsgTypes.gblError, 0)
+                    Call Aj_1921.Aj_1953("aj_1255", RegTools.PutMsgTypes.gblError, 0)
                     TabControl1.SelectedIndex = 2
                     dtStartDate.Focus()
                     Return False
                 End If
                 If dtEndDate.Value < dtStartDate.Value Then
-                    Call Aj_1921.Aj_1953("aj_1256", Aj_714.PutMsgTypes.gblError, 0)
+                    Call Aj_1921.Aj_1953("aj_1256", RegTools.PutMsgTypes.gblError, 0)
                     TabControl1.SelectedIndex = 2
                     dtEndDate.Focus()
                     Return False
@@ -535,7 +535,7 @@ Public Class Aj_2871 'Export Options
         Dim SqlString As String
 
         Try
-            Call Aj_714.Aj_886(conn)
+            Call RegTools.OpenDB(conn)
             sqlcommand.Connection = conn
 
             SqlString = "SELECT * FROM " & CurRpt.rptTblName & " WHERE " & txtWhereClause.Text
@@ -544,16 +544,16 @@ Public Class Aj_2871 'Export Options
             Return True
         Catch ex As Exception
             Call Aj_1921.Aj_1953("aj_2931" & vbNewLine & _
-                                 ex.Message, Aj_714.PutMsgTypes.gblWarning, 0)
+                                 ex.Message, RegTools.PutMsgTypes.gblWarning, 0)
             Return False
         Finally
-            Call Aj_714.Aj_913(conn)
+            Call RegTools.CloseDB(conn)
         End Try
 
     End Function
 
     Private Function DoBuild() As Boolean
-        Dim fOpt As New Aj_2792
+        Dim fOpt As New ReportBuilder
 
         With fOpt
             .RptName = txtRptName.Text
@@ -574,7 +574,7 @@ Public Class Aj_2871 'Export Options
             .RptEndDate = dtEndDate.Value
             .RptDateRange = clstDateRange.SelectedItem
             .RptTemplate = CurRpt.rptFileName
-            If .Aj_2804() Then
+            If .Run() Then
                 If chkViewReport.Checked Then
                     Call Aj_2961.Aj_2986(.RptFileName)
                     Return False
@@ -582,7 +582,7 @@ Public Class Aj_2871 'Export Options
                     Return True
                 End If
             Else
-                Call Aj_1921.Aj_1953("aj_2511" & txtRptName.Text & "aj_2512" & vbNewLine & .RptMessage, Aj_714.PutMsgTypes.gblError, 0)
+                Call Aj_1921.Aj_1953("aj_2511" & txtRptName.Text & "aj_2512" & vbNewLine & .RptMessage, RegTools.PutMsgTypes.gblError, 0)
                 Return False
             End If
         End With
@@ -592,7 +592,7 @@ Public Class Aj_2871 'Export Options
     Private Function BuildServerList() As String
         Dim szServers As String = "aj_46"
         For i As Integer = 0 To lstIncludeServers.Items.Count - 1
-            szServers = szServers & Aj_714.Aj_914(lstIncludeServers.Items(i)) & "aj_128"
+            szServers = szServers & RegTools.QuoteText(lstIncludeServers.Items(i)) & "aj_128"
         Next
         If szServers <> "aj_46" Then
             Return szServers.Substring(0, szServers.Length - 1)
@@ -609,29 +609,29 @@ Public Class Aj_2871 'Export Options
         szDateRange = clstDateRange.SelectedItem
 
         Try
-            Call Aj_714.Aj_886(conn)
+            Call RegTools.OpenDB(conn)
             sqlcommand.Connection = conn
             If rId = 0 Then
                 ' rId is not set, therefore this is a new report option.
                 '
                 SqlString = "INSERT INTO aj_2519"
                 SqlString = SqlString & " (rptDispName, rptTitle, rptTypeDesc, rptDescription, rptTypeID, rptFilePath, rptPlaceOnMenu, rptNoScreen, rptIncludeAll, rptServers, rptIncInc, rptCreatePath, rptDateRange, rptStartDate, rptEndDate, rptWhere)"
-                SqlString = SqlString & " VALUES (" & Aj_714.Aj_914(txtRptName.Text) & _
-                    "aj_128" & Aj_714.Aj_914(txtReportTitle.Text) & _
-                    "aj_128" & Aj_714.Aj_914(cmbRptName.Text) & _
-                    "aj_128" & Aj_714.Aj_914(txtRptDesc.Text) & _
+                SqlString = SqlString & " VALUES (" & RegTools.QuoteText(txtRptName.Text) & _
+                    "aj_128" & RegTools.QuoteText(txtReportTitle.Text) & _
+                    "aj_128" & RegTools.QuoteText(cmbRptName.Text) & _
+                    "aj_128" & RegTools.QuoteText(txtRptDesc.Text) & _
                     "aj_128" & 0 & _
-                    "aj_128" & Aj_714.Aj_914(txtReportPath.Text) & _
+                    "aj_128" & RegTools.QuoteText(txtReportPath.Text) & _
                     "aj_128" & chkPlaceOnMenu.Checked & _
                     "aj_128" & chkViewReport.Checked & _
                     "aj_128" & chkIncludeAll.Checked & _
-                    "aj_335" & Aj_714.Aj_914(szServers) & _
+                    "aj_335" & RegTools.QuoteText(szServers) & _
                     "aj_128" & radioInclude.Checked & _
                     "aj_128" & chkCreatePath.Checked & _
-                    "aj_128" & Aj_714.Aj_914(szDateRange) & _
-                    "aj_128" & Aj_714.Aj_918(dtStartDate.Value) & _
-                    "aj_128" & Aj_714.Aj_918(dtEndDate.Value) & _
-                    "aj_128" & Aj_714.Aj_914(txtWhereClause.Text) & _
+                    "aj_128" & RegTools.QuoteText(szDateRange) & _
+                    "aj_128" & RegTools.DbDate(dtStartDate.Value) & _
+                    "aj_128" & RegTools.DbDate(dtEndDate.Value) & _
+                    "aj_128" & RegTools.QuoteText(txtWhereClause.Text) & _
                     "')"
 
                 sqlcommand.CommandText = SqlString
@@ -644,22 +644,22 @@ Public Class Aj_2871 'Export Options
             Else
                 'Updating dbase
                 SqlString = "UPDATE aj_2519 SET "
-                SqlString = SqlString & "[rptDispName]='" & Aj_714.Aj_914(txtRptName.Text) & "aj_335"
-                SqlString = SqlString & "[rptTitle]='" & Aj_714.Aj_914(txtReportTitle.Text) & "aj_335"
-                SqlString = SqlString & "[rptTypeDesc]='" & Aj_714.Aj_914(cmbRptName.Text) & "aj_335"
-                SqlString = SqlString & "[rptDescription]='" & Aj_714.Aj_914(txtRptDesc.Text) & "aj_335"
+                SqlString = SqlString & "[rptDispName]='" & RegTools.QuoteText(txtRptName.Text) & "aj_335"
+                SqlString = SqlString & "[rptTitle]='" & RegTools.QuoteText(txtReportTitle.Text) & "aj_335"
+                SqlString = SqlString & "[rptTypeDesc]='" & RegTools.QuoteText(cmbRptName.Text) & "aj_335"
+                SqlString = SqlString & "[rptDescription]='" & RegTools.QuoteText(txtRptDesc.Text) & "aj_335"
                 SqlString = SqlString & "[rptTypeID]=" & 0 & "aj_335"
-                SqlString = SqlString & "[rptFilePath]='" & Aj_714.Aj_914(txtReportPath.Text) & "aj_335"
+                SqlString = SqlString & "[rptFilePath]='" & RegTools.QuoteText(txtReportPath.Text) & "aj_335"
                 SqlString = SqlString & "[rptPlaceOnMenu]=" & chkPlaceOnMenu.Checked & "aj_335"
                 SqlString = SqlString & "[rptNoScreen]=" & chkViewReport.Checked & "aj_335"
                 SqlString = SqlString & "[rptIncludeAll]=" & chkIncludeAll.Checked & "aj_335"
-                SqlString = SqlString & "[rptServers]='" & Aj_714.Aj_914(szServers) & "aj_335"
+                SqlString = SqlString & "[rptServers]='" & RegTools.QuoteText(szServers) & "aj_335"
                 SqlString = SqlString & "[rptIncInc]=" & radioInclude.Checked & "aj_335"
                 SqlString = SqlString & "[rptCreatePath]=" & chkCreatePath.Checked & "aj_335"
-                SqlString = SqlString & "[rptDateRange]='" & Aj_714.Aj_914(szDateRange) & "aj_335"
-                SqlString = SqlString & "[rptStartDate]='" & Aj_714.Aj_918(dtStartDate.Value) & "aj_335"
-                SqlString = SqlString & "[rptEndDate]='" & Aj_714.Aj_918(dtEndDate.Value) & "aj_335"
-                SqlString = SqlString & "[rptWhere]='" & Aj_714.Aj_914(txtWhereClause.Text) & "' "
+                SqlString = SqlString & "[rptDateRange]='" & RegTools.QuoteText(szDateRange) & "aj_335"
+                SqlString = SqlString & "[rptStartDate]='" & RegTools.DbDate(dtStartDate.Value) & "aj_335"
+                SqlString = SqlString & "[rptEndDate]='" & RegTools.DbDate(dtEndDate.Value) & "aj_335"
+                SqlString = SqlString & "[rptWhere]='" & RegTools.QuoteText(txtWhereClause.Text) & "' "
                 SqlString = SqlString & "WHERE [ID] = " & rId
 
                 sqlcommand.CommandText = SqlString
@@ -667,7 +667,7 @@ Public Class Aj_2871 'Export Options
 
             End If
 
-            Call Aj_714.Aj_913(conn)
+            Call RegTools.CloseDB(conn)
             bDataChanged = False
 
             'update the report form with the changes
@@ -677,7 +677,7 @@ Public Class Aj_2871 'Export Options
                 'refresh dropdown from report form
                 Aj_2961.gblRptForm.Aj_2543(rId, txtRptName.Text, txtReportTitle.Text, txtRptDesc.Text)
                 'refresh dropdown on screen
-                Call Aj_1921.obnetoMainref.Aj_1902()
+                Call Aj_1921.obnetoMainref.BuildReportItems()
             Catch ex As System.Exception
                 'probably trouble in dropdown refresh
             End Try
@@ -686,7 +686,7 @@ Public Class Aj_2871 'Export Options
             Return True
 
         Catch ex As Exception
-            Call Aj_1921.Aj_1953("aj_2954" & vbNewLine & ex.Message, Aj_714.PutMsgTypes.gblWarning, 0)
+            Call Aj_1921.Aj_1953("aj_2954" & vbNewLine & ex.Message, RegTools.PutMsgTypes.gblWarning, 0)
             Return False
         End Try
 
@@ -709,9 +709,9 @@ Public Class Aj_2871 'Export Options
         Dim j As Integer
 
         Try
-            Call Aj_714.Aj_886(conn)
+            Call RegTools.OpenDB(conn)
             sqlcommand.Connection = conn
-            SqlString = "SELECT * FROM aj_2516 WHERE rptDispName=" & Aj_714.Aj_914(szRptName)
+            SqlString = "SELECT * FROM aj_2516 WHERE rptDispName=" & RegTools.QuoteText(szRptName)
             sqlcommand.CommandText = SqlString
             sqldatareader = sqlcommand.ExecuteReader
 
@@ -719,11 +719,11 @@ Public Class Aj_2871 'Export Options
                 rId = sqldatareader.Item("aj_308") ' Internal report option record id field
 
                 txtRptName.Text = sqldatareader.Item("aj_1905") ' Adhoc report name
-                txtReportTitle.Text = Aj_714.Aj_919(sqldatareader.Item("aj_2493")) ' Text description for printing in report header
-                txtRptDesc.Text = Aj_714.Aj_919(sqldatareader.Item("aj_603")) ' Text field
-                cmbRptName.Text = Aj_714.Aj_919(sqldatareader.Item("aj_2500")) ' Text report name shares common HrlySumm etc
+                txtReportTitle.Text = RegTools.DbText(sqldatareader.Item("aj_2493")) ' Text description for printing in report header
+                txtRptDesc.Text = RegTools.DbText(sqldatareader.Item("aj_603")) ' Text field
+                cmbRptName.Text = RegTools.DbText(sqldatareader.Item("aj_2500")) ' Text report name shares common HrlySumm etc
 
-                txtReportPath.Text = Aj_714.Aj_919(sqldatareader.Item("aj_2503")) ' where to store the file
+                txtReportPath.Text = RegTools.DbText(sqldatareader.Item("aj_2503")) ' where to store the file
                 chkPlaceOnMenu.Checked = sqldatareader.Item("aj_2957") ' Future menu entry location
                 chkViewReport.Checked = sqldatareader.Item("aj_2510") ' True ViewReport False Export
                 chkIncludeAll.Checked = sqldatareader.Item("aj_2507") ' Flag whether all servers are to be included.
@@ -744,8 +744,8 @@ Public Class Aj_2871 'Export Options
 
                     Dim tmpStr As String
                     Dim value As String
-                    tmpStr = Aj_714.Aj_919(sqldatareader.Item("aj_1311"))
-                    value = Aj_714.Aj_968(Aj_714.szParseString(tmpStr, "aj_128", posn))
+                    tmpStr = RegTools.DbText(sqldatareader.Item("aj_1311"))
+                    value = RegTools.TrimQuotes(RegTools.szParseString(tmpStr, "aj_128", posn))
                     While value <> "aj_46"
                         For j = 0 To lstServers.Items.Count - 1
                             If lstServers.Items(j) = value Then
@@ -754,7 +754,7 @@ Public Class Aj_2871 'Export Options
                             End If
                         Next j
                         posn = posn + 1
-                        value = Aj_714.Aj_968(Aj_714.szParseString(tmpStr, "aj_128", posn))
+                        value = RegTools.TrimQuotes(RegTools.szParseString(tmpStr, "aj_128", posn))
                     End While
                     Call cmdAdd_Click(sender, e)
 
@@ -762,7 +762,7 @@ Public Class Aj_2871 'Export Options
 
                 chkCreatePath.Checked = sqldatareader.Item("aj_2504") ' True = create a time specific directory on a different drive.
 
-                txtWhereClause.Text = Aj_714.Aj_919(sqldatareader.Item("aj_2508")) ' Custom where clause
+                txtWhereClause.Text = RegTools.DbText(sqldatareader.Item("aj_2508")) ' Custom where clause
 
                 If IsDBNull(sqldatareader.Item("aj_2506")) Then ' custom date range
                     ' Loading a custom date range.
@@ -792,7 +792,7 @@ Public Class Aj_2871 'Export Options
             Else
                 ' Report option wasn't found.
                 '
-                Aj_1921.Aj_1953("aj_2511" & szRptName & "aj_2958", Aj_714.PutMsgTypes.gblInfo, 0)
+                Aj_1921.Aj_1953("aj_2511" & szRptName & "aj_2958", RegTools.PutMsgTypes.gblInfo, 0)
                 rId = 0
                 Return False
 
@@ -800,10 +800,10 @@ Public Class Aj_2871 'Export Options
 
         Catch ex As Exception
             rId = 0
-            Aj_1921.Aj_1953("aj_2959" & szRptName & "aj_851" & vbNewLine & ex.Message, Aj_714.PutMsgTypes.gblError, 0)
+            Aj_1921.Aj_1953("aj_2959" & szRptName & "aj_851" & vbNewLine & ex.Message, RegTools.PutMsgTypes.gblError, 0)
             Return False
         Finally
-            Call Aj_714.Aj_913(conn)
+            Call RegTools.CloseDB(conn)
         End Try
 
 
@@ -859,7 +859,7 @@ Public Class Aj_2871 'Export Options
 
     Private Sub cmdTestSQL_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdTestSQL.Click
         If ValidateWhereClause() Then
-            Aj_1921.Aj_1953("aj_2960", Aj_714.PutMsgTypes.gblInfo, 0)
+            Aj_1921.Aj_1953("aj_2960", RegTools.PutMsgTypes.gblInfo, 0)
         End If
     End Sub
 

@@ -11,7 +11,7 @@ Module Aj_2961
     Public gblrptwidth2 As Object = 200
 
 #Region "Write Where Clause With Date Range Script"
-    Public Function Aj_2965(ByVal CurRpt As Aj_1921.Aj_1932, _
+    Public Function Aj_2965(ByVal CurRpt As Aj_1921.Rptinfo, _
                                   ByVal chkIncludeAll As Boolean, _
                                   ByVal szDateRange As String, _
                                   ByVal dtStartDate As Date, _
@@ -24,7 +24,7 @@ Module Aj_2961
         Dim szFirstDelim = "aj_46"
         strWhereClause = "aj_2966"
         szFirstDelim = "aj_1262"
-        strWhereClause = strWhereClause + "aj_1263" & aj_921(CurRpt.rptTblName)
+        strWhereClause = strWhereClause + "aj_1263" & RegTools.BracketName(CurRpt.rptTblName)
 
         If CurRpt.rptServerNeeded And (szServerList <> "aj_46") And (chkIncludeAll = False) Then
             strWhereClause = strWhereClause + "aj_1262" & BuildServerlist(bIncludeServer, szServerList)
@@ -215,9 +215,9 @@ Module Aj_2961
     Public Function Aj_2986(ByVal szPath As String)
         Dim lngPID As Long
 
-        lngPID = Aj_714.Aj_816.Aj_817()
+        lngPID = RegTools.NativeMethods.GetDesktopWindow()
 
-        Aj_714.RunShellExecute("aj_1775", szPath, 0, 0, 1)
+        RegTools.RunShellExecute("aj_1775", szPath, 0, 0, 1)
 
     End Function
 

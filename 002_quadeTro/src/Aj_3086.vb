@@ -13,13 +13,13 @@ Imports System.Text
 ''' via Lg. The outcome is left in Status, ElapsedTime and LogMsgs for the caller.
 ''' </summary>
 Public Class Aj_3086
-        Implements Aj_1106
+        Implements IServerQuery
 
     ''' <summary>
     ''' Raised for every message passed to Lg. Handlers receive this instance as sender and the
     ''' Aj_1618 that wraps the text.
     ''' </summary>
-    Public Event Log As LogEventHandler Implements Aj_1106.Log
+    Public Event Log As LogEventHandler Implements IServerQuery.Log
 
     Private mServer As String
     Private mServerIPAddr As String
@@ -56,7 +56,7 @@ Public Class Aj_3086
     ''' </summary>
     Public LogonID As String
     Public Password As String
-    Private FromAddress As String = Aj_714.g.emAddr
+    Private FromAddress As String = RegTools.g.emAddr
     ''' <summary>
     ''' When its trimmed value differs from the aj_46 lookup, Aj_1335 also sends a test message to
     ''' this address. Otherwise the run ends after the greeting or login.
@@ -74,7 +74,7 @@ Public Class Aj_3086
         Verbose = False
     End Sub
 
-    Public Property Server() As String Implements Aj_1106.Server
+    Public Property Server() As String Implements IServerQuery.Server
         Get
             Server = mServer
         End Get
@@ -83,7 +83,7 @@ Public Class Aj_3086
         End Set
     End Property
 
-    Public Property ServerIPAddr() As String Implements Aj_1106.ServerIPAddr
+    Public Property ServerIPAddr() As String Implements IServerQuery.ServerIPAddr
         Get
             ServerIPAddr = mServerIPAddr
         End Get
@@ -92,31 +92,31 @@ Public Class Aj_3086
         End Set
     End Property
 
-    Public ReadOnly Property ElapsedTime() As Double Implements Aj_1106.ElapsedTime
+    Public ReadOnly Property ElapsedTime() As Double Implements IServerQuery.ElapsedTime
         Get
             ElapsedTime = mElapsedTime
         End Get
     End Property
 
-    Public ReadOnly Property Status() As Char Implements Aj_1106.Status
+    Public ReadOnly Property Status() As Char Implements IServerQuery.Status
         Get
             Status = mStatus
         End Get
     End Property
 
-    Public ReadOnly Property LogMsgs() As ArrayList Implements Aj_1106.LogMsgs
+    Public ReadOnly Property LogMsgs() As ArrayList Implements IServerQuery.LogMsgs
         Get
             LogMsgs = mLogMsgs
         End Get
     End Property
 
-    Public ReadOnly Property rData() As String Implements Aj_1106.rData
+    Public ReadOnly Property rData() As String Implements IServerQuery.rData
         Get
             rData = mrData
         End Get
     End Property
 
-    Public Property MaxWaitTime() As Integer Implements Aj_1106.MaxWaitTime
+    Public Property MaxWaitTime() As Integer Implements IServerQuery.MaxWaitTime
         Get
             MaxWaitTime = mMaxWaitTime
         End Get
@@ -125,7 +125,7 @@ Public Class Aj_3086
         End Set
     End Property
 
-    Public Property Attempts() As Integer Implements Aj_1106.Attempts
+    Public Property Attempts() As Integer Implements IServerQuery.Attempts
         Get
             Attempts = mAttempts
         End Get
@@ -134,7 +134,7 @@ Public Class Aj_3086
         End Set
     End Property
 
-    Public Property Verbose() As Boolean
+    Public Property Verbose() As Boolean Implements IServerQuery.Verbose
         Get
             Verbose = mVerbose
         End Get
@@ -155,7 +155,7 @@ Public Class Aj_3086
     ''' Routes the interface's OnLog through the overridable OnLog, so overrides see
     ''' interface-raised events as well.
     ''' </summary>
-    Private Sub Aj_1106_OnLog(ByVal e As Aj_1618) Implements Aj_1106.OnLog
+    Private Sub Aj_1106_OnLog(ByVal e As Aj_1618) Implements IServerQuery.OnLog
         Me.OnLog(e)
     End Sub
 
@@ -163,7 +163,7 @@ Public Class Aj_3086
     ''' Wraps the text in a new Aj_1618 and raises it through OnLog. Callers check Verbose
     ''' themselves before calling.
     ''' </summary>
-    Private Function Lg(ByVal szMsg As String) As Boolean Implements Aj_1106.Lg
+    Private Function Lg(ByVal szMsg As String) As Boolean Implements IServerQuery.Lg
         Dim e As Aj_1618
 
         e = New Aj_1618(szMsg)
@@ -176,7 +176,7 @@ Public Class Aj_3086
     ''' early Return False paths after the greeting helpers still pass through the Finally block
     ''' that closes the socket.
     ''' </summary>
-    Public Function Aj_1335() As Boolean Implements Aj_1106.Aj_1335
+    Public Function Aj_1335() As Boolean Implements IServerQuery.Execute
         If Verbose Then
             Lg(aj_44.aj_227("aj_3090")) 'Beginning Test.
         End If
@@ -208,7 +208,7 @@ Public Class Aj_3086
         ' For example, a MaxWaitTime of 5000 gives both socket timeouts 5000 ms. A silent server
         ' then makes Receive throw after five seconds, and the outer Catch marks the run 'F'.
         If mMaxWaitTime = 0 Then
-            lMaxWaitTime = Aj_714.g.DefTimeOut
+            lMaxWaitTime = RegTools.g.DefTimeOut
             If Verbose Then Lg(aj_44.aj_227("aj_1343") & lMaxWaitTime & aj_44.aj_227("aj_1344")) '"Using default Timeout of  " & lMaxWaitTime & " ms."
         Else
             lMaxWaitTime = mMaxWaitTime
@@ -233,7 +233,7 @@ Public Class Aj_3086
             If Verbose Then Lg(aj_44.aj_227("aj_1348")) 'Connecting...
             ' Timing starts before Connect. ElapsedTime therefore covers connecting, the banner,
             ' the greeting or login, the optional message and the quit command.
-            StartTime = Timer
+            StartTime = Microsoft.VisualBasic.DateAndTime.Timer
 
             sckTestSocket.Connect(ipEP)
 
@@ -321,7 +321,7 @@ Public Class Aj_3086
             ' Timer counts seconds since midnight, so the difference is scaled to milliseconds. A
             ' start of 36000.5 and an end of 36000.75 give 250 ms. A run that crosses midnight
             ' yields a negative difference, which Math.Max clamps to 0.
-            EndTime = Timer
+            EndTime = Microsoft.VisualBasic.DateAndTime.Timer
             mElapsedTime = Math.Max(EndTime * 1000 - StartTime * 1000, 0)
 
             ' Reached only when every checked reply matched. The result of the quit command is not
@@ -423,7 +423,7 @@ ExitTheTest:
             Return False
         End If
 
-        If Not SendCommand(Aj_714.Aj_1000(LogonID.Trim()), s) Then
+        If Not SendCommand(RegTools.Base64Encode(LogonID.Trim()), s) Then
             mStatus = "F"
             strMsgText = aj_44.aj_227("aj_3110") 'Logon ID transmission failed.
             mLogMsgs.Add(strMsgText)
@@ -439,7 +439,7 @@ ExitTheTest:
         End If
 
         ' The True flag masks the password in the verbose log, and in mLogMsgs if the send fails.
-        If Not SendCommand(Aj_714.Aj_1000(Password.Trim()), s, True) Then
+        If Not SendCommand(RegTools.Base64Encode(Password.Trim()), s, True) Then
             mStatus = "F"
             strMsgText = aj_44.aj_227("aj_3112") 'Logon password transmission failed.
             mLogMsgs.Add(strMsgText)
@@ -576,9 +576,9 @@ ExitTheTest:
         strT1 = szMsg
         iFound = InStr(strT1, vbCrLf)
         Do While iFound > 0
-            ' The Mid statement overwrites the two CRLF characters in place, so the string length
-            ' never changes.
-            Mid(strT1, iFound, 2) = aj_44.aj_227("aj_967") 'If Byte <CR> <LF> is found, then replace.
+            ' The two CRLF characters are cut out and the replacement put in their place, which ends
+            ' the loop also when the replacement is empty.
+            strT1 = Left(strT1, iFound - 1) & aj_44.aj_227("aj_967") & Mid(strT1, iFound + 2) 'If Byte <CR> <LF> is found, then replace.
             iFound = InStr(strT1, vbCrLf)
         Loop
 

@@ -3,7 +3,7 @@
 ''' and return their type's default, False or 0.
 ''' </summary>
 Public Class Aj_373
-    Implements Aj_1089
+    Implements IRecordManager
     'Class for Library.  Currently supports MRU function
 
     'Private member variables for use by this class
@@ -13,18 +13,18 @@ Public Class Aj_373
     Private ID As Int64
     Public Status As Boolean
 
-    Public Function GetById(ByVal ID As Int32) As Boolean Implements Aj_1089.Aj_309
+    Public Function GetById(ByVal ID As Int32) As Boolean Implements IRecordManager.Open
         'Interface method for use when clicking tree or opening from MRU list
         'Required method because all lookup classes use same method
 
     End Function
 
-    Public Function GetByName(ByVal rName As String) As Int32 Implements Aj_1089.Aj_325
+    Public Function GetByName(ByVal rName As String) As Int32 Implements IRecordManager.FindID
         'Interface method for use when adding a new node through the lookup tree
 
     End Function
 
-    Public Function Save(ByVal ID As Int32) As Boolean Implements Aj_1089.Aj_327
+    Public Function Save(ByVal ID As Int32) As Boolean Implements IRecordManager.Save
         'Interface method for use when closing a node text box and after double-click edit
 
     End Function
@@ -33,9 +33,9 @@ Public Class Aj_373
     ''' For ID above 0, runs aj_376 and aj_377 in one transaction, so both take effect or neither
     ''' does. An error rolls back and is shown, and Finally closes the connection either way.
     ''' </summary>
-    Public Function Delete(ByVal ID As Int32) As Boolean Implements Aj_1089.Aj_360
+    Public Function Delete(ByVal ID As Int32) As Boolean Implements IRecordManager.Delete
         'Interface method for use when deleting from the lookup tree.
-        Call Aj_714.Aj_883(conn)
+        Call RegTools.OpenDB(conn)
         sqlcommand.Connection = conn
 
 
@@ -59,22 +59,22 @@ Public Class Aj_373
                 tx.Commit()
             Catch ex As Exception
                 tx.Rollback()
-                Call Aj_1905.Aj_1937(Aj_44.aj_227("aj_365") & ex.Message, Aj_714.PutMsgTypes.gblError, 0)
+                Call Aj_1921.Aj_1953(Aj_44.aj_227("aj_365") & ex.Message, RegTools.PutMsgTypes.gblError, 0)
 
             Finally
-                Call Aj_714.Aj_901(conn)
+                Call RegTools.CloseDB(conn)
             End Try
 
 
         End If
     End Function
 
-    Public Function PopChildren(ByVal obj As Object) As Boolean Implements Aj_1089.Aj_367
+    Public Function PopChildren(ByVal obj As Object) As Boolean Implements IRecordManager.Update
         'Interface method for use when expanding a selected table or tree projItem
 
     End Function
 
-    Public Function GetMRUs(ByVal lv As System.Windows.Forms.ListView) As Boolean Implements Aj_1089.Aj_372
+    Public Function GetMRUs(ByVal lv As System.Windows.Forms.ListView) As Boolean Implements IRecordManager.FillList
         'Interface method for use when expanding the MRU in a tree or table
 
     End Function

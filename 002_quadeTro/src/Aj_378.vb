@@ -4,7 +4,7 @@ Imports System.Data.OleDb
 ''' Class to load, save and delete one queue record at a time through its public fields.
 ''' </summary>
 Public Class Aj_378
-    Implements Aj_1089
+    Implements IRecordManager
     '------------------------------------------------------------------------------
     '	Purpose: Class to define the access to queues
     '------------------------------------------------------------------------------
@@ -32,11 +32,11 @@ Public Class Aj_378
     'Aj_309
     '  Desc: Retreiving the record corresponding to provided ID
     '------------------------------------------------------------------------------
-    Public Function Aj_309(ByVal ID As Integer) As Boolean Implements Aj_1089.Aj_309
+    Public Function Aj_309(ByVal ID As Integer) As Boolean Implements IRecordManager.Open
         Dim strSQLtxt As String
         Dim reader As OleDbDataReader
 
-        Aj_714.Aj_883(conn)
+        RegTools.OpenDB(conn)
 
         strSQLtxt = aj_44.aj_227("aj_385") & ID.ToString
 
@@ -71,7 +71,7 @@ Public Class Aj_378
             Script = aj_44.aj_227("aj_46")
         End If
         reader.Close()
-        Aj_714.Aj_901(conn)
+        RegTools.CloseDB(conn)
 
     End Function
 
@@ -80,12 +80,12 @@ Public Class Aj_378
     'Aj_325
     '  Desc: Retreiving the ID for a given name
     '------------------------------------------------------------------------------
-    Public Function Aj_325(ByVal rName As String) As Integer Implements Aj_1089.Aj_325
+    Public Function Aj_325(ByVal rName As String) As Integer Implements IRecordManager.FindID
         Dim strSQLtxt As String
 
-        Aj_714.Aj_883(conn)
+        RegTools.OpenDB(conn)
 
-        strSQLtxt = aj_44.aj_227("aj_392") & Aj_714.Aj_902(rName)
+        strSQLtxt = aj_44.aj_227("aj_392") & RegTools.QuoteText(rName)
 
         sqlcommand.CommandText = strSQLtxt
         sqlcommand.Connection = conn
@@ -93,7 +93,7 @@ Public Class Aj_378
         ' With duplicate names, only the first row's ID is returned.
         Aj_325 = CInt(sqlcommand.ExecuteScalar())
 
-        Aj_714.Aj_901(conn)
+        RegTools.CloseDB(conn)
 
     End Function
 
@@ -101,22 +101,22 @@ Public Class Aj_378
     'Aj_327
     '  Desc: Creating new Queue or Updating existing over provided ID
     '------------------------------------------------------------------------------
-    Public Function Aj_327(ByVal ID As Integer) As Boolean Implements Aj_1089.Aj_327
+    Public Function Aj_327(ByVal ID As Integer) As Boolean Implements IRecordManager.Save
         Dim intRes As Int64
         Dim strSqlTxt As String
         Try
-            Aj_714.Aj_883(conn)
+            RegTools.OpenDB(conn)
             sqlcommand.Connection = conn
 
             ' An ID of zero or less inserts a new record, and a positive ID updates that record.
             If ID > 0 Then
                 strSqlTxt = aj_44.aj_227("aj_393")
-                strSqlTxt = strSqlTxt & aj_44.aj_227("aj_394") & Aj_714.Aj_902(Name) & aj_44.aj_227("aj_335")
-                strSqlTxt = strSqlTxt & aj_44.aj_227("aj_395") & Aj_714.Aj_902(Addr) & aj_44.aj_227("aj_335")
+                strSqlTxt = strSqlTxt & aj_44.aj_227("aj_394") & RegTools.QuoteText(Name) & aj_44.aj_227("aj_335")
+                strSqlTxt = strSqlTxt & aj_44.aj_227("aj_395") & RegTools.QuoteText(Addr) & aj_44.aj_227("aj_335")
                 strSqlTxt = strSqlTxt & aj_44.aj_227("aj_396") & CStr(Port) & aj_44.aj_227("aj_335")
-                strSqlTxt = strSqlTxt & aj_44.aj_227("aj_397") & Aj_714.Aj_902(Login) & aj_44.aj_227("aj_335")
-                strSqlTxt = strSqlTxt & aj_44.aj_227("aj_398") & Aj_714.Aj_902(Password) & aj_44.aj_227("aj_335")
-                strSqlTxt = strSqlTxt & aj_44.aj_227("aj_399") & Aj_714.Aj_902(Script)
+                strSqlTxt = strSqlTxt & aj_44.aj_227("aj_397") & RegTools.QuoteText(Login) & aj_44.aj_227("aj_335")
+                strSqlTxt = strSqlTxt & aj_44.aj_227("aj_398") & RegTools.QuoteText(Password) & aj_44.aj_227("aj_335")
+                strSqlTxt = strSqlTxt & aj_44.aj_227("aj_399") & RegTools.QuoteText(Script)
                 strSqlTxt = strSqlTxt & aj_44.aj_227("aj_351") & CStr(ID)
 
                 sqlcommand.CommandText = strSqlTxt
@@ -127,7 +127,7 @@ Public Class Aj_378
                 strSqlTxt = strSqlTxt & aj_44.aj_227("aj_401")
                 ' The values go in the order Name, Addr, Port, Login, Password, Script, and the
                 ' column list must follow the same order.
-                strSqlTxt = strSqlTxt & aj_44.aj_227("aj_356") & Aj_714.Aj_902(Name) & aj_44.aj_227("aj_128") & Aj_714.Aj_902(Addr) & aj_44.aj_227("aj_128") & CStr(Port) & aj_44.aj_227("aj_128") & Aj_714.Aj_902(Login) & aj_44.aj_227("aj_128") & Aj_714.Aj_902(Password) & aj_44.aj_227("aj_128") & Aj_714.Aj_902(Script) & aj_44.aj_227("aj_357")
+                strSqlTxt = strSqlTxt & aj_44.aj_227("aj_356") & RegTools.QuoteText(Name) & aj_44.aj_227("aj_128") & RegTools.QuoteText(Addr) & aj_44.aj_227("aj_128") & CStr(Port) & aj_44.aj_227("aj_128") & RegTools.QuoteText(Login) & aj_44.aj_227("aj_128") & RegTools.QuoteText(Password) & aj_44.aj_227("aj_128") & RegTools.QuoteText(Script) & aj_44.aj_227("aj_357")
 
                 sqlcommand.CommandText = strSqlTxt
                 intRes = sqlcommand.ExecuteNonQuery()
@@ -138,11 +138,11 @@ Public Class Aj_378
 
         Catch ex As Exception
             ' Errors are logged and reported through Status instead of being rethrown.
-            Aj_1905.Aj_1937(aj_44.aj_227("aj_402") & ex.Message, Aj_714.PutMsgTypes.gblError, 0)
+            Aj_1921.Aj_1953(aj_44.aj_227("aj_402") & ex.Message, RegTools.PutMsgTypes.gblError, 0)
             Status = False
 
         Finally
-            Aj_714.Aj_901(conn)
+            RegTools.CloseDB(conn)
 
         End Try
     End Function
@@ -152,11 +152,11 @@ Public Class Aj_378
     'Aj_360
     '  Desc: Deleting Queue record from database
     '------------------------------------------------------------------------------
-    Public Function Aj_360(ByVal ID As Integer) As Boolean Implements Aj_1089.Aj_360
+    Public Function Aj_360(ByVal ID As Integer) As Boolean Implements IRecordManager.Delete
         Dim intRes As Int64
         Dim strSqlText As String
 
-        Aj_714.Aj_883(conn)
+        RegTools.OpenDB(conn)
         sqlcommand.Connection = conn
 
         ' An ID of zero or less deletes nothing, though the connection is still opened and closed.
@@ -167,18 +167,18 @@ Public Class Aj_378
             sqlcommand.CommandText = strSqlText
             intRes = sqlcommand.ExecuteNonQuery()
         End If
-        Aj_714.Aj_901(conn)
+        RegTools.CloseDB(conn)
     End Function
 
     '------------------------------------------------------------------------------
     'Aj_367
     '  Desc: Populationg comboBox object with Queue names
     '------------------------------------------------------------------------------
-    Public Function Aj_367(ByVal obj As Object) As Boolean Implements Aj_1089.Aj_367
+    Public Function Aj_367(ByVal obj As Object) As Boolean Implements IRecordManager.Update
         Dim reader As OleDbDataReader
 
         Try
-            Aj_714.Aj_883(conn)
+            RegTools.OpenDB(conn)
             sqlcommand.CommandText = aj_44.aj_227("aj_404")
             sqlcommand.Connection = conn
             reader = sqlcommand.ExecuteReader()
@@ -192,7 +192,7 @@ Public Class Aj_378
             reader.Close()
         Catch ex As Exception
         Finally
-            Aj_714.Aj_901(conn)
+            RegTools.CloseDB(conn)
         End Try
     End Function
 
@@ -200,7 +200,7 @@ Public Class Aj_378
     'Aj_372
     '  Desc: Populationg listView object with Queue names
     '------------------------------------------------------------------------------
-    Public Function Aj_372(ByVal lv As ListView) As Boolean Implements Aj_1089.Aj_372
+    Public Function Aj_372(ByVal lv As ListView) As Boolean Implements IRecordManager.FillList
 
     End Function
 

@@ -80,13 +80,13 @@ Public Class Aj_48
     Private Function ValidateData() As Boolean
 
         If Me.chkHistory.Checked = False And Me.chkResource.Checked = False Then
-            Aj_1905.Aj_1937("You must enable at East one event file selection.", Aj_714.PutMsgTypes.gblInfo, 0)
+            Aj_1921.Aj_1953("You must enable at East one event file selection.", RegTools.PutMsgTypes.gblInfo, 0)
             Me.chkHistory.Focus()
             Return False
         End If
 
         If Me.txtArchiveFileName.Text.ToString.Trim = "" Then
-            Aj_1905.Aj_1937("You must enter an archive file.", Aj_714.PutMsgTypes.gblInfo, 0)
+            Aj_1921.Aj_1953("You must enter an archive file.", RegTools.PutMsgTypes.gblInfo, 0)
             Me.txtArchiveFileName.Focus()
             Return False
         End If
@@ -104,7 +104,7 @@ Public Class Aj_48
         msg += "This function cannot be Undone!  Be Sure File does not already exist!  Continue?"
 
 
-        If Aj_1905.Aj_1937(msg, Aj_714.PutMsgTypes.gblCancelOk, 0) <> MsgBoxResult.Ok Then Return False
+        If Aj_1921.Aj_1953(msg, RegTools.PutMsgTypes.gblCancelOk, 0) <> MsgBoxResult.Ok Then Return False
         Return True
 
     End Function
@@ -146,7 +146,7 @@ Public Class Aj_48
         If Me.RecsOut > 0 Then 'Reload 
             Me.ReloadLog()
         End If
-        Aj_1905.Aj_1937("Purge Complete, " & Me.RecsOut & " Resource Event Log records archived.", Aj_714.PutMsgTypes.gblInfo, 0)
+        Aj_1921.Aj_1953("Purge Complete, " & Me.RecsOut & " Resource Event Log records archived.", RegTools.PutMsgTypes.gblInfo, 0)
 
 
         Return True
@@ -161,16 +161,16 @@ Public Class Aj_48
             fs = New System.IO.FileStream(Me.txtArchiveFileName.Text.ToString, System.IO.FileMode.Create, System.IO.FileAccess.Write)
             txtfs = New System.IO.StreamWriter(fs)
         Catch exc As Exception
-            Aj_1905.Aj_1937("Unable to initialize file system, " & exc.Message, Aj_714.PutMsgTypes.gblError, 0)
+            Aj_1921.Aj_1953("Unable to initialize file system, " & exc.Message, RegTools.PutMsgTypes.gblError, 0)
             Return False
         End Try
 
-        If Not Aj_714.Aj_883(Me.conn) Then Return False
+        If Not RegTools.OpenDB(Me.conn) Then Return False
         Dim dr As OleDb.OleDbDataReader
         ' The cutoff keeps the time of day, e.g. 30 days selects rows dated before this moment
         ' 30 days ago; the spin range is 30 to 360 in steps of 15.
         Dim dtRetire As Date = DateAdd(DateInterval.Day, Convert.ToDouble(Me.spinResourceAge.Value * -1), Now)
-        Dim sql As String = "select * from wksource where wksource.wksrctypeid <> " & Aj_714.Aj_902("S") & " and wksordate < ?"
+        Dim sql As String = "select * from wksource where wksource.wksrctypeid <> " & RegTools.QuoteText("S") & " and wksordate < ?"
         Try
             'submit query to OLEDB data source
             Me.sqlCommand.CommandText = sql
@@ -191,7 +191,7 @@ Public Class Aj_48
 
         Catch exc As Exception
             ' catch all other exceptions
-            Aj_1905.Aj_1937(exc.Message, Aj_714.PutMsgTypes.gblError, 0)
+            Aj_1921.Aj_1953(exc.Message, RegTools.PutMsgTypes.gblError, 0)
             Return False
 
         Finally
@@ -200,7 +200,7 @@ Public Class Aj_48
                 dr.Close()
             End If
 
-            Aj_714.Aj_901(Me.conn)
+            RegTools.CloseDB(Me.conn)
             Me.txtfs.Close()
             Me.fs.Close()
 
@@ -223,8 +223,6 @@ Public Class Aj_48
 
     Private Function PurgeTestRecords() As Boolean
 
-        Dim cLast As Integer = 0
-        Dim objTstEvt As New Aj_405(Aj_1905.gblTree, "A")
         Dim rtfs As IO.StreamReader
 
         Try
@@ -242,17 +240,11 @@ Public Class Aj_48
 
             For i As Integer = 0 To Me.ResTestPurged - 1
                 szLine = rtfs.ReadLine()
-                ' With a limit of cTest + 2, Split keeps the wanted column whole and lumps the
-                ' rest into the last element, e.g. cTest = 2 on "a,b,7,x,y" gives a, b, 7,
+                ' With a limit of cID + 2, Split keeps the wanted column whole and lumps the
+                ' rest into the last element, e.g. cID = 2 on "a,b,7,x,y" gives a, b, 7,
                 ' "x,y".
-                acols = Split(szLine, ",", cTest + 2, CompareMethod.Text)
-                ' Aj_360 is called only when the Evthid changes from the previous line, so
-                ' consecutive rows with the same id are passed once; Val gives 0 for text that
-                ' is not a number.
-                If Val(acols(cTest)) <> cLast Then
-                    objTstEvt.Aj_360(Val(acols(cTest)))
-                    cLast = Val(acols(cTest))
-                End If
+                acols = Split(szLine, ",", cID + 2, CompareMethod.Text)
+                DeleteArchivedRow("wksource", Val(acols(cID)))
                 Me.IncPBar((Me.ResTestPurged + (i + 1)) \ 2)
             Next
 
@@ -277,17 +269,17 @@ Public Class Aj_48
             End If
             Me.txtfs = New System.IO.StreamWriter(fs)
         Catch exc As Exception
-            Aj_1905.Aj_1937("Unable to initialize file system, " & exc.Message, Aj_714.PutMsgTypes.gblError, 0)
+            Aj_1921.Aj_1953("Unable to initialize file system, " & exc.Message, RegTools.PutMsgTypes.gblError, 0)
             Return False
         End Try
 
-        If Not Aj_714.Aj_883(Me.conn) Then Return False
+        If Not RegTools.OpenDB(Me.conn) Then Return False
         Dim dr As OleDb.OleDbDataReader
         Dim dtRetire As Date = DateAdd(DateInterval.Day, Convert.ToDouble(Me.spinHistAge.Value * -1), Now)
 
         Dim sql As String = "select * from wksourcehistory where wksordate < ?"
         If Not chkInclFail.Checked Then _
-            sql &= " and wksrctypeid <> " & Aj_714.Aj_902("P")  'Only successes
+            sql &= " and wksrctypeid <> " & RegTools.QuoteText("P")  'Only successes
 
         Try
             'submit query to OLEDB data source
@@ -307,7 +299,7 @@ Public Class Aj_48
 
         Catch exc As Exception
             ' catch all other exceptions
-            Aj_1905.Aj_1937(exc.Message, Aj_714.PutMsgTypes.gblError, 0)
+            Aj_1921.Aj_1953(exc.Message, RegTools.PutMsgTypes.gblError, 0)
             Return False
 
         Finally
@@ -316,7 +308,7 @@ Public Class Aj_48
                 dr.Close()
             End If
 
-            Aj_714.Aj_901(Me.conn)
+            RegTools.CloseDB(Me.conn)
             Me.txtfs.Close()
             Me.fs.Close()
 
@@ -333,7 +325,6 @@ Public Class Aj_48
     End Function
     Private Function PurgeHistoryRecords() As Boolean
 
-        Dim objTstEvt As New Aj_373
         Dim rtfs As IO.StreamReader
 
         Try
@@ -359,7 +350,7 @@ Public Class Aj_48
             For i1 As Integer = i To Me.RecsOut - 1
                 szLine = rtfs.ReadLine
                 acols = Split(szLine, ",", cID + 2, CompareMethod.Text)
-                objTstEvt.Aj_360(Val(acols(cID)))
+                DeleteArchivedRow("wksourcehistory", Val(acols(cID)))
                 Me.IncPBar((Me.ResTestPurged + Me.RecsOut + (i1 + 1)) \ 2)
             Next
 
@@ -371,6 +362,22 @@ Public Class Aj_48
             Me.fs.Close()
         End Try
     End Function
+    ''' <summary>
+    ''' Deletes the archived row whose wksourceid is ID from szTable, so each exported row is
+    ''' removed once.
+    ''' </summary>
+    Private Sub DeleteArchivedRow(ByVal szTable As String, ByVal ID As Integer)
+        If Not RegTools.OpenDB(Me.conn) Then Exit Sub
+        Try
+            Me.sqlCommand.CommandText = "delete from " & szTable & " where wksourceid = ?"
+            Me.sqlCommand.Connection = Me.conn
+            Me.sqlCommand.Parameters.Clear()
+            Me.sqlCommand.Parameters.Add("wksourceid", OleDb.OleDbType.Integer).Value = ID
+            Me.sqlCommand.ExecuteNonQuery()
+        Finally
+            RegTools.CloseDB(Me.conn)
+        End Try
+    End Sub
     Private Function ExportRecord(ByVal dr As OleDb.OleDbDataReader) As Boolean
 
         Dim output As String = ""
@@ -388,10 +395,10 @@ Public Class Aj_48
         Try
             'write the data
             For i = 0 To dr.FieldCount - 2
-                output &= Me.StripComma(Aj_714.Aj_907(dr(i).ToString())) & ","
+                output &= Me.StripComma(RegTools.DbText(dr(i).ToString())) & ","
             Next
-            output &= Me.StripComma(Aj_714.Aj_907(dr(dr.FieldCount - 1).ToString()))
-            Me.txtfs.WriteLine(Aj_714.Aj_954(output))
+            output &= Me.StripComma(RegTools.DbText(dr(dr.FieldCount - 1).ToString()))
+            Me.txtfs.WriteLine(RegTools.ReplaceCrLf(output))
 
             Me.RecsOut += 1
             ' Progress is scaled so export fills half of each share and purge the other half,
@@ -399,7 +406,7 @@ Public Class Aj_48
             ' 200 (100%); values past ApproxCount are clamped in IncPBar.
             Me.IncPBar(((Me.ResTestPurged * 2) + Me.RecsOut) \ 2)
         Catch exc As Exception
-            Aj_1905.Aj_1937("Export Failed:" & exc.Message, Aj_714.PutMsgTypes.gblError, 0)
+            Aj_1921.Aj_1953("Export Failed:" & exc.Message, RegTools.PutMsgTypes.gblError, 0)
         End Try
 
         Return True
@@ -472,12 +479,12 @@ Public Class Aj_48
         Me.PrgFrame.Visible = True
         Me.lblProgress.Text = "Preparing Database and Files..."
         Application.DoEvents()
-        If Not Aj_714.Aj_883(Me.conn) Then Return False
+        If Not RegTools.OpenDB(Me.conn) Then Return False
         If Me.chkResource.Checked Then
             Dim dtRetire As DateTime = DateAdd(DateInterval.Day, Convert.ToDouble(Me.spinResourceAge.Value * -1), Now)
             ' These counts must use the same conditions as the export queries, or the bar
             ' scale no longer matches the rows exported.
-            Dim SelectSQL As String = "select count(*) from wksource where wksource.wksrctypeid <> " & Aj_714.Aj_902("S") & " and wksordate < ?"
+            Dim SelectSQL As String = "select count(*) from wksource where wksource.wksrctypeid <> " & RegTools.QuoteText("S") & " and wksordate < ?"
             Me.sqlCommand.CommandText = SelectSQL
             Me.sqlCommand.Connection = Me.conn
             Me.sqlCommand.Parameters.Clear()
@@ -487,14 +494,14 @@ Public Class Aj_48
         If Me.chkHistory.Checked Then
             Dim dtRetire As DateTime = DateAdd(DateInterval.Day, Convert.ToDouble(Me.spinHistAge.Value * -1), Now)
             Dim SelectSQL As String = "select count(*) from wksourcehistory where wksordate < ?"
-            If Not Me.chkInclFail.Checked Then SelectSQL &= " and wksrctypeid <> " & Aj_714.Aj_902("P")
+            If Not Me.chkInclFail.Checked Then SelectSQL &= " and wksrctypeid <> " & RegTools.QuoteText("P")
             Me.sqlCommand.CommandText = SelectSQL
             Me.sqlCommand.Connection = Me.conn
             Me.sqlCommand.Parameters.Clear()
             Me.sqlCommand.Parameters.Add("wksordate", OleDb.OleDbType.Date).Value = dtRetire
             Me.ApproxCount += Me.sqlCommand.ExecuteScalar()
         End If
-        Aj_714.Aj_901(Me.conn)
+        RegTools.CloseDB(Me.conn)
     End Function
 
     Private Sub IncPBar(ByVal cCount As Integer)
@@ -524,7 +531,7 @@ Public Class Aj_48
 
         ' The title-bar close is not covered by MarkControls, so closing is refused here until
         ' the run ends.
-        If Me.PurgeRunning Then e.Cancel = True Else Aj_1905.Epilogue(Me)
+        If Me.PurgeRunning Then e.Cancel = True Else Aj_1921.Epilogue(Me)
 
     End Sub
 
@@ -552,7 +559,7 @@ Public Class Aj_48
 #Region " Protected Procedures "
 
     Private Sub Archive_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Aj_1905.Prologue(Me)
+        Aj_1921.Prologue(Me)
 
         ' Month and day are not zero-padded, so month 1 day 12 and month 11 day 2 give the
         ' same name; no extension is added here.
@@ -563,7 +570,7 @@ Public Class Aj_48
 
     Private Sub ReloadLog()
         Application.DoEvents()
-        Aj_1905.obnetoMainref.LoadLog(True)   'do reload of message log after deletion completes
+        Aj_1921.obnetoMainref.LoadLog(True)   'do reload of message log after deletion completes
     End Sub
 #End Region
 

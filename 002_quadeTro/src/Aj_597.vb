@@ -10,7 +10,7 @@ Imports System.Data.OleDb
 ''' exact tag.
 ''' </summary>
 Public Class Aj_597
-    Implements Aj_1089
+    Implements IRecordManager
 
 #Region "Module Level Variables"
     Private connResources As New OleDbConnection
@@ -32,7 +32,7 @@ Public Class Aj_597
     Public Sub New(ByVal t As System.Windows.Forms.TreeNode)
         Dim tNode2 As System.Windows.Forms.TreeNode
 
-        Call Aj_883(connResources)
+        Call OpenDB(connResources)
 
         tNode = t
         sqlCommandResources.CommandText = aj_227("aj_600")
@@ -49,15 +49,15 @@ Public Class Aj_597
             Call tNode.Nodes.Add(tNode2)
         Loop
         myReaderResources.Close()
-        Aj_901(connResources)
+        CloseDB(connResources)
         tview.Sorted = True
         tview.EndUpdate()
     End Sub
 
 #Region "Public Functions"
-    Public Function Aj_309(ByVal ID As Integer) As Boolean Implements Aj_1089.Aj_309
+    Public Function Aj_309(ByVal ID As Integer) As Boolean Implements IRecordManager.Open
 
-        Call Aj_883(connResources)
+        Call OpenDB(connResources)
         sqlCommandResources.CommandText = aj_227("aj_601") & CStr(ID)
         sqlCommandResources.Connection = connResources
 
@@ -65,7 +65,7 @@ Public Class Aj_597
 
         If myReaderResources.Read Then
             Me.Status = True
-            ID = VB.CInt(myReaderResources.Item(aj_227("aj_308")).ToString)
+            ID = CInt(myReaderResources.Item(aj_227("aj_308")).ToString)
             Me.Server = myReaderResources.Item(aj_227("aj_514")).ToString
             Me.Location = myReaderResources.Item(aj_227("aj_602")).ToString
             Me.Description = myReaderResources.Item(aj_227("aj_603")).ToString
@@ -77,17 +77,17 @@ Public Class Aj_597
             Me.Description = aj_227("aj_46")
         End If
         myReaderResources.Close()
-        Aj_901(connResources)
+        CloseDB(connResources)
 
     End Function
 
-    Public Function Aj_325(ByVal rName As String) As Integer Implements Aj_1089.Aj_325
+    Public Function Aj_325(ByVal rName As String) As Integer Implements IRecordManager.FindID
 
-        Call Aj_883(connResources)
-        sqlCommandResources.CommandText = aj_227("aj_604") & Aj_902(rName)
+        Call OpenDB(connResources)
+        sqlCommandResources.CommandText = aj_227("aj_604") & QuoteText(rName)
         sqlCommandResources.Connection = connResources
-        Aj_325 = VB.CInt(sqlCommandResources.ExecuteScalar)
-        Aj_901(connResources)
+        Aj_325 = CInt(sqlCommandResources.ExecuteScalar)
+        CloseDB(connResources)
     End Function
 
     ''' <summary>
@@ -95,27 +95,27 @@ Public Class Aj_597
     ''' the user chooses between updating it and cancelling, so a duplicate is not inserted. ID
     ''' above 0 updates that row and refreshes the matching tree node and list item.
     ''' </summary>
-    Public Function Aj_327(ByVal ID As Integer) As Boolean Implements Aj_1089.Aj_327
+    Public Function Aj_327(ByVal ID As Integer) As Boolean Implements IRecordManager.Save
         Dim tNode2 As System.Windows.Forms.TreeNode
         Dim qryStr As String
         Dim lRecordsAffected As Long
 
         Dim tview As System.Windows.Forms.TreeView = tNode.TreeView
 
-        Call Aj_883(connResources)
+        Call OpenDB(connResources)
         sqlCommandResources.Connection = connResources
         If ID = 0 Then
-            sqlCommandResources.CommandText = aj_227("aj_605") & Aj_902(Server)
+            sqlCommandResources.CommandText = aj_227("aj_605") & QuoteText(Server)
             ' With Option Strict Off, a query that returns no row gives Nothing, which becomes 0
             ' here, so the insert branch runs.
             ID = sqlCommandResources.ExecuteScalar
             If ID > 0 Then
-                If Aj_1937(aj_227("aj_606") & vbCrLf _
+                If Aj_1953(aj_227("aj_606") & vbCrLf _
                     & aj_227("aj_332"), PutMsgTypes.gblCancelOk, 0) <> vbOK Then
                     ID = 0
                     ' Aj_901 is called on every exit path that follows Aj_883, including both
                     ' Catch blocks.
-                    Aj_901(connResources)
+                    CloseDB(connResources)
                     Return False
                 End If
             End If
@@ -123,16 +123,16 @@ Public Class Aj_597
 
         If ID > 0 Then
             qryStr = aj_227("aj_607")
-            qryStr = qryStr & aj_227("aj_608") & Aj_902(Server) & aj_227("aj_335")
-            qryStr = qryStr & aj_227("aj_609") & Aj_902(Location) & aj_227("aj_335")
-            qryStr = qryStr & aj_227("aj_610") & Aj_902(Description)
+            qryStr = qryStr & aj_227("aj_608") & QuoteText(Server) & aj_227("aj_335")
+            qryStr = qryStr & aj_227("aj_609") & QuoteText(Location) & aj_227("aj_335")
+            qryStr = qryStr & aj_227("aj_610") & QuoteText(Description)
             qryStr = qryStr & aj_227("aj_351") & ID
             sqlCommandResources.CommandText = qryStr
             Try
                 lRecordsAffected = sqlCommandResources.ExecuteNonQuery
             Catch e As System.Exception
-                Call Aj_1937(aj_227("aj_352") & e.Message, PutMsgTypes.gblError, 0)
-                Aj_901(connResources)
+                Call Aj_1953(aj_227("aj_352") & e.Message, PutMsgTypes.gblError, 0)
+                CloseDB(connResources)
                 Return False
             End Try
             'Update Existing Treenode
@@ -155,7 +155,7 @@ Public Class Aj_597
                 Dim lItemX As System.Windows.Forms.ListViewItem
                 For Each lItemX In gbllDisplay.Items
                     ' Mid from position 2 drops the "R" prefix, so "R17" becomes 17.
-                    If VB.CInt(VB.Mid(lItemX.Tag.ToString, 2)) = ID.ToString Then
+                    If CInt(VB.Mid(lItemX.Tag.ToString, 2)) = ID.ToString Then
                         lItemX.SubItems(1).Text = Location
                         lItemX.SubItems(2).Text = Description
                         ' Only a changed item text needs a re-sort. Location and description are
@@ -175,15 +175,15 @@ Public Class Aj_597
             'Insert into resources
             qryStr = aj_227("aj_611")
             qryStr = qryStr & aj_227("aj_612")
-            qryStr = qryStr & aj_227("aj_356") & Aj_902(Server) & aj_227("aj_128") _
-                & Aj_902(Location) & aj_227("aj_128") & Aj_902(Description) _
+            qryStr = qryStr & aj_227("aj_356") & QuoteText(Server) & aj_227("aj_128") _
+                & QuoteText(Location) & aj_227("aj_128") & QuoteText(Description) _
                 & aj_227("aj_357")
             sqlCommandResources.CommandText = qryStr
             Try
                 lRecordsAffected = sqlCommandResources.ExecuteNonQuery
             Catch e As System.Exception
-                Call Aj_1937(aj_227("aj_352") & e.Message, PutMsgTypes.gblError, 0)
-                Aj_901(connResources)
+                Call Aj_1953(aj_227("aj_352") & e.Message, PutMsgTypes.gblError, 0)
+                CloseDB(connResources)
                 Return False
             End Try
             ' The new row's key comes from this read-back row, not from the insert itself.
@@ -197,14 +197,14 @@ Public Class Aj_597
                 tNode2.Tag = "R" & drRes.Item(aj_227("aj_308")).ToString
                 Call tNode.Nodes.Add(tNode2)
                 tview.EndUpdate()
-                ID = VB.CInt(drRes.Item(aj_227("aj_308")).ToString)
+                ID = CInt(drRes.Item(aj_227("aj_308")).ToString)
                 If gblcSelectedType = "R" Then
                     Call AddItemToList(gbllDisplay, drRes) 'Add Child to lView
                     gbllDisplay.Sort()
                 End If
             End If
         End If
-        Call Aj_901(connResources)
+        Call CloseDB(connResources)
         Return True
     End Function
 
@@ -213,7 +213,7 @@ Public Class Aj_597
     ''' share one transaction. On any exception it rolls back, reports the error and returns False.
     ''' Finally still runs on that Return.
     ''' </summary>
-    Public Function Aj_360(ByVal ID As Integer) As Boolean Implements Aj_1089.Aj_360
+    Public Function Aj_360(ByVal ID As Integer) As Boolean Implements IRecordManager.Delete
         Dim tNode2 As System.Windows.Forms.TreeNode
         Dim qryStr As String
         Dim lRecordsAffected As Long
@@ -221,7 +221,7 @@ Public Class Aj_597
         Dim tview As System.Windows.Forms.TreeView = tNode.TreeView
         If ID > 0 Then
 
-            Call Aj_883(connResources)
+            Call OpenDB(connResources)
             sqlCommandResources.Connection = connResources
 
             Dim resTrans As OleDbTransaction = connResources.BeginTransaction
@@ -239,20 +239,20 @@ Public Class Aj_597
                 sqlCommandResources.Connection = connResources
                 Dim myReaderResources As OleDbDataReader = sqlCommandResources.ExecuteReader()
 
-                Dim tRes As Aj_405 = New Aj_405(gblTree, "A")
+                Dim tRes As clsTests_Active = New clsTests_Active(gblTree, "A")
                 Do While myReaderResources.Read
                     Status = True
-                    Dim lResID As Long = VB.CInt(myReaderResources.Item(aj_227("aj_308")).ToString)
-                    tRes.Aj_360(CInt(lResID))
+                    Dim lResID As Long = CInt(myReaderResources.Item(aj_227("aj_308")).ToString)
+                    tRes.DeleteTest(CInt(lResID))
                 Loop
                 myReaderResources.Close()
                 resTrans.Commit()
             Catch e As System.Exception
                 resTrans.Rollback()
-                Call Aj_1937(aj_227("aj_365") & e.Message, PutMsgTypes.gblError, 0)
+                Call Aj_1953(aj_227("aj_365") & e.Message, PutMsgTypes.gblError, 0)
                 Return False
             Finally
-                Call Aj_901(connResources)
+                Call CloseDB(connResources)
             End Try
 
             'Now delete from treenode
@@ -282,7 +282,7 @@ Public Class Aj_597
     ''' obj is late-bound, so any object with an add method accepting a string works. An object
     ''' without one fails at run time.
     ''' </summary>
-    Public Function Aj_367(ByVal obj As Object) As Boolean Implements Aj_1089.Aj_367
+    Public Function Aj_367(ByVal obj As Object) As Boolean Implements IRecordManager.Update
         Dim tNode2 As System.Windows.Forms.TreeNode
         For Each tNode2 In tNode.Nodes
             obj.add(tNode2.Text)
@@ -293,9 +293,9 @@ Public Class Aj_597
     ''' <summary>
     ''' Appends items without clearing the list first.
     ''' </summary>
-    Public Function Aj_372(ByVal lv As System.Windows.Forms.ListView) As Boolean Implements Aj_1089.Aj_372
+    Public Function Aj_372(ByVal lv As System.Windows.Forms.ListView) As Boolean Implements IRecordManager.FillList
 
-        Call Aj_883(connResources)
+        Call OpenDB(connResources)
         sqlCommandResources.CommandText = aj_227("aj_618")
         sqlCommandResources.Connection = connResources
 
@@ -305,7 +305,7 @@ Public Class Aj_597
         Loop
 
         myReaderResources.Close()
-        Aj_901(connResources)
+        CloseDB(connResources)
     End Function
 
 #End Region

@@ -8,7 +8,7 @@ Imports System.Data.OleDb
 ''' </summary>
 Public Class Aj_619
 
-    Implements Aj_1089
+    Implements IRecordManager
 
 #Region "Module Level Variables"
 
@@ -68,7 +68,7 @@ Public Class Aj_619
     ''' for example a DBNull into CInt, keeps its default (DefTimeOut 5000, emPort 25, emTimeOut
     ''' 60), and the remaining fields still load.
     ''' </summary>
-    Public Function Aj_309(ByVal ID As Integer) As Boolean Implements Aj_1089.Aj_309
+    Public Function Aj_309(ByVal ID As Integer) As Boolean Implements IRecordManager.Open
 
         ID = 1
         WebSite = aj_227("aj_46")
@@ -94,7 +94,7 @@ Public Class Aj_619
         TSProxy = 0
         FTPAnonPW = aj_227("aj_46")
 
-        Call Aj_883(connStatic)
+        Call OpenDB(connStatic)
         sqlCommandStatic.CommandText = aj_227("aj_643")
         sqlCommandStatic.Connection = connStatic
         Dim myReaderStatic As OleDbDataReader
@@ -136,7 +136,7 @@ Public Class Aj_619
         On Error GoTo 0
 
         myReaderStatic.Close()
-        Call Aj_901(connStatic)
+        Call CloseDB(connStatic)
 
         ' Proxies is replaced by a new collection on every load, so entries from an earlier load
         ' are discarded.
@@ -149,7 +149,7 @@ Public Class Aj_619
     ''' <summary>
     ''' Always 1 whatever the name. The second statement in Aj_327 also targets key 1.
     ''' </summary>
-    Public Function Aj_325(ByVal szName As String) As Integer Implements Aj_1089.Aj_325
+    Public Function Aj_325(ByVal szName As String) As Integer Implements IRecordManager.FindID
 
         Return 1
     End Function
@@ -158,54 +158,54 @@ Public Class Aj_619
     ''' ID above 0 updates that row; otherwise a row is inserted. No handler is set here, so a
     ''' failing statement raises to the caller before the second statement runs.
     ''' </summary>
-    Public Function Aj_327(ByVal ID As Integer) As Boolean Implements Aj_1089.Aj_327
+    Public Function Aj_327(ByVal ID As Integer) As Boolean Implements IRecordManager.Save
 
-        Call Aj_883(connStatic)
+        Call OpenDB(connStatic)
         sqlCommandStatic.Connection = connStatic
 
         Dim lRecordsAffected As Long
         Dim szAction As String
         If ID > 0 Then
             szAction = aj_227("aj_664")
-            szAction = szAction & aj_227("aj_665") & Aj_902(WebSite) & aj_227("aj_335")
+            szAction = szAction & aj_227("aj_665") & QuoteText(WebSite) & aj_227("aj_335")
             szAction = szAction & aj_227("aj_666") & CStr(DefTimeOut) & aj_227("aj_335")
             szAction = szAction & aj_227("aj_667") & CStr(LogLength) & aj_227("aj_335")
             szAction = szAction & aj_227("aj_668") & CStr(MaxLogLength) & aj_227("aj_335")
             ' CStr of a Boolean gives the words "True" or "False", which go into the statement
             ' text as they are.
             szAction = szAction & aj_227("aj_669") & CStr(DateDispUTC) & aj_227("aj_335")
-            szAction = szAction & aj_227("aj_670") & Aj_902(emServer) & aj_227("aj_335")
-            szAction = szAction & aj_227("aj_671") & Aj_902(emAddr) & aj_227("aj_335")
+            szAction = szAction & aj_227("aj_670") & QuoteText(emServer) & aj_227("aj_335")
+            szAction = szAction & aj_227("aj_671") & QuoteText(emAddr) & aj_227("aj_335")
             szAction = szAction & aj_227("aj_672") & CStr(emUseCDO) & aj_227("aj_335")
             szAction = szAction & aj_227("aj_673") & CStr(emUseLogon) & aj_227("aj_335")
-            szAction = szAction & aj_227("aj_674") & Aj_902(emAccount) & aj_227("aj_335")
-            szAction = szAction & aj_227("aj_675") & Aj_902(emPassword) & aj_227("aj_335")
+            szAction = szAction & aj_227("aj_674") & QuoteText(emAccount) & aj_227("aj_335")
+            szAction = szAction & aj_227("aj_675") & QuoteText(emPassword) & aj_227("aj_335")
             szAction = szAction & aj_227("aj_676") & CStr(emUseSPA) & aj_227("aj_335")
             szAction = szAction & aj_227("aj_677") & CStr(emPort) & aj_227("aj_335")
             szAction = szAction & aj_227("aj_678") & CStr(emSecure) & aj_227("aj_335")
             szAction = szAction & aj_227("aj_679") & CStr(emTimeOut) & aj_227("aj_335")
-            szAction = szAction & aj_227("aj_680") & Aj_902(TimeServer1) & aj_227("aj_335")
-            szAction = szAction & aj_227("aj_681") & Aj_902(TimeServer2) & aj_227("aj_335")
+            szAction = szAction & aj_227("aj_680") & QuoteText(TimeServer1) & aj_227("aj_335")
+            szAction = szAction & aj_227("aj_681") & QuoteText(TimeServer2) & aj_227("aj_335")
             szAction = szAction & aj_227("aj_682") & CStr(TimeSyncFreq) & aj_227("aj_335")
             szAction = szAction & aj_227("aj_683") & CStr(TSProxy) & aj_227("aj_335")
-            szAction = szAction & aj_227("aj_684") & Aj_902(FTPAnonPW) & aj_227("aj_137")
+            szAction = szAction & aj_227("aj_684") & QuoteText(FTPAnonPW) & aj_227("aj_137")
             szAction = szAction & aj_227("aj_351") & CStr(ID)
         Else
             szAction = aj_227("aj_354")
             szAction = szAction & aj_227("aj_685")
-            szAction = szAction & aj_227("aj_356") & Aj_902(WebSite) & aj_227("aj_128") & CStr(DefTimeOut) & aj_227("aj_128") _
+            szAction = szAction & aj_227("aj_356") & QuoteText(WebSite) & aj_227("aj_128") & CStr(DefTimeOut) & aj_227("aj_128") _
                                 & CStr(LogLength) & aj_227("aj_128") & CStr(MaxLogLength) & aj_227("aj_128") _
                                 & CStr(DateDispUTC) & aj_227("aj_128") _
-                                & Aj_902(emServer) & aj_227("aj_128") & Aj_902(emAddr) & aj_227("aj_128") & CStr(emUseCDO) _
+                                & QuoteText(emServer) & aj_227("aj_128") & QuoteText(emAddr) & aj_227("aj_128") & CStr(emUseCDO) _
                                 & aj_227("aj_128") _
-                                & CStr(emUseLogon) & aj_227("aj_128") & Aj_902(emAccount) & aj_227("aj_128") _
-                                & Aj_902(emPassword) & aj_227("aj_128") _
+                                & CStr(emUseLogon) & aj_227("aj_128") & QuoteText(emAccount) & aj_227("aj_128") _
+                                & QuoteText(emPassword) & aj_227("aj_128") _
                                 & CStr(emUseSPA) & aj_227("aj_128") & CStr(emPort) & aj_227("aj_128") _
                                 & CStr(emSecure) & aj_227("aj_128") _
                                 & CStr(emTimeOut) & aj_227("aj_128") _
-                                & Aj_902(TimeServer1) & aj_227("aj_128") & Aj_902(TimeServer2) & aj_227("aj_128") _
+                                & QuoteText(TimeServer1) & aj_227("aj_128") & QuoteText(TimeServer2) & aj_227("aj_128") _
                                 & CStr(TimeSyncFreq) _
-                                & aj_227("aj_128") & CStr(TSProxy) & aj_227("aj_128") & Aj_902(FTPAnonPW) & aj_227("aj_357")
+                                & aj_227("aj_128") & CStr(TSProxy) & aj_227("aj_128") & QuoteText(FTPAnonPW) & aj_227("aj_357")
         End If
         sqlCommandStatic.CommandText = szAction
         lRecordsAffected = sqlCommandStatic.ExecuteNonQuery()
@@ -218,13 +218,13 @@ Public Class Aj_619
         sqlCommandStatic.CommandText = szAction
         lRecordsAffected = sqlCommandStatic.ExecuteNonQuery()
 
-        Call Aj_901(connStatic)
+        Call CloseDB(connStatic)
         g.Refresh()
 
         Return True
     End Function
 
-    Public Function Aj_360(ByVal ID As Integer) As Boolean Implements Aj_1089.Aj_360
+    Public Function Aj_360(ByVal ID As Integer) As Boolean Implements IRecordManager.Delete
         ' Settings cannot be deleted. This always raises an error.
         Err.Raise(-2147221503, aj_227("aj_688"))
     End Function
@@ -233,7 +233,7 @@ Public Class Aj_619
     ''' <summary>
     ''' Does nothing and returns False.
     ''' </summary>
-    Public Function Aj_367(ByVal obj As Object) As Boolean Implements Aj_1089.Aj_367
+    Public Function Aj_367(ByVal obj As Object) As Boolean Implements IRecordManager.Update
         'dummy to keep calling classes happy
 
     End Function
@@ -241,7 +241,7 @@ Public Class Aj_619
     ''' <summary>
     ''' Does nothing and returns False.
     ''' </summary>
-    Public Function Aj_372(ByVal lv As System.Windows.Forms.ListView) As Boolean Implements Aj_1089.Aj_372
+    Public Function Aj_372(ByVal lv As System.Windows.Forms.ListView) As Boolean Implements IRecordManager.FillList
         'dummy to keep calling classes happy
 
     End Function

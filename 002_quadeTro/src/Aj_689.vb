@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On
 Public Class Aj_689
-    Implements Aj_1089
+    Implements IRecordManager
 
     Dim conn As New OleDb.OleDbConnection
     Dim sqlcommand As New OleDb.OleDbCommand
@@ -19,7 +19,7 @@ Public Class Aj_689
 
 #Region "FORM FUNCTIONS"
 #Region "DATABASE ENTRIES"
-    Public Function Aj_309(ByVal ID As Integer) As Boolean Implements Aj_1089.Aj_309
+    Public Function Aj_309(ByVal ID As Integer) As Boolean Implements IRecordManager.Open
         ' getRecord
         ' Abstract: 	Populates properites from the database for the 
         '			desired scout
@@ -34,7 +34,7 @@ Public Class Aj_689
 
         ' initialize the conn connect to the database
 
-        Aj_714.Aj_883(conn)
+        RegTools.OpenDB(conn)
 
         ' Create the sql statement.
         sqlcommand.CommandText = Aj_44.aj_227("aj_692") & CStr(ID)
@@ -67,28 +67,28 @@ Public Class Aj_689
             End If
 
         Catch ex As Exception
-            Aj_714.Aj_941(Aj_44.aj_227("aj_695") & CStr(ID) & Aj_44.aj_227("aj_696") & ex.Message, Aj_44.aj_227("aj_697"))
+            RegTools.WriteLog(Aj_44.aj_227("aj_695") & CStr(ID) & Aj_44.aj_227("aj_696") & ex.Message, Aj_44.aj_227("aj_697"))
         Finally
             dr.Close()
-            Aj_714.Aj_901(conn)
+            RegTools.CloseDB(conn)
 
         End Try
 
 
     End Function
-    Public Function Aj_325(ByVal rName As String) As Integer Implements Aj_1089.Aj_325
-        Aj_714.Aj_883(conn)
+    Public Function Aj_325(ByVal rName As String) As Integer Implements IRecordManager.FindID
+        RegTools.OpenDB(conn)
 
-        sqlcommand.CommandText = Aj_44.aj_227("aj_698") & Aj_714.Aj_902(rName)
+        sqlcommand.CommandText = Aj_44.aj_227("aj_698") & RegTools.QuoteText(rName)
 
         sqlcommand.Connection = conn
         Aj_325 = sqlcommand.ExecuteScalar
 
-        Aj_714.Aj_901(conn)
+        RegTools.CloseDB(conn)
     End Function
 
 
-    Public Function Aj_327(ByVal ID As Integer) As Boolean Implements Aj_1089.Aj_327
+    Public Function Aj_327(ByVal ID As Integer) As Boolean Implements IRecordManager.Save
         ' putRecord 
         ' Abstract: 	Chooses to put a new record or update an existing one.
         ' Parameters: 
@@ -101,17 +101,17 @@ Public Class Aj_689
         Dim sl As String
 
         Try
-            Aj_714.Aj_883(conn)
+            RegTools.OpenDB(conn)
 
             sqlcommand.Connection = conn
             ' either save or update
             If ID > 0 Then
                 'update
                 sl = Aj_44.aj_227("aj_699")
-                sl = sl & Aj_44.aj_227("aj_608") & Aj_714.Aj_902(Server) & Aj_44.aj_227("aj_335")
-                sl = sl & Aj_44.aj_227("aj_700") & Aj_714.Aj_902(Contact) & Aj_44.aj_227("aj_335")
-                sl = sl & Aj_44.aj_227("aj_609") & Aj_714.Aj_902(Location) & Aj_44.aj_227("aj_335")
-                sl = sl & Aj_44.aj_227("aj_701") & Aj_714.Aj_902(Policy)
+                sl = sl & Aj_44.aj_227("aj_608") & RegTools.QuoteText(Server) & Aj_44.aj_227("aj_335")
+                sl = sl & Aj_44.aj_227("aj_700") & RegTools.QuoteText(Contact) & Aj_44.aj_227("aj_335")
+                sl = sl & Aj_44.aj_227("aj_609") & RegTools.QuoteText(Location) & Aj_44.aj_227("aj_335")
+                sl = sl & Aj_44.aj_227("aj_701") & RegTools.QuoteText(Policy)
                 sl = sl & Aj_44.aj_227("aj_351") & CStr(ID)
 
                 sqlcommand.CommandText = sl
@@ -122,7 +122,7 @@ Public Class Aj_689
 
                 sl = sl & Aj_44.aj_227("aj_703")
 
-                sl = sl & Aj_44.aj_227("aj_356") & Aj_714.Aj_902(Server) & Aj_44.aj_227("aj_128") & Aj_714.Aj_902(Contact) & Aj_44.aj_227("aj_128") & Aj_714.Aj_902(Location) & Aj_44.aj_227("aj_128") & Aj_714.Aj_902(Policy) & Aj_44.aj_227("aj_357")
+                sl = sl & Aj_44.aj_227("aj_356") & RegTools.QuoteText(Server) & Aj_44.aj_227("aj_128") & RegTools.QuoteText(Contact) & Aj_44.aj_227("aj_128") & RegTools.QuoteText(Location) & Aj_44.aj_227("aj_128") & RegTools.QuoteText(Policy) & Aj_44.aj_227("aj_357")
 
                 ' save record
                 sqlcommand.CommandText = sl
@@ -131,14 +131,14 @@ Public Class Aj_689
             End If
             Status = True
         Catch ex As Exception
-            Aj_1905.Aj_1937(Aj_44.aj_227("aj_402") & ex.Message, Aj_714.PutMsgTypes.gblError, 0)
+            Aj_1921.Aj_1953(Aj_44.aj_227("aj_402") & ex.Message, RegTools.PutMsgTypes.gblError, 0)
             Status = False
         Finally
-            Aj_714.Aj_901(conn)
+            RegTools.CloseDB(conn)
         End Try
 
     End Function
-    Public Function Aj_360(ByVal ID As Integer) As Boolean Implements Aj_1089.Aj_360
+    Public Function Aj_360(ByVal ID As Integer) As Boolean Implements IRecordManager.Delete
         ' deleteRecord
         ' Abstract: 	deletes the record by the specified ID
         ' Parameters: 
@@ -151,7 +151,7 @@ Public Class Aj_689
         Dim x As Integer
         Dim sl As String
 
-        Aj_714.Aj_883(conn)
+        RegTools.OpenDB(conn)
         'Create the sql statement. 
         sqlcommand.Connection = conn
 
@@ -163,11 +163,11 @@ Public Class Aj_689
             x = sqlcommand.ExecuteNonQuery()
         End If
 
-        Aj_714.Aj_901(conn)
+        RegTools.CloseDB(conn)
     End Function
 #End Region
 #Region "COLLECTION BUILDERS"
-    Public Function Aj_367(ByVal obj As Object) As Boolean Implements Aj_1089.Aj_367
+    Public Function Aj_367(ByVal obj As Object) As Boolean Implements IRecordManager.Update
         ' populateCollection 
         ' Abstract: 	Adds the server names from the database to a collection
         ' Parameters: 
@@ -180,7 +180,7 @@ Public Class Aj_689
 
         Try
 
-            Aj_714.Aj_883(conn)
+            RegTools.OpenDB(conn)
 
             ' Create the sql statement.
             sqlcommand.CommandText = Aj_44.aj_227("aj_705")
@@ -197,10 +197,10 @@ Public Class Aj_689
         Catch ex As Exception
 
         Finally
-            Aj_714.Aj_901(conn)
+            RegTools.CloseDB(conn)
         End Try
     End Function
-    Public Function Aj_372(ByVal lv As ListView) As Boolean Implements Aj_1089.Aj_372
+    Public Function Aj_372(ByVal lv As ListView) As Boolean Implements IRecordManager.FillList
     End Function
 #End Region
 #End Region

@@ -55,7 +55,7 @@ Public Class Aj_706
         Try
 
             ' initialize the conn connect to the database
-            Aj_714.Aj_883(conn)
+            RegTools.OpenDB(conn)
             cmd.Connection = conn
 
             ' determine how many tips we'll have
@@ -81,10 +81,10 @@ Public Class Aj_706
         Catch ex As Exception
             ' if an error occured, simply don't set the tips, no cosmetic for this
             ' problem or it will simply annoy the user
-            Aj_1905.Aj_1937(Aj_44.aj_227("aj_713") & vbCrLf & ex.Message, Aj_714.PutMsgTypes.gblInfo, 0)
+            Aj_1921.Aj_1953(Aj_44.aj_227("aj_713") & vbCrLf & ex.Message, RegTools.PutMsgTypes.gblInfo, 0)
         Finally
             If rs IsNot Nothing Then rs.Close()
-            Aj_714.Aj_901(conn)
+            RegTools.CloseDB(conn)
         End Try
 
     End Sub

@@ -18,7 +18,7 @@ Public Class Export
     ' 
     Dim szCurrentOptionsFile As String = aj_44.aj_227("aj_46")
     ''' <summary>
-    ''' Shared by LoadDB, LoadServer and DoExport. Each one opens it through Common.OpenConnection
+    ''' Shared by LoadDB, LoadServer and DoExport. Each one opens it through RegTools.OpenDB
     ''' and closes it in its own Finally block, so it is never held open between calls.
     ''' </summary>
     Dim conn As New OleDbConnection
@@ -130,7 +130,7 @@ Public Class Export
         ' if data changed ask to save 
         ' 
         If bDataChanged = True Then
-            Select Case PutMsg(aj_44.aj_227("aj_1103"), Common.PutMsgTypes.gblCancelOk, vbYesNoCancel)
+            Select Case Aj_1921.Aj_1953(aj_44.aj_227("aj_1103"), RegTools.PutMsgTypes.gblCancelOk, vbYesNoCancel)
                 Case vbYes
                     ' AndAlso means SaveOptions is called only after a file name was accepted.
                     ' Either failure keeps the form open so unsaved settings are not lost.
@@ -180,7 +180,7 @@ Public Class Export
     Private Sub dtStartDate_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dtStartDate.ValueChanged
         ' A manual edit of either picker unchecks every preset range. The export then uses the
         ' pickers' values as a custom range, because BuildExportSql passes the checked preset, if
-        ' any, to DateRanges.BuildDateClause.
+        ' any, to Aj_2961.Aj_2970.
         Dim pos As Object
         ' 
         ' Ignore events raised by my code
@@ -215,11 +215,11 @@ Public Class Export
                 clstDateRange.SetItemChecked(i, False)
             End If
         Next
-        ' For any checked preset except aj_1217, DateRanges.GetRangeDates supplies the start and
+        ' For any checked preset except aj_1217, Aj_2961.Aj_2980 supplies the start and
         ' end dates. The pickers are then updated under bUpdatingDates so their handlers do not
         ' uncheck the preset that was just chosen.
         If (clstDateRange.CheckedItems.Count > 0) AndAlso clstDateRange.CheckedItems(0) <> aj_44.aj_227("aj_1217") Then
-            Call DateRanges.GetRangeDates(CStr(clstDateRange.CheckedItems(0)), startd, endd)
+            Call Aj_2961.Aj_2980(CStr(clstDateRange.CheckedItems(0)), startd, endd)
             ' 
             ' Prevent firing of this indirectly from dateTime.ValueChanged event
             bUpdatingDates = True
@@ -376,9 +376,9 @@ Public Class Export
             If szLastDir <> aj_44.aj_227("aj_46") Then
                 .InitialDirectory = szLastDir
             Else
-                ' The fallback folder is the directory of Common.g.dbLocation, with a trailing
+                ' The fallback folder is the directory of RegTools.g.dbLocation, with a trailing
                 ' slash added, plus the aj_1160 subfolder.
-                .initialdirectory = Common.AddSlash(Common.PathOnly(Common.g.dbLocation)) & aj_44.aj_227("aj_1160")
+                .initialdirectory = RegTools.AddSlash(RegTools.GetFolderName(RegTools.g.dbLocation)) & aj_44.aj_227("aj_1160")
             End If
 
             .ValidateNames = True
@@ -398,7 +398,7 @@ Public Class Export
             If szLastDir <> aj_44.aj_227("aj_46") Then
                 .InitialDirectory = szLastDir
             Else
-                .initialdirectory = Common.AddSlash(Common.PathOnly(Common.g.dbLocation)) & aj_44.aj_227("aj_1160")
+                .initialdirectory = RegTools.AddSlash(RegTools.GetFolderName(RegTools.g.dbLocation)) & aj_44.aj_227("aj_1160")
             End If
 
             ' Pre-fills the name of the options file last loaded, or the aj_19 default name when
@@ -423,7 +423,7 @@ Public Class Export
         If Me.ValidateInput() Then
             Me.Cursor = Cursors.WaitCursor
             If DoExport() Then
-                Call PutMsg(aj_44.aj_227("aj_1238"), Common.PutMsgTypes.gblInfo, vbOKOnly)
+                Call Aj_1921.Aj_1953(aj_44.aj_227("aj_1238"), RegTools.PutMsgTypes.gblInfo, vbOKOnly)
             End If
             Me.Cursor = Cursors.Default
         End If
@@ -439,7 +439,7 @@ Public Class Export
         LoadDB = False ' assume error condition
         Dim NewDb As dbVar
         ' If the connection cannot be opened, the combo and fDB stay untouched.
-        If Not Common.OpenConnection(conn) Then Exit Function
+        If Not RegTools.OpenDB(conn) Then Exit Function
         ' 
         Try
             ' 
@@ -477,9 +477,9 @@ Public Class Export
             End If
 
         Catch ex As Exception
-            Call PutStack(ex, Name.ToString, False)
+            Call Aj_1921.Aj_1957(ex, Name.ToString, False)
         Finally
-            Call Common.CloseConnection(conn)
+            Call RegTools.CloseDB(conn)
         End Try
     End Function
 
@@ -490,7 +490,7 @@ Public Class Export
     Private Function LoadServer(ByVal lst As ListBox) As Boolean
         LoadServer = False
         ' 
-        If Not Common.OpenConnection(conn) Then Exit Function
+        If Not RegTools.OpenDB(conn) Then Exit Function
         Try
             sqlcommand.CommandText = aj_44.aj_227("aj_1247")
             sqlcommand.Connection = conn
@@ -504,9 +504,9 @@ Public Class Export
             sqlDr.Close()
             ' 
         Catch ex As Exception
-            Call PutStack(ex, Name.ToString, False)
+            Call Aj_1921.Aj_1957(ex, Name.ToString, False)
         Finally
-            Call Common.CloseConnection(conn)
+            Call RegTools.CloseDB(conn)
         End Try
     End Function
 
@@ -519,7 +519,7 @@ Public Class Export
         Dim existConn As New OleDbConnection
         Dim i As Integer
         ' 
-        If Not Common.OpenConnection(existConn) Then Exit Function
+        If Not RegTools.OpenDB(existConn) Then Exit Function
 
         Try
             ' The query is the aj_1250 text followed by the raw table name.
@@ -547,9 +547,9 @@ Public Class Export
             Next
             dr.Close()
         Catch ex As Exception
-            Call PutStack(ex, Name.ToString, False)
+            Call Aj_1921.Aj_1957(ex, Name.ToString, False)
         Finally
-            Call Common.CloseConnection(existConn)
+            Call RegTools.CloseDB(existConn)
         End Try
 
         ' 
@@ -568,7 +568,7 @@ Public Class Export
     ''' </summary>
     Private Function ValidateInput() As Boolean
         If Trim(cmbDbName.Text) = aj_44.aj_227("aj_46") Then
-            Call PutMsg(aj_44.aj_227("aj_1253"), Common.PutMsgTypes.gblError, vbOKOnly)
+            Call Aj_1921.Aj_1953(aj_44.aj_227("aj_1253"), RegTools.PutMsgTypes.gblError, vbOKOnly)
             TabControl1.SelectedIndex = 0
             cmbDbName.Focus()
             Return False
@@ -583,12 +583,12 @@ Public Class Export
                 'selected some servers to exclude else we have a problem here
                 '
                 If ((radioExclude.Checked) And (lstServers.Items.Count = 0)) Then
-                    Call PutMsg(aj_44.aj_227("aj_1254"), Common.PutMsgTypes.gblError, vbOKOnly)
+                    Call Aj_1921.Aj_1953(aj_44.aj_227("aj_1254"), RegTools.PutMsgTypes.gblError, vbOKOnly)
                     TabControl1.SelectedIndex = 1
                     lstServers.Focus()
                     Return False
                 ElseIf ((radioInclude.Checked) And (lstIncludeServers.Items.Count = 0)) Then
-                    Call PutMsg(aj_44.aj_227("aj_1254"), Common.PutMsgTypes.gblError, vbOKOnly)
+                    Call Aj_1921.Aj_1953(aj_44.aj_227("aj_1254"), RegTools.PutMsgTypes.gblError, vbOKOnly)
                     TabControl1.SelectedIndex = 1
                     lstIncludeServers.Focus()
                     Return False
@@ -604,13 +604,13 @@ Public Class Export
             If clstDateRange.SelectedItems.Count = 0 Then
                 ' 
                 If dtStartDate.Value > Now Then
-                    Call PutMsg(aj_44.aj_227("aj_1255"), Common.PutMsgTypes.gblError, vbOKOnly)
+                    Call Aj_1921.Aj_1953(aj_44.aj_227("aj_1255"), RegTools.PutMsgTypes.gblError, vbOKOnly)
                     TabControl1.SelectedIndex = 2
                     dtStartDate.Focus()
                     Return False
                     ' 
                 ElseIf dtEndDate.Value < dtStartDate.Value Then
-                    Call PutMsg(aj_44.aj_227("aj_1256"), Common.PutMsgTypes.gblError, vbOKOnly)
+                    Call Aj_1921.Aj_1953(aj_44.aj_227("aj_1256"), RegTools.PutMsgTypes.gblError, vbOKOnly)
                     TabControl1.SelectedIndex = 2
                     dtEndDate.Focus()
                     Return False
@@ -622,7 +622,7 @@ Public Class Export
         ' At least one field must be checked, because BuildExportSql joins the checked names into
         ' the column list.
         If clstFieldsToExport.CheckedItems.Count = 0 Then
-            Call PutMsg(aj_44.aj_227("aj_1257"), Common.PutMsgTypes.gblError, vbOKOnly)
+            Call Aj_1921.Aj_1953(aj_44.aj_227("aj_1257"), RegTools.PutMsgTypes.gblError, vbOKOnly)
             TabControl1.SelectedIndex = 3
             clstFieldsToExport.Focus()
             Return False
@@ -648,20 +648,20 @@ Public Class Export
         WhereString = aj_44.aj_227("aj_1261")
 
         ' Field counts the names added so far, so the aj_335 separator goes before every name
-        ' except the first. Names are passed through Common.BracketName, and their order is the
+        ' except the first. Names are passed through RegTools.BracketName, and their order is the
         ' checked-list order, the same order WriteExportHeaders uses.
         For i = 0 To (clstFieldsToExport.CheckedItems.Count - 1)
             Field += 1
             If Field <> 1 Then
                 WhereString = WhereString & aj_44.aj_227("aj_335")
             End If
-            WhereString = WhereString & Common.BracketName(CType((clstFieldsToExport.CheckedItems(i)), String))
+            WhereString = WhereString & RegTools.BracketName(CType((clstFieldsToExport.CheckedItems(i)), String))
         Next i
 
         SelectString = aj_44.aj_227("aj_1262")
 
         ' Appends aj_1263 and the bracketed table name after the column list.
-        WhereString = WhereString & aj_44.aj_227("aj_1263") & Common.BracketName(CurDB.dbTblName)
+        WhereString = WhereString & aj_44.aj_227("aj_1263") & RegTools.BracketName(CurDB.dbTblName)
         '
         ' Does string include servers
         If CurDB.dbServerNeeded Then
@@ -683,7 +683,7 @@ Public Class Export
             '
             If clstDateRange.CheckedItems.Count > 0 Then cs = clstDateRange.CheckedItems(0)
             '
-            SelectSrvStatement = DateRanges.BuildDateClause(CType(cs, String), dtStartDate.Value, dtEndDate.Value)
+            SelectSrvStatement = Aj_2961.Aj_2970(CType(cs, String), dtStartDate.Value, dtEndDate.Value)
             ' 
             If SelectSrvStatement.Trim <> aj_44.aj_227("aj_46") _
             Then WhereString = WhereString & SelectString & SelectSrvStatement
@@ -710,10 +710,10 @@ Public Class Export
             ' With servers A and B, the result is aj_1268, the chosen wording, aj_1269, quoted A,
             ' aj_335, quoted B, then aj_578.
             szRetVal = aj_44.aj_227("aj_1268") _
-                       & NotStr & aj_44.aj_227("aj_1269") & Common.QuoteString(lstIncludeServers.Items(0))
+                       & NotStr & aj_44.aj_227("aj_1269") & RegTools.QuoteText(lstIncludeServers.Items(0))
 
             For i = 1 To lstIncludeServers.Items.Count - 1
-                szRetVal = szRetVal & aj_44.aj_227("aj_335") & Common.QuoteString(lstIncludeServers.Items(i))
+                szRetVal = szRetVal & aj_44.aj_227("aj_335") & RegTools.QuoteText(lstIncludeServers.Items(i))
             Next
             szRetVal = szRetVal & aj_44.aj_227("aj_578")
         End If
@@ -755,8 +755,8 @@ Public Class Export
         ' offers the picker again, so the loop ends on a new name, on confirming the overwrite, or
         ' on cancelling.
         While File.Exists(Trim(txtExportFileName.Text)) _
-            AndAlso PutMsg(aj_44.aj_227("aj_1273") & Trim(txtExportFileName.Text) _
-                           & aj_44.aj_227("aj_1274") & vbCrLf & aj_44.aj_227("aj_1275"), Common.PutMsgTypes.gblWarning, vbOKCancel) <> vbOK
+            AndAlso Aj_1921.Aj_1953(aj_44.aj_227("aj_1273") & Trim(txtExportFileName.Text) _
+                           & aj_44.aj_227("aj_1274") & vbCrLf & aj_44.aj_227("aj_1275"), RegTools.PutMsgTypes.gblWarning, vbOKCancel) <> vbOK
             If GetFileName(OpenFileDialog1) = DialogResult.OK Then
                 If OpenFileDialog1.FileName.ToString.Trim <> aj_44.aj_227("aj_46") Then
                     txtExportFileName.Text = OpenFileDialog1.FileName.ToString.Trim
@@ -766,15 +766,15 @@ Public Class Export
             End If
         End While
         ' 
-        If Not Common.OpenConnection(conn) Then Exit Function
+        If Not RegTools.OpenDB(conn) Then Exit Function
         ' 
         Try
             ' Opened with append False, so an existing file is replaced. If opening fails, the
             ' connection opened just above is closed before returning.
             fs = New StreamWriter(txtExportFileName.Text.ToString, False, System.Text.Encoding.Default)
         Catch ex As Exception
-            Call PutMsg(aj_44.aj_227("aj_1276") & txtExportFileName.Text.ToString & aj_44.aj_227("aj_851") & vbCrLf & ex.Message, Common.PutMsgTypes.gblError, vbOKOnly)
-            Call Common.CloseConnection(conn)
+            Call Aj_1921.Aj_1953(aj_44.aj_227("aj_1276") & txtExportFileName.Text.ToString & aj_44.aj_227("aj_851") & vbCrLf & ex.Message, RegTools.PutMsgTypes.gblError, vbOKOnly)
+            Call RegTools.CloseDB(conn)
             Exit Function
         End Try
         ' 
@@ -797,13 +797,13 @@ Public Class Export
             dr.Close()
             DoExport = True
         Catch ex As Exception
-            Call PutStack(ex, Name.ToString, False)
+            Call Aj_1921.Aj_1957(ex, Name.ToString, False)
             DoExport = False
         Finally
             ' Runs on success and on failure, so the writer and the connection are closed even
             ' when the query or a row write throws.
             fs.Close()
-            Call Common.CloseConnection(conn)
+            Call RegTools.CloseDB(conn)
         End Try
     End Function
 
@@ -1052,7 +1052,7 @@ Public Class Export
         ' The checksum covers every character before this line. LoadOptions splits on the aj_1297
         ' marker and sums the same prefix, so editing any earlier line by hand makes the file load
         ' as corrupt.
-        optString = optString & aj_44.aj_227("aj_1297") & Common.CheckSum(optString).ToString & vbCrLf
+        optString = optString & aj_44.aj_227("aj_1297") & RegTools.Crc32(optString).ToString & vbCrLf
         Try
             swOpts = New StreamWriter(szOptFile, False, System.Text.Encoding.Default)
             swOpts.Write(optString)
@@ -1060,11 +1060,11 @@ Public Class Export
             ' Cleared only after a successful write. The form title then shows the options file
             ' name.
             bDataChanged = False
-            Me.Text = aj_44.aj_227("aj_1298") & Common.FileNameOnly(szOptFile)
+            Me.Text = aj_44.aj_227("aj_1298") & RegTools.GetFileName(szOptFile)
             obnetoMainref.StatusBar1.Panels(0).Text = aj_44.aj_227("aj_1299")
             Return True
         Catch ex As Exception
-            Call PutMsg(aj_44.aj_227("aj_1300") & szOptFile & vbCrLf & ex.Message, Common.PutMsgTypes.gblWarning, vbOKOnly)
+            Call Aj_1921.Aj_1953(aj_44.aj_227("aj_1300") & szOptFile & vbCrLf & ex.Message, RegTools.PutMsgTypes.gblWarning, vbOKOnly)
             Return False
         End Try
     End Function
@@ -1102,11 +1102,11 @@ Public Class Export
         End If
         ' The checksum text starts four characters after the start of the marker, with line breaks
         ' stripped.
-        szMsg = Common.StripCrLf(Mid(srOpts, iPos + 4))
+        szMsg = RegTools.ReplaceCrLf(Mid(srOpts, iPos + 4))
         ' Keeps everything before the marker, which is exactly the text SaveOptions summed. It
         ' also ends with a line break, so the last setting line parses.
         srOpts = Mid(srOpts, 1, iPos - 1)
-        If Common.CheckSum(srOpts) <> CLng(szMsg) Then
+        If RegTools.Crc32(srOpts) <> CLng(szMsg) Then
             Call DispCorruptMsg(szOptFile)
             Return False
         End If
@@ -1153,9 +1153,9 @@ Public Class Export
                     Next
                     'load fields from optFile
                     pos = 1
-                    ' Common.szParseString is called with an increasing pos until it returns the
+                    ' RegTools.szParseString is called with an increasing pos until it returns the
                     ' aj_46 value, which ends the list.
-                    tmpSName = Common.szParseString(kyValue, aj_44.aj_227("aj_128"), pos)
+                    tmpSName = RegTools.szParseString(kyValue, aj_44.aj_227("aj_128"), pos)
                     While tmpSName <> aj_44.aj_227("aj_46")
                         For kypos = 0 To (clstFieldsToExport.Items.Count - 1)
                             If clstFieldsToExport.Items.Item(CInt(kypos)) = tmpSName Then
@@ -1164,7 +1164,7 @@ Public Class Export
                             End If
                         Next
                         pos = pos + 1
-                        tmpSName = Common.szParseString(kyValue, aj_44.aj_227("aj_128"), pos)
+                        tmpSName = RegTools.szParseString(kyValue, aj_44.aj_227("aj_128"), pos)
                     End While
 
                 Case aj_44.aj_227("aj_1309")             ' which servers to export checked value
@@ -1187,7 +1187,7 @@ Public Class Export
                     '  
                     'load servers to get exported
                     pos = 1
-                    tmpSName = Common.szParseString(kyValue, aj_44.aj_227("aj_128"), pos)
+                    tmpSName = RegTools.szParseString(kyValue, aj_44.aj_227("aj_128"), pos)
                     While tmpSName <> aj_44.aj_227("aj_46")
                         For kypos = 0 To (lstServers.Items.Count - 1)
                             If lstServers.Items.Item(CInt(kypos)) = tmpSName Then
@@ -1196,7 +1196,7 @@ Public Class Export
                             End If
                         Next
                         pos = pos + 1
-                        tmpSName = Common.szParseString(kyValue, aj_44.aj_227("aj_128"), pos)
+                        tmpSName = RegTools.szParseString(kyValue, aj_44.aj_227("aj_128"), pos)
                     End While
                     '  
                     Call cmdAdd_Click(indx, e)
@@ -1229,7 +1229,7 @@ Public Class Export
         End While
         ' 
         szCurrentOptionsFile = szOptFile
-        Me.Text = aj_44.aj_227("aj_1298") & Common.FileNameOnly(szOptFile)
+        Me.Text = aj_44.aj_227("aj_1298") & RegTools.GetFileName(szOptFile)
         bDataChanged = False
         ' 
         Return True
@@ -1274,7 +1274,7 @@ Public Class Export
                         ' With a one-character key, the separator at 2 and the line break at 4,
                         ' the key is character 1 and the value is characters 3 to 5 with the break
                         ' stripped.
-                        kyValue = Trim(Common.StripCrLf(Mid(szMsg, pos + 1, posKy - pos + 1)))
+                        kyValue = Trim(RegTools.ReplaceCrLf(Mid(szMsg, pos + 1, posKy - pos + 1)))
                         szMsg = Mid(szMsg, posKy + 2)
                         ' 
                         Dim i As Integer
@@ -1311,7 +1311,7 @@ Public Class Export
     ''' texts.
     ''' </summary>
     Private Function DispCorruptMsg(ByVal szOptFile As String)
-        Call PutMsg(aj_44.aj_227("aj_1273") & szOptFile & aj_44.aj_227("aj_1316"), Common.PutMsgTypes.gblError, vbOKOnly)
+        Call Aj_1921.Aj_1953(aj_44.aj_227("aj_1273") & szOptFile & aj_44.aj_227("aj_1316"), RegTools.PutMsgTypes.gblError, vbOKOnly)
     End Function
 
     ''' <summary>

@@ -25,7 +25,7 @@ Public Class Holiday
     Private bDataChanged As Boolean
 
     Private Sub Holiday_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        MainModule.Prologue(Me)
+        Aj_1921.Prologue(Me)
 
         LoadHolidays()
         ' Cleared after loading so the initial fill does not count as an edit.
@@ -39,8 +39,8 @@ Public Class Holiday
         ' PutMsg codes 6, 7 and 2 match the MsgBoxResult values Yes, No and Cancel; any other code
         ' closes without saving.
         If bDataChanged Then
-            intResponse = MainModule.PutMsg("Save changes?", _
-                Utilities.PutMsgTypes.gblCancelOk, 3)
+            intResponse = Aj_1921.Aj_1953("Save changes?", _
+                RegTools.PutMsgTypes.gblCancelOk, 3)
             'no responses means cancel
             Select Case intResponse
                 Case 6  'yes response means save data
@@ -58,7 +58,7 @@ Public Class Holiday
             End Select
         End If
         ' Reached only when the close goes ahead.
-        MainModule.Epilogue(Me)
+        Aj_1921.Epilogue(Me)
     End Sub
 
     Private Sub LoadHolidays()
@@ -67,10 +67,10 @@ Public Class Holiday
         '   a batch update.
         Dim reader As OleDb.OleDbDataReader
         Dim sHoliday As String
-        Dim dtaHolidays As Date()
+        Dim dtaHolidays(0) As Date
         Dim cntrHols As Integer
 
-        Utilities.OpenSQL(connHol)
+        RegTools.OpenDB(connHol)
         sqlCommandHol.CommandText = "SELECT * FROM tblHoliday"
         sqlCommandHol.Connection = connHol
         reader = sqlCommandHol.ExecuteReader()
@@ -78,8 +78,8 @@ Public Class Holiday
         lstHoliday.Sorted = False
         lstHoliday.Items.Clear()
         Do While reader.Read()
-            ' MM/dd/yyyy is the text form that DateSelected compares against when toggling a date.
-            sHoliday = Format(reader.Item("Holiday"), "MM/dd/yyyy")
+            ' yyyy-MM-dd is the text form that DateSelected compares against when toggling a date.
+            sHoliday = Format(reader.Item("Holiday"), "yyyy-MM-dd")
             lstHoliday.Items.Add(sHoliday)
             cntrHols += 1
             ' The counter rises before the ReDim, so dates fill slots 1 through n and slot 0 stays
@@ -95,7 +95,7 @@ Public Class Holiday
         calHoliday.BoldedDates = dtaHolidays
         calHoliday.UpdateBoldedDates()
         reader.Close()
-        Utilities.CloseSQL(connHol)
+        RegTools.CloseDB(connHol)
     End Sub
 
     Private Sub calHoliday_DateSelected(ByVal sender As Object, ByVal e As System.Windows.Forms.DateRangeEventArgs) Handles calHoliday.DateSelected
@@ -109,7 +109,7 @@ Public Class Holiday
 
         ' Only e.Start is used, so a multi-day drag toggles just its first day: a listed date is
         ' removed, any other is added.
-        strHoliday = Format(e.Start, "MM/dd/yyyy")
+        strHoliday = Format(e.Start, "yyyy-MM-dd")
         For idxHoliday = 0 To lstHoliday.Items.Count - 1
             If strHoliday = lstHoliday.Items(idxHoliday).ToString Then
                 fndHoliday = True
@@ -132,7 +132,7 @@ Public Class Holiday
         ' On a failed save the dialog stays open; on success bDataChanged is already false, so the
         ' Closing prompt is skipped.
         If Not SaveDates() Then Exit Sub
-        MainModule.obnetoMainref.StatusBar1.Panels(0).Text = "Holiday records have been saved"
+        Aj_1921.obnetoMainref.StatusBar1.Panels(0).Text = "Holiday records have been saved"
         Me.Close()
     End Sub
 
@@ -149,7 +149,7 @@ Public Class Holiday
         Dim i As Integer
         Dim sqlText As String
         Dim intRowsAffected As Integer
-        Utilities.OpenSQL(connHol)
+        RegTools.OpenDB(connHol)
         ' Deletes the stored rows first and then inserts every list entry, so the table is rebuilt
         ' from the list.
         sqlText = "DELETE FROM tblHoliday WHERE ID <>0" & i
@@ -157,21 +157,21 @@ Public Class Holiday
         intRowsAffected = sqlCommandHol.ExecuteNonQuery()
 
         Try
-            ' Items are read by index i - 1, parsed back with CDate and formatted by FmtSql into
+            ' Items are read by index i - 1, parsed back with CDate and formatted by DbDate into
             ' the SQL text.
             For i = 1 To lstHoliday.Items.Count
                 sqlText = "INSERT INTO tblHoliday"
                 sqlText = sqlText + " (Holiday)"
-                sqlText = sqlText + " VALUES(" & Utilities.FmtSql(CDate(lstHoliday.Items(i - 1))) & ")"
+                sqlText = sqlText + " VALUES(" & RegTools.DbDate(CDate(lstHoliday.Items(i - 1))) & ")"
                 sqlCommandHol.CommandText = sqlText
                 intRowsAffected = sqlCommandHol.ExecuteNonQuery()
             Next
         Catch e As Exception
-            MainModule.PutMsg("Holiday SaveDates: " & e.Message, Utilities.PutMsgTypes.gblError, 0)
+            Aj_1921.Aj_1953("Holiday SaveDates: " & e.Message, RegTools.PutMsgTypes.gblError, 0)
             ' bDataChanged stays set on failure, so closing will prompt again.
             Return False
         Finally
-            Utilities.CloseSQL(connHol)
+            RegTools.CloseDB(connHol)
         End Try
 
         bDataChanged = False

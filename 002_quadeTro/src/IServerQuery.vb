@@ -8,6 +8,7 @@ Public Interface IServerQuery
     ReadOnly Property ElapsedTime() As Double
     Property MaxWaitTime() As Integer
     Property Attempts() As Integer
+    Property Verbose() As Boolean
     Property Server() As String
     Property ServerIPAddr() As String
     ReadOnly Property Status() As Char

@@ -27,12 +27,12 @@ Public Class Options
     ''' Configuration object filled into the controls in Options_Load and written from them in
     ''' UpdateData; a new one is created on each Load.
     ''' </summary>
-    Private c As ConfigInfo
+    Private c As Aj_619
     ''' <summary>
     ''' Current proxy record, replaced with a fresh ProxyInfo on every proxy selection and before a
     ''' new proxy is saved; cmdSaveProxy reads its Name before overwriting it to handle renames.
     ''' </summary>
-    Private p As ProxyInfo
+    Private p As Aj_378
     ''' <summary>
     ''' Used only in Options_Load, to fill both time-server combo lists.
     ''' </summary>
@@ -86,9 +86,9 @@ Public Class Options
         Prologue(Me)
 
         'Create class objects
-        c = New ConfigInfo
+        c = New Aj_619
         t = New TimeServerInfo
-        p = New ProxyInfo
+        p = New Aj_378
 
         'If not win2k/winNT then disable cdo
         If g.osPlatform <> PlatformID.Win32NT Then
@@ -167,7 +167,7 @@ Public Class Options
         ' A TSProxy of zero leaves "<no proxy>" showing; otherwise the name is shown only when the
         ' fetch reports success through p.Status.
         If c.TSProxy <> 0 Then
-            p.Fetch(c.TSProxy)
+            p.Aj_309(c.TSProxy)
 
             If p.Status Then
                 cmbTimeProxy.Text = p.Name
@@ -225,7 +225,7 @@ Public Class Options
     Private Sub Options_Closing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles MyBase.Closing
 
         If bDataChanged Or bProxyDataChanged Then
-            Select Case PutMsg("Close and save Options?", PutMsgTypes.gblCancelOk, MsgBoxStyle.YesNoCancel)
+            Select Case Aj_1953("Close and save Options?", PutMsgTypes.gblCancelOk, MsgBoxStyle.YesNoCancel)
 
                 Case MsgBoxResult.Yes
                     'Try to save any pending changes
@@ -438,10 +438,10 @@ Public Class Options
 
         ' Stored as the index FindIndex gives for the selected name; Options_Load passes this
         ' number back to p.Fetch.
-        c.TSProxy = p.FindIndex(cmbTimeProxy.Text)
+        c.TSProxy = p.Aj_325(cmbTimeProxy.Text)
 
         'Data updated
-        If c.Save(1) Then
+        If c.Aj_327(1) Then
             bDataChanged = 0
             obnetoMainref.StatusBar1.Panels(0).Text = "Options updated"
 
@@ -473,7 +473,7 @@ Public Class Options
     Private Sub FlagMsg(ByVal iTab As Integer, ByVal c As Control, ByVal szmsg As String)
 
         TabControl1.SelectedIndex = iTab
-        PutMsg(szmsg, PutMsgTypes.gblInfo, MsgBoxStyle.OkOnly)
+        Aj_1953(szmsg, PutMsgTypes.gblInfo, MsgBoxStyle.OkOnly)
         c.Focus()
 
     End Sub
@@ -488,10 +488,10 @@ Public Class Options
         Dim szProxy As String = cmbProxyName.SelectedItem.ToString
 
         p = Nothing
-        p = New ProxyInfo
+        p = New Aj_378
 
         'Get proxy index
-        Dim Index As Integer = p.FindIndex(szProxy)
+        Dim Index As Integer = p.Aj_325(szProxy)
 
         'If special case of no proxy chosen then show empty controls
         If szProxy = "<no proxy>" Or szProxy = g.DEFAULT_BLANK Or Index = 0 Then
@@ -506,7 +506,7 @@ Public Class Options
         End If
 
         'Get proxy class object
-        p.Fetch(Index)
+        p.Aj_309(Index)
 
 
         'Populate text boxes with proxy class object values
@@ -531,7 +531,7 @@ Public Class Options
         'Save any changes (unless this is the first new click during initilization - (clicked within the form load routine)
         If bProxyDataChanged And Not bStarting Then
             'Check if user changes any data
-            Select Case PutMsg("Save changes to current proxy before creating a new proxy?", PutMsgTypes.gblCancelOk, MsgBoxStyle.YesNoCancel)
+            Select Case Aj_1953("Save changes to current proxy before creating a new proxy?", PutMsgTypes.gblCancelOk, MsgBoxStyle.YesNoCancel)
 
                 Case MsgBoxResult.Yes
                     cmdSaveProxy()
@@ -596,9 +596,9 @@ Public Class Options
 
 
         ' With OkOnly, any result other than Ok leaves the proxy untouched.
-        If PutMsg("Are you sure you want to delete " & cmbProxyName.Text.Trim() & "?", PutMsgTypes.gblCancelOk, MsgBoxStyle.OkOnly) <> MsgBoxResult.Ok Then Exit Sub
+        If Aj_1953("Are you sure you want to delete " & cmbProxyName.Text.Trim() & "?", PutMsgTypes.gblCancelOk, MsgBoxStyle.OkOnly) <> MsgBoxResult.Ok Then Exit Sub
 
-        p.Delete(p.FindIndex(cmbProxyName.Text))
+        p.Aj_360(p.Aj_325(cmbProxyName.Text))
 
         'Update time tab proxy option if not already done
         If cmbTimeProxy.Text = cmbProxyName.Text Then
@@ -688,7 +688,7 @@ Public Class Options
         'If new proxy then clear the class object
         If bNewProxy Then
             p = Nothing
-            p = New ProxyInfo
+            p = New Aj_378
         End If
 
         'Get proxy data into class object
@@ -702,16 +702,18 @@ Public Class Options
 
         'Ck if duplicate
 
-        iProxy = p.FindIndex(p.Name)
+        iProxy = p.Aj_325(p.Name)
 
         If bNewProxy And iProxy > 0 Then
             FlagMsg(PNL_PROXIES, cmbProxyName, "A proxy already exists with this name!" & vbCrLf & "Consider using Edit instead of New!")
             Exit Function
 
         End If
+        ' An edit, renamed or not, saves over the record loaded under the old name.
+        If Not bNewProxy Then iProxy = p.Aj_325(szoldproxy)
 
 
-        p.Save(iProxy)
+        p.Aj_327(iProxy)
 
         If p.Status Then
             'Update proxy combo box lists by removing old value and adding new name
@@ -788,7 +790,7 @@ Public Class Options
         l = Val(txtProxyPort.Text.ToString)
 
         If l < 0 Or l > 32767 Then
-            FlagMsg(cTab, txtProxyPort, "SMTP Port must be between 0 and 32767")
+            FlagMsg(cTab, txtProxyPort, "Proxy port must be a number from 0 to 32767.")
             Return False
 
         End If
@@ -807,7 +809,7 @@ Public Class Options
         With OpenFileDialog1
 
             .Filter = "All Files (*.*)|*.*"
-            .InitialDirectory = GetDirectory(g.dbLocation) & "\Proxies"
+            .InitialDirectory = GetFolderName(g.dbLocation) & "\Proxies"
             .Multiselect = False
             .ShowHelp = True
             .CheckFileExists = True
@@ -819,7 +821,7 @@ Public Class Options
 
                 Else
                     txtLoginScript.Text = .FileName.Substring(0, txtLoginScript.MaxLength)
-                    PutMsg("Selected path too long; truncated to " & txtLoginScript.MaxLength & " characters." & vbCrLf & "Try a shorter file path.", PutMsgTypes.gblError, MsgBoxStyle.OkOnly)
+                    Aj_1953("Selected path too long; truncated to " & txtLoginScript.MaxLength & " characters." & vbCrLf & "Try a shorter file path.", PutMsgTypes.gblError, MsgBoxStyle.OkOnly)
 
                 End If
 
@@ -838,11 +840,9 @@ Public Class Options
     ''' </summary>
     Private Sub cmdEditScript_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdEditScript.Click
 
-        Dim lRetCode As Long = ShellApi.GetDefaultCode()
+        Dim lRetCode As Long = NativeMethods.GetDesktopWindow()
         Dim szCommand As String = "Notepad.exe"
-        Dim szCommand2 As String = "c:\obneto\pubs-arch.asp"
         Dim szPath As Object
-        Dim vwStyle As Object
 
 
         'Get the command file; check if user specified a file (except for default dir path value)
@@ -861,9 +861,7 @@ Public Class Options
         End If
 
         'Try to open using the user specified .txt file
-        vwStyle = 0
-        vwStyle = "notepad" & Chr(0)
-        RunShellExecute(szCommand, szCommand2.ToString, szPath, vwStyle, 1)
+        RunShellExecute("open", szCommand, szPath, vbNullString, 1)
 
     End Sub
 
@@ -923,7 +921,7 @@ Public Class Options
             Return True
         End If
 
-        PutMsg("Unable to find details for time server " & szServer, PutMsgTypes.gblInfo, MsgBoxStyle.OkOnly)
+        Aj_1953("Unable to find details for time server " & szServer, PutMsgTypes.gblInfo, MsgBoxStyle.OkOnly)
         Return False
 
     End Function

@@ -66,6 +66,14 @@ Public Class ReportBuilder
     Private Const DATABASEERROR = 2
     Private Const FILEERROR = 3
 
+    'marker delimiter, numbers and texts the build steps compare with
+    Private Const gBang As String = "!!"
+    Private Const gZero As Integer = 0
+    Private Const gOne As Integer = 1
+    Private Const gEmpty As String = ""
+    Private Const gPeriod As String = "."
+    Private Const gMod As String = "ReportBuilder"
+
     ''' <summary>
     ''' Upper-case column list of the query. LoadDBFields fills it and GetRecEntry searches it.
     ''' </summary>
@@ -245,7 +253,7 @@ Public Class ReportBuilder
         If Trim(mRptPath) = gEmpty Then
 
             '* default to the apps reports folder
-            mRptPath = Aj_714.Aj_937(Aj_714.g.AppPath) & "\Reports\" & RptName.Trim & ".rpt"
+            mRptPath = RegTools.AddSlash(RegTools.g.AppPath) & "\Reports\" & RptName.Trim & ".rpt"
 
         End If
 
@@ -297,14 +305,14 @@ Public Class ReportBuilder
         ' ValidatePath only records a FILEERROR status and message. LoadTemplate clears both
         ' immediately afterwards.
         If mRptCreatePath Then
-            Call ValidatePath(Aj_714.Aj_935(mRptPath))
+            Call ValidatePath(RegTools.GetFolderName(mRptPath))
         End If
 
         '* make sure wordlist is in order
         Array.Sort(KyWord)
 
         '* get report templates
-        Dim s_Rtp As String = Aj_714.Aj_937(Aj_714.g.AppPath) & "\Reports_TMP\" & mRptTemplate
+        Dim s_Rtp As String = RegTools.AddSlash(RegTools.g.AppPath) & "\Reports_TMP\" & mRptTemplate
 
         '* put template into a string
         s_Rpt = LoadTemplate(s_Rtp)
@@ -405,7 +413,7 @@ Public Class ReportBuilder
 
                 ' An exception escaping DoRec or DoAllRecs is reported through Aj_1921.Aj_1953 and
                 ' leaves mStatus and mRptMessage as they were.
-                Call Aj_1921.Aj_1953("Error Building Report : " & ex.Message, Aj_714.PutMsgTypes.gblError, 0)
+                Call Aj_1921.Aj_1953("Error Building Report : " & ex.Message, RegTools.PutMsgTypes.gblError, 0)
                 Return False
 
             Finally
@@ -442,13 +450,13 @@ Public Class ReportBuilder
         Dim szIMGX As String
 
         '* from here
-        FromHolder = Aj_714.Aj_937(Aj_714.g.AppPath) & "\Reports_TMP\images\"
+        FromHolder = RegTools.AddSlash(RegTools.g.AppPath) & "\Reports_TMP\images\"
         ' The ReportImages folder is built from Aj_714.Aj_935 of RptPath. When Aj_714.Aj_940
         ' returns False for it, no image is copied.
-        ToHolder = Aj_714.Aj_937(Aj_714.Aj_935(RptPath)) & "\ReportImages\"
+        ToHolder = RegTools.AddSlash(RegTools.GetFolderName(RptPath)) & "\ReportImages\"
 
         '* if not directory exists do nothing
-        If Aj_714.Aj_940(ToHolder) = False Then Exit Function
+        If RegTools.MakePath(ToHolder) = False Then Exit Function
 
         ' Dir with a folder and FileAttribute.Normal starts a listing of the plain files in that
         ' folder. The argument-free Dir() at the end of the loop continues the same listing until
@@ -462,7 +470,7 @@ Public Class ReportBuilder
             Try
                 FileCopy(FromHolder & szResult, ToHolder & szResult)
             Catch ex As Exception
-                Aj_714.Aj_953("Error Copying Image File : " & szResult & vbCrLf & ex.Message, gMod)
+                RegTools.WriteLog("Error Copying Image File : " & szResult & vbCrLf & ex.Message, gMod)
             End Try
 
             szResult = Dir()
@@ -486,7 +494,7 @@ Public Class ReportBuilder
         Dim sw As System.IO.StreamWriter
 
         '* get a db connection for rec list
-        If Aj_714.Aj_886(cn_Temp) = False Then
+        If RegTools.OpenDB(cn_Temp) = False Then
             ' Aj_714.Aj_886 supplies the connection. When it fails, no file is touched.
             mRptMessage = "Error Connecting to Database."
             mStatus = DATABASEERROR
@@ -501,7 +509,7 @@ Public Class ReportBuilder
             dr = cm_Temp.ExecuteReader
         Catch ex As Exception
             ' On a query failure the connection goes to Aj_714.Aj_913 before returning.
-            Aj_714.Aj_913(cn_Temp)
+            RegTools.CloseDB(cn_Temp)
             mRptMessage = "Error Executing Database Query." & vbNewLine & ex.Message
             mStatus = DATABASEERROR
             Return False
@@ -578,7 +586,7 @@ Public Class ReportBuilder
         wrkSQL = mSQL
 
         '* get a db connection for rec list
-        If Aj_714.Aj_886(cn_Temp) = False Then
+        If RegTools.OpenDB(cn_Temp) = False Then
             mRptMessage = "Error Connecting to Database."
             mStatus = DATABASEERROR
             Return False
@@ -591,7 +599,7 @@ Public Class ReportBuilder
             '* execute
             dr = cm_Temp.ExecuteReader
         Catch ex As Exception
-            Aj_714.Aj_913(cn_Temp)
+            RegTools.CloseDB(cn_Temp)
             mRptMessage = "Error Executing Database Query." & vbNewLine & ex.Message
             mStatus = DATABASEERROR
             Return False
@@ -649,7 +657,7 @@ Public Class ReportBuilder
         '* close the connection
         dr.Close()
         '* release the db
-        Aj_714.Aj_913(cn_Temp)
+        RegTools.CloseDB(cn_Temp)
 
         '* write the closing segment of the report
         Try
@@ -852,7 +860,7 @@ Public Class ReportBuilder
 
         ' A binary search gives meaningful results only on the sorted KyWord array built in
         ' ExecuteBuild.
-        Return Array.BinarySearch(KyWord, szKy) <> gFalse
+        Return Array.BinarySearch(KyWord, szKy) >= gZero
 
     End Function
 
@@ -952,7 +960,7 @@ Public Class ReportBuilder
                 Case "KEYCHAR"
                     ' A file path under the application's Reports\Images folder, not the folder
                     ' CopyImages fills.
-                    wrkValue = Aj_714.Aj_937(Aj_714.g.AppPath) & "\Reports\Images\Keychar.gif"
+                    wrkValue = RegTools.AddSlash(RegTools.g.AppPath) & "\Reports\Images\Keychar.gif"
 
                     '* TITLE
                 Case "TITLE"
@@ -962,22 +970,22 @@ Public Class ReportBuilder
                 Case "COMPANYNAME"
 
                     ' Company values come from Aj_714.g.C_Info.
-                    wrkValue = Aj_714.g.C_Info.CompanyName
+                    wrkValue = RegTools.g.C_Info.CompanyName
 
                     '* COMPANYADDRESS
                 Case "COMPANYADDRESS"
 
-                    wrkValue = Aj_714.g.C_Info.CompanyAddr1
+                    wrkValue = RegTools.g.C_Info.CompanyAddr1
 
                     '* COMPANYADDRESS2
                 Case "COMPANYADDRESS2"
 
-                    wrkValue = Aj_714.g.C_Info.CompanyAddr2
+                    wrkValue = RegTools.g.C_Info.CompanyAddr2
 
                     '* COMPANYCITYSTATE
                 Case "COMPANYCITYSTATE"
 
-                    wrkValue = Aj_714.g.C_Info.CompanyCityst
+                    wrkValue = RegTools.g.C_Info.CompanyCityst
 
                 ' Now.Year is an Integer, turned into text by the implicit conversion that Option
                 ' Strict Off permits.
@@ -1036,7 +1044,7 @@ Public Class ReportBuilder
         Dim NumRecs As Integer
         Dim oRow As DataRow
 
-        If Aj_714.Aj_886(cn_Temp) = False Then
+        If RegTools.OpenDB(cn_Temp) = False Then
             mRptMessage = "Error Connecting to Database."
             mStatus = DATABASEERROR
             Return False
@@ -1050,7 +1058,7 @@ Public Class ReportBuilder
             '* execute
             dr = cm_Temp.ExecuteReader(CommandBehavior.SchemaOnly)
         Catch ex As Exception
-            Aj_714.Aj_913(cn_Temp)
+            RegTools.CloseDB(cn_Temp)
             mRptMessage = "Error Executing Database Query." & vbNewLine & ex.Message
             mStatus = DATABASEERROR
             Return False
@@ -1075,7 +1083,7 @@ Public Class ReportBuilder
         '/// release the db
         dr.Close()
         ' The reader is closed before the connection is released.
-        Aj_714.Aj_913(cn_Temp)
+        RegTools.CloseDB(cn_Temp)
         Return True
 
     End Function
@@ -1087,7 +1095,7 @@ Public Class ReportBuilder
 
         ' Returns the result of Aj_714.Aj_940 for the path and records FILEERROR when that result
         ' is False.
-        If Not Aj_714.Aj_940(szPath) Then
+        If Not RegTools.MakePath(szPath) Then
             mRptMessage = "Os Error - Cannot Validate Path : " & szPath & "."
             mStatus = FILEERROR
             Return False

@@ -36,6 +36,14 @@ Partial Public Class ScheduleBuilder
     Private Const TXTWIDTH As Integer = 6
     Private Const LEFTOFFSET As Integer = 60
     Private Const TOPOFFSET As Integer = 140
+    ''' <summary>
+    ''' Slot marks of the stored map (a marked cell, STRING_YES, is a slot in which tests may run)
+    ''' and the separators of the INSERT and UPDATE statements.
+    ''' </summary>
+    Private Const STRING_YES As String = "Y"
+    Private Const STRING_NO As String = "N"
+    Private Const COM_SPC As String = ", "
+    Private Const COM_END As String = ")"
 
     Private bReadOnly As Boolean
     Private bDataChanged As Boolean
@@ -80,7 +88,7 @@ Partial Public Class ScheduleBuilder
     Private lastcmbName As String
     ''' <summary>
     ''' One connection and command shared by every query here; each method opens the connection
-    ''' through OpenConn and closes it through CloseConn before returning.
+    ''' through OpenDB and closes it through CloseDB before returning.
     ''' </summary>
     Private connSched As New OleDbConnection
     Private sqlCommandSched As New OleDbCommand
@@ -141,19 +149,19 @@ Partial Public Class ScheduleBuilder
                     Case 1
                         .Text = "12 A.M."
                     Case 2
-                        .Text = "7 A.M."
+                        .Text = "3 A.M."
                     Case 3
-                        .Text = "8 A.M"
+                        .Text = "6 A.M."
                     Case 4
-                        .Text = "9 A.M"
+                        .Text = "9 A.M."
                     Case 5
-                        .Text = "10 A.M."
-                    Case 6
-                        .Text = "11 A.M."
-                    Case 7
                         .Text = "12 P.M."
+                    Case 6
+                        .Text = "3 P.M."
+                    Case 7
+                        .Text = "6 P.M."
                     Case 8
-                        .Text = "1 P.M."
+                        .Text = "9 P.M."
                     Case 9
                         .Text = "12 A.M."
                 End Select
@@ -225,7 +233,7 @@ Partial Public Class ScheduleBuilder
         ' Asks only when something changed and the schedule is editable; Yes saves and still
         ' cancels the close if the save fails, No discards, Cancel always cancels.
         If bDataChanged And Not bReadOnly Then
-            action = PutMsg("Save data?", PutMsgTypes.gblCancelOk, MsgBoxStyle.YesNoCancel)
+            action = Aj_1953("Save data?", PutMsgTypes.gblCancelOk, MsgBoxStyle.YesNoCancel)
             Select Case action
                 Case MsgBoxResult.Yes
                     If Not UpdateSched() Then
@@ -242,7 +250,7 @@ Partial Public Class ScheduleBuilder
 
     Private Sub LoadSchedules()
         Dim rdr As OleDbDataReader
-        OpenConn(connSched)
+        OpenDB(connSched)
         With sqlCommandSched
             .CommandText = "Select * from Schedules"
             .Connection = connSched
@@ -262,7 +270,7 @@ Partial Public Class ScheduleBuilder
         cmbSchedName.EndUpdate()
         ' The reader is closed before the connection it uses.
         rdr.Close()
-        CloseConn(connSched)
+        CloseDB(connSched)
     End Sub
 
     Private Sub cmbSchedName_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbSchedName.SelectedIndexChanged
@@ -272,10 +280,10 @@ Partial Public Class ScheduleBuilder
         If CancelClose() Then
             Exit Sub
         End If
-        OpenConn(connSched)
+        OpenDB(connSched)
         With sqlCommandSched
             .CommandText = "Select * from Schedules" _
-                                & " where SchedName=" & QuotesFix(cmbSchedName.Text)
+                                & " where SchedName=" & QuoteText(cmbSchedName.Text)
             .Connection = connSched
         End With
         rdr = sqlCommandSched.ExecuteReader
@@ -287,7 +295,7 @@ Partial Public Class ScheduleBuilder
             szSchedTimeIndexMap = rdr.Item("IdxMap")
             chkHoliday.Checked = rdr.Item("Holiday")
             txtSchedDesc.Text = rdr.Item("Description")
-            rID = rdr.Item("rid")
+            rID = rdr.Item("SchedulesPK")
             bReadOnly = rdr.Item("ReadOnly")
             ' Schedule name does not exist, setup new schedule 
         Else
@@ -307,7 +315,7 @@ Partial Public Class ScheduleBuilder
         szDesc = txtSchedDesc.Text
         bHoliday = chkHoliday.Checked
         rdr.Close()
-        CloseConn(connSched)
+        CloseDB(connSched)
         ' Reset last because setting the description text and the holiday box above raises their
         ' change handlers, which set bDataChanged.
         bDataChanged = False
@@ -579,10 +587,10 @@ Partial Public Class ScheduleBuilder
         ' A schedule that was never stored has nothing to delete.
         If rID = 0 Then Exit Sub
         If bReadOnly Then
-            PutMsg("Standard Schedules can NOT be deleted.", PutMsgTypes.gblInfo, 0)
+            Aj_1953("Standard Schedules can NOT be deleted.", PutMsgTypes.gblInfo, 0)
             Exit Sub
         End If
-        OpenConn(connSched)
+        OpenDB(connSched)
         ' Counts reports that point at this schedule so the confirmation can warn about them.
         With sqlCommandSched
             .CommandText = "Select count(*) from Reports" _
@@ -595,10 +603,10 @@ Partial Public Class ScheduleBuilder
             str &= "The reports attached to this schedule will be deleted." & vbCrLf
         End If
         str &= "Delete?"
-        action = PutMsg(str, PutMsgTypes.gblCancelOk, 0)
+        action = Aj_1953(str, PutMsgTypes.gblCancelOk, 0)
         ' Anything other than Ok aborts, closing the connection opened above.
         If action <> MsgBoxResult.Ok Then
-            CloseConn(connSched)
+            CloseDB(connSched)
             Exit Sub
         End If
         Dim strSQL As String = " delete from schedules"
@@ -625,7 +633,7 @@ Partial Public Class ScheduleBuilder
             End If
         End With
 
-        CloseConn(connSched)
+        CloseDB(connSched)
         ' Removes only the first list entry whose text equals the combo's current text.
         For i = 0 To Me.cmbSchedName.Items.Count - 1
             If Me.cmbSchedName.Text = Me.cmbSchedName.Items(i) Then
@@ -672,12 +680,12 @@ Partial Public Class ScheduleBuilder
         Dim rslt As MsgBoxResult
         ' Read-only schedules are refused before anything is read from the form.
         If bReadOnly Then
-            PutMsg("Standard schedules cannot be modified", PutMsgTypes.gblInfo, 0)
+            Aj_1953("Standard schedules cannot be modified", PutMsgTypes.gblInfo, 0)
             Return False
         End If
         If cmbSchedName.Text = "" Or _
             cmbSchedName.Text = "<NEW>" Then
-            PutMsg("Schedule name can not be empty.", PutMsgTypes.gblError, 0)
+            Aj_1953("Schedule name can not be empty.", PutMsgTypes.gblError, 0)
             cmbSchedName.Focus()
             Return False
         End If
@@ -689,7 +697,7 @@ Partial Public Class ScheduleBuilder
         szSchedTimeIndexMap = SetupMap()
         ' the first thing we want to do is verify that a name is being 
         ' entered that is not currently in the databbase.
-        OpenConn(connSched)
+        OpenDB(connSched)
         'if we are creating a new schedule then rid will be 0
         If rID = 0 Then
             ' For an unsaved schedule, looks up the name; ExecuteScalar returns Nothing when no
@@ -698,17 +706,17 @@ Partial Public Class ScheduleBuilder
             With sqlCommandSched
                 .CommandText = _
                 "select schedulespk from schedules" & _
-                " where schedname=" & QuotesFix(szSchedName)
+                " where schedname=" & QuoteText(szSchedName)
                 .Connection = connSched
                 rID = .ExecuteScalar
             End With
             If rID <> 0 Then
-                rslt = PutMsg("Schedule name already exists." & vbCrLf & _
+                rslt = Aj_1953("Schedule name already exists." & vbCrLf & _
                       "Overwrite?", PutMsgTypes.gblCancelOk, 0)
                 If rslt <> MsgBoxResult.Ok Then
                     ' Declining the overwrite puts rID back to 0 so the schedule stays unsaved.
                     rID = 0
-                    CloseConn(connSched)
+                    CloseDB(connSched)
                     Return False
                 End If
             End If
@@ -717,21 +725,21 @@ Partial Public Class ScheduleBuilder
         ' written False either way, so a schedule saved from this screen is never a standard one.
         If rID > 0 Then
             SQL = "update Schedules"
-            SQL = SQL & " set SchedName=" & QuotesFix(szSchedName) & COM_SPC
-            SQL = SQL & " Description=" & QuotesFix(szDesc) & COM_SPC
+            SQL = SQL & " set SchedName=" & QuoteText(szSchedName) & COM_SPC
+            SQL = SQL & " Description=" & QuoteText(szDesc) & COM_SPC
             SQL = SQL & " ReadOnly=" & False & COM_SPC
             SQL = SQL & " Holiday=" & bHoliday & COM_SPC
-            SQL = SQL & " IdxMap=" & QuotesFix(szSchedTimeIndexMap) & " "
+            SQL = SQL & " IdxMap=" & QuoteText(szSchedTimeIndexMap) & " "
             SQL = SQL & " where SchedulesPK=" & rID
         Else
             SQL = "insert into schedules"
             SQL = SQL & " (schedname" & COM_SPC & "description" & COM_SPC & "readonly" & COM_SPC & "holiday" & COM_SPC & "idxmap)"
             SQL = SQL & " values (" _
-                       & QuotesFix(szSchedName) & COM_SPC _
-                       & QuotesFix(szDesc) & COM_SPC _
+                       & QuoteText(szSchedName) & COM_SPC _
+                       & QuoteText(szDesc) & COM_SPC _
                        & False & COM_SPC _
                        & bHoliday & COM_SPC _
-                       & QuotesFix(szSchedTimeIndexMap) & COM_END
+                       & QuoteText(szSchedTimeIndexMap) & COM_END
         End If
         With sqlCommandSched
             .CommandText = SQL
@@ -739,8 +747,8 @@ Partial Public Class ScheduleBuilder
                 X = .ExecuteNonQuery
             Catch ex As Exception
                 ' A failed write shows the error and returns False, so OK leaves the form open.
-                PutMsg("Error writing schedules table" & ex.Message, PutMsgTypes.gblError, 0)
-                CloseConn(connSched)
+                Aj_1953("Error writing schedules table" & ex.Message, PutMsgTypes.gblError, 0)
+                CloseDB(connSched)
                 Return False
             End Try
         End With
@@ -752,7 +760,7 @@ Partial Public Class ScheduleBuilder
             cmbSchedName.Items.Add(szSchedName)
             With sqlCommandSched
                 ' @@identity is read on the same open connection as the insert, which is why it
-                ' comes before CloseConn; it gives rID the new row's key so a second Apply updates
+                ' comes before CloseDB; it gives rID the new row's key so a second Apply updates
                 ' instead of inserting again.
                 .CommandText = "Select @@identity"
                 .Connection = connSched
@@ -760,9 +768,9 @@ Partial Public Class ScheduleBuilder
             End With
         End If
         lastcmbName = szSchedName
-        CloseConn(connSched)
+        CloseDB(connSched)
         bDataChanged = False
-        obnetoMainref.StatusBar1.Panels(0).Text = "Standard schedules cannot be modified"
+        obnetoMainref.StatusBar1.Panels(0).Text = "Schedule was successfully saved to the database."
         Return True
     End Function
     Private Function SetupMap() As Object

@@ -367,7 +367,7 @@ Public Class ScoutSettings
         End With
 
         ' Built from the full path of the running assembly file.
-        mAppPath = Utilities.PadPath(System.Reflection.Assembly.GetExecutingAssembly.Location)
+        mAppPath = RegTools.GetFolderName(System.Reflection.Assembly.GetExecutingAssembly.Location)
 
         ' first regkey to scan
         Dim regkey As RegistryKey = Microsoft.Win32.Registry.LocalMachine
@@ -394,7 +394,7 @@ Public Class ScoutSettings
         Dim sqlCommand As New OleDb.OleDbCommand
         Dim sqlText As String
 
-        Utilities.OpenSQL(sqlConnection)
+        RegTools.OpenDB(sqlConnection)
         ' load registration array from registration table
         sqlText = "SELECT * FROM registration"
         sqlCommand.CommandText = sqlText
@@ -476,7 +476,7 @@ Public Class ScoutSettings
         mTSProxy = reader.Item("scoutTSProxy")
         mFTPAnonPW = reader.Item("scoutFTPAnonPW").ToString
         reader.Close()
-        Utilities.CloseSQL(sqlConnection)
+        RegTools.CloseDB(sqlConnection)
         On Error GoTo 0
     End Sub
 
@@ -530,4 +530,6 @@ Public Class ScoutSettings
         Return returnString
     End Function
 
+    ' The empty text that the settings dialog (Options) blanks and compares its fields with.
+    Public Const DEFAULT_BLANK As String = ""
 End Class

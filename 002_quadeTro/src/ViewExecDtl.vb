@@ -3,8 +3,8 @@ Imports System.Data.OleDb
 ''' <summary>
 ''' Shows one monitor run, chosen by the ID given to the constructor. On load it reads that run's
 ''' record into the read-only boxes and lists, then lists every notification whose Host matches the
-''' same ID. Both queries reuse one connection and one command. FormHelper.Prologue on load is
-''' paired with FormHelper.Epilogue on closing.
+''' same ID. Both queries reuse one connection and one command. Aj_1921.Prologue on load is
+''' paired with Aj_1921.Epilogue on closing.
 ''' </summary>
 Public Class ViewExecDtl
     Inherits System.Windows.Forms.Form
@@ -34,14 +34,14 @@ Public Class ViewExecDtl
 #End Region
 
     Private Sub ExecDtl_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Call FormHelper.Prologue(Me)
+        Call Aj_1921.Prologue(Me)
         Cursor = Cursors.WaitCursor
         'get the execution details
-        sqlCommandC.CommandText = "SELECT * FROM tblMonitorRec WHERE ID = " & rID
+        sqlCommandC.CommandText = "SELECT Resource.Name AS ServerName, Log.CheckName AS ServiceProtocol, Log.dtAdded AS LastRunTime, Log.ElapsedTime, Log.cType AS LastStatus, Log.CheckResult AS MonSuccess, Log.Data FROM [Log] LEFT JOIN Resource ON Log.ResID = Resource.ResID WHERE Log.LogID = " & rID
         sqlCommandC.Connection = c
         Dim dr As OleDbDataReader = Nothing
         Try
-            Call DbUtils.OpenDatabase(c)
+            Call RegTools.OpenDB(c)
             dr = sqlCommandC.ExecuteReader
             ' If no record matches, nothing is filled and no notifications are queried.
             If dr.Read Then
@@ -51,7 +51,7 @@ Public Class ViewExecDtl
                 ' notification query.
                 dr.Close()
                 'get the notifications
-                sqlCommandC.CommandText = "SELECT * FROM tblMonitorNot WHERE Host = " & rID
+                sqlCommandC.CommandText = "SELECT Addressee AS Notification, ContactMedia AS Type, ErrorMessage AS Msg, Status, NotifyDT AS Occurred FROM TestNotification WHERE LogID = " & rID
                 sqlCommandC.Connection = c
                 dr = sqlCommandC.ExecuteReader
                 Dim s As String
@@ -62,7 +62,7 @@ Public Class ViewExecDtl
                     s = dr("Notification") & ": " & MsgTypeTxt(CInt(Val(dr("Type").ToString))) & ", " & dr("Msg") & "; " & MsgStatusTxt(CBool(dr("Status").ToString))
                     ' The Occurred date is added only for unresolved notifications.
                     If Not CBool(dr("Status")) Then
-                        s += "; " & DbUtils.FormatDate(CStr(dr("Occurred")))
+                        s += "; " & RegTools.DbDate(dr("Occurred"))
                     End If
                     lstNotifications.Items.Add(s)
                 Loop
@@ -79,14 +79,14 @@ Public Class ViewExecDtl
             Cursor.Current = Cursors.Default
             ' This closes the reader when an exception skips the close inside the Try.
             If dr IsNot Nothing Then dr.Close()
-            Call DbUtils.CloseDatabase(c)
+            Call RegTools.CloseDB(c)
         End Try
     End Sub
     Private Sub FormatMonitorRecord(ByVal dr As OleDbDataReader)
         txtServer.Text = dr("ServerName").ToString
         txtProtocol.Text = dr("ServiceProtocol").ToString
         txtRunTime.Text = dr("LastRunTime").ToString
-        txtElapsedTime.Text = Format(dr("ElapsedTime"), "yyyy-MMM-dd hh:mm:ss tt")
+        txtElapsedTime.Text = Format(dr("ElapsedTime"), "#####0.00")
         ' Any LastStatus other than "P" is shown as a red Fail.
         If dr("LastStatus") = "P"c Then
             txtStatus.Text = "Pass"
@@ -145,6 +145,6 @@ Public Class ViewExecDtl
     End Sub
 
     Private Sub ViewExecDtl_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        Call FormHelper.Epilogue(Me)
+        Call Aj_1921.Epilogue(Me)
     End Sub
 End Class

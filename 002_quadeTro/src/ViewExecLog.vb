@@ -20,13 +20,13 @@ Public Class ViewExecLog
     End Sub
 
     ''' <summary>
-    ''' Resource ID used both to look up the ResourceRecord and to filter the ResourceExecLog query.
+    ''' ID used both to look up the test record and to filter the Log query by ResID.
     ''' </summary>
     Private rID As Integer
-    Private rc As ResourceRecord
+    Private rc As clsTests_Active
     ''' <summary>
-    ''' Connection shared with LoadColumns, which opens it through AttachDB and releases it through
-    ''' DetachDB around the reader.
+    ''' Connection shared with LoadColumns, which opens it through RegTools.OpenDB and releases it
+    ''' through RegTools.CloseDB around the reader.
     ''' </summary>
     Private c As New OleDb.OleDbConnection
     Private sqlCommandC As New OleDb.OleDbCommand
@@ -34,8 +34,8 @@ Public Class ViewExecLog
     Private Sub ViewExecLog_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Prologue(Me)
         Me.Cursor = Cursors.WaitCursor
-        rc = New ResourceRecord
-        rc.GetResource(rID)
+        rc = New clsTests_Active
+        rc.GetTestsbyID(rID)
         ' Status False is treated as the lookup finding no resource, per the message shown.
         If rc.Status = False Then
             MsgBox("Resource ID " & rID & " does not exist in ComCerto1 Database", , "quadeTro Network Monitor")
@@ -85,10 +85,10 @@ Public Class ViewExecLog
         Dim dr As OleDb.OleDbDataReader
         Dim li As ListViewItem
 
-        AttachDB(c)
+        RegTools.OpenDB(c)
 
-        ' Rows come back oldest first, ordered by SDATE.
-        sqlCommandC.CommandText = "select * from ResourceExecLog where ResourceID = " & rID & " Order By SDATE ASC"
+        ' Rows of the main window's Log table come back oldest first, under the names read below.
+        sqlCommandC.CommandText = "select LogID AS Log, dtAdded AS Sdate, CheckName AS Interp, cType AS pstatus, ElapsedTime AS Delay, CheckResult AS Descrip from [Log] where ResID = " & rID & " Order By dtAdded ASC"
         sqlCommandC.Connection = c
         dr = sqlCommandC.ExecuteReader()
 
@@ -97,8 +97,8 @@ Public Class ViewExecLog
 
             li = New ListViewItem
             li.Text = dr("Sdate").ToString
-            ' Tag keeps the Log value as text; mnuLog_View_Click later turns it into the number
-            ' passed to ViewLog.
+            ' Tag keeps the LogID as text; mnuLog_View_Click later turns it into the number
+            ' passed to ViewExecDtl.
             li.Tag = dr("Log").ToString
             li.SubItems.Add(dr("Interp").ToString)
             ' Only "P" counts as passed. Any other pstatus, including an empty one, is shown as
@@ -114,13 +114,13 @@ Public Class ViewExecLog
             li.SubItems.Add(Format(dr("Delay"), "Fixed"))
             Dim b As New Button
             b.Text = "Log"
-            li.SubItems.Add(ReadThis(dr("Descrip").ToString))
+            li.SubItems.Add(RegTools.ReplaceCrLf(dr("Descrip").ToString))
             ListView1.Items.Add(li)
             li = Nothing
 
         Loop
         dr.Close()
-        DetachDB(c)
+        RegTools.CloseDB(c)
 
         ListView1.EndUpdate()
     End Sub
@@ -135,7 +135,7 @@ Public Class ViewExecLog
 
     Private Sub mnuLog_View_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuLog_View.Click
         Dim li As ListViewItem
-        Dim frm As ViewLog
+        Dim frm As ViewExecDtl
 
         ' Nothing is selected, for example after a double-click on empty space, so no log is
         ' opened.
@@ -143,7 +143,7 @@ Public Class ViewExecLog
         li = ListView1.SelectedItems.Item(0)
         ' Val reads the leading numeric part of the tag, so "42abc" gives 42 and non-numeric text
         ' gives 0.
-        frm = New ViewLog(CInt(Val(li.Tag.ToString)))
+        frm = New ViewExecDtl(CInt(Val(li.Tag.ToString)))
         frm.ShowDialog(Me)
 
     End Sub

@@ -3,8 +3,8 @@ Option Explicit On
 
 Imports VB = Microsoft.VisualBasic
 ''' <summary>
-''' Shows the application's log file, Log.rtf in the folder built by Aj_937 from the application
-''' path, in a read-only box and lets the user wipe it. Load sets SysLogFile, which Clear later
+''' Shows the application's log file, the one RegTools.WriteLog writes in the application path,
+''' in a read-only box and lets the user wipe it. Load sets SysLogFile, which Clear later
 ''' overwrites, so clearing relies on Load having run first. Prologue in Load and Epilogue in
 ''' Closing bracket the form's life.
 ''' </summary>
@@ -28,7 +28,8 @@ Public Class ViewSysLog
         Aj_1921.Prologue(Me)
         Dim FLen As Long = 0
         Me.Cursor = Cursors.AppStarting
-        SysLogFile = Aj_714.Aj_937(Aj_714.g.AppPath) & "Log.rtf"
+        ' The same file RegTools.WriteLog appends to.
+        SysLogFile = RegTools.AddSlash(RegTools.g.AppPath) & aj_44.aj_227("aj_942")
         Try
             FLen = FileLen(SysLogFile)
             ' Sizes are divided by 1,000,000 with integer division: 25,400,000 bytes reports 25Mb
@@ -36,24 +37,24 @@ Public Class ViewSysLog
             If FLen > 20000000 Then
                 Aj_1921.Aj_1953("The system log is " + Format((FLen \ 1000000).ToString, "General Number") + "Mb in length." & vbCrLf _
                     & "No file < 20Mb (the current size), can be imported." & vbCrLf _
-                    & "Viewing this file is disabled.", Aj_714.PutMsgTypes.gblInfo, 0) : Exit Sub
+                    & "Viewing this file is disabled.", RegTools.PutMsgTypes.gblInfo, 0) : Exit Sub
             ElseIf FLen > 1000000 Then
                 ' Exit Sub inside Try still runs Finally, so the cursor is restored on every early
                 ' return.
-                If Aj_1921.Aj_1953("The system log exceeds " + Format((FLen \ 1000000).ToString, "General Number") + "Mb and may take a long time to load." & vbCrLf & "Are you sure you want to continue?", Aj_714.PutMsgTypes.gblCancelOk, 0) <> DialogResult.OK Then Exit Sub
+                If Aj_1921.Aj_1953("The system log exceeds " + Format((FLen \ 1000000).ToString, "General Number") + "Mb and may take a long time to load." & vbCrLf & "Are you sure you want to continue?", RegTools.PutMsgTypes.gblCancelOk, 0) <> DialogResult.OK Then Exit Sub
             End If
             RichTextBox1.LoadFile(SysLogFile, RichTextBoxStreamType.PlainText)
         Catch Ex As System.Exception
             ' Error 53 is Visual Basic's file-not-found code, so a missing log leaves the box
             ' empty with no message.
-            If Err.Number <> 53 Then Aj_1921.Aj_1953("A problem has been encountered in loading the file." & vbNewLine & Ex.Message, Aj_714.PutMsgTypes.gblInfo, 0)
+            If Err.Number <> 53 Then Aj_1921.Aj_1953("A problem has been encountered in loading the file." & vbNewLine & Ex.Message, RegTools.PutMsgTypes.gblInfo, 0)
         Finally
             Me.Cursor = Cursors.Default
         End Try
     End Sub
 
     Private Sub cmdClear_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdClear.Click
-        If Aj_1921.Aj_1953("This action will permanently delete all entries from the system log." & vbCrLf & "Would you like to continue?", Aj_714.PutMsgTypes.gblCancelOk, 0) <> DialogResult.OK Then Exit Sub
+        If Aj_1921.Aj_1953("This action will permanently delete all entries from the system log." & vbCrLf & "Would you like to continue?", RegTools.PutMsgTypes.gblCancelOk, 0) <> DialogResult.OK Then Exit Sub
         Me.Cursor = Cursors.WaitCursor
         Try
             RichTextBox1.Clear()
@@ -61,7 +62,7 @@ Public Class ViewSysLog
             ' refused or the user declined to view, since the box was never filled.
             RichTextBox1.SaveFile(SysLogFile, RichTextBoxStreamType.PlainText)
         Catch Ex As System.Exception
-            Aj_1921.Aj_1953("Error clearing file: " & Ex.Message, Aj_714.PutMsgTypes.gblError, 0)
+            Aj_1921.Aj_1953("Error clearing file: " & Ex.Message, RegTools.PutMsgTypes.gblError, 0)
         Finally
             Me.Cursor = Cursors.Default
         End Try

@@ -54,7 +54,7 @@ Public Class Welcome
     Private Sub Welcome_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Aj_1921.Prologue(Me)
         Dim fvar As String
-        Dim flist As String = Aj_714.Aj_937(Aj_714.g.AppPath) & "info\welcome\*.rtf"
+        Dim flist As String = RegTools.AddSlash(RegTools.g.AppPath) & "info\welcome\*.rtf"
         CurPage = 0
         AddHandler TxtInfo.LinkClicked, AddressOf Link_Clicked
         fvar = Dir$(flist, FileAttribute.Normal)
@@ -86,7 +86,7 @@ Public Class Welcome
     End Sub
     ' Subroutine to display each page
     Private Function ShowPage(ByVal cPage As Integer) As Boolean
-        Dim flist As Object = Aj_714.Aj_937(Aj_714.g.AppPath) & "info\welcome\" & cPage & ".rtf"
+        Dim flist As Object = RegTools.AddSlash(RegTools.g.AppPath) & "info\welcome\" & cPage & ".rtf"
         TxtInfo.LoadFile(CType(flist, String))
     End Function
 

@@ -64,7 +64,7 @@ Partial Public Class Aj_2238
         Aj_1921.Prologue(Me)
         ' First run: fill name and company from the registry, hide the key and all order buttons,
         ' and shrink the form. Later runs: load the stored record and serial into the fields.
-        If aj_714.bFirstTimeIn = True Then
+        If RegTools.bFirstTimeIn = True Then
             Dim myOsVersion As OperatingSystem = System.Environment.OSVersion
             Dim lPath As String
 
@@ -107,21 +107,21 @@ Partial Public Class Aj_2238
             Me.Height = 296
         Else
             Me.txtReg.Focus()
-            Me.txtName.Text = aj_714.g.C_Info.Name
-            Me.txtemail.Text = aj_714.g.C_Info.email
-            Me.txtCompany.Text = aj_714.g.C_Info.CompanyName
-            Me.txtAddr1.Text = aj_714.g.C_Info.CompanyAddr1
-            Me.txtAddr2.Text = aj_714.g.C_Info.CompanyAddr2
-            Me.txtCity.Text = aj_714.g.C_Info.CompanyCity
-            Me.txtState.Text = aj_714.g.C_Info.CompanySt
-            Me.txtZip.Text = aj_714.g.C_Info.CompanyZip
+            Me.txtName.Text = RegTools.g.C_Info.Name
+            Me.txtemail.Text = RegTools.g.C_Info.email
+            Me.txtCompany.Text = RegTools.g.C_Info.CompanyName
+            Me.txtAddr1.Text = RegTools.g.C_Info.CompanyAddr1
+            Me.txtAddr2.Text = RegTools.g.C_Info.CompanyAddr2
+            Me.txtCity.Text = RegTools.g.C_Info.CompanyCity
+            Me.txtState.Text = RegTools.g.C_Info.CompanySt
+            Me.txtZip.Text = RegTools.g.C_Info.CompanyZip
             ' lblKey shows the machine value that ProveKey folds into the expected key, and
             ' cmdInternet_Click and ProcessEmail send it with the order.
-            Me.lblKey.Text = aj_714.g.C_Info.cpuID
-            Me.txtReg.Text = aj_714.g.Serial
+            Me.lblKey.Text = RegTools.g.C_Info.cpuID
+            Me.txtReg.Text = RegTools.g.Serial
             ' A record that refuses updates has input turned off by ToggleInput, and SaveData
             ' skips its confirmation prompt for it.
-            If aj_714.g.C_Info.RefuseUpdate = True Then
+            If RegTools.g.C_Info.RefuseUpdate = True Then
                 Me.ToggleInput(False)
             End If
         End If
@@ -148,7 +148,7 @@ Partial Public Class Aj_2238
         vMsg = vMsg & aj_44.aj_227("aj_2297")
         ' The program version is sent, not the fields alone, so the receiver gets the same version
         ' value that ProveKey uses for the key.
-        vMsg = vMsg & aj_44.aj_227("aj_2298") & Aj_714.g.Version
+        vMsg = vMsg & aj_44.aj_227("aj_2298") & RegTools.g.Version
         ' The ckDigit checksum of the same trimmed fields goes last so the receiving side can
         ' check that the fields came through unchanged.
         vMsg = vMsg & aj_44.aj_227("aj_2299") & Me.ckDigit
@@ -162,16 +162,16 @@ Partial Public Class Aj_2238
 
         ' Both a configured mail server and the user's own address are required before the payment
         ' dialog opens; each missing item gives its own error and stops.
-        If Aj_714.g.emServer.Trim = aj_44.aj_227("aj_46") Then
+        If RegTools.g.emServer.Trim = aj_44.aj_227("aj_46") Then
             Dim msg As String
             msg = aj_44.aj_227("aj_2300") & Chr(13) + Chr(10)
             msg &= aj_44.aj_227("aj_2301") & Chr(13) + Chr(10)
             msg &= aj_44.aj_227("aj_2302")
 
-            Call Aj_1921.Aj_1953(msg, Aj_714.PutMsgTypes.gblError, 0)
+            Call Aj_1921.Aj_1953(msg, RegTools.PutMsgTypes.gblError, 0)
             Exit Sub
         ElseIf Me.txtemail.Text.Trim = aj_44.aj_227("aj_46") Then
-            Call Aj_1921.Aj_1953(aj_44.aj_227("aj_2303"), Aj_714.PutMsgTypes.gblError, 0)
+            Call Aj_1921.Aj_1953(aj_44.aj_227("aj_2303"), RegTools.PutMsgTypes.gblError, 0)
             Me.txtemail.Focus()
             Exit Sub
         End If
@@ -184,12 +184,12 @@ Partial Public Class Aj_2238
 
         ' Aj_1953 returns 1 only for the OK choice of a gblCancelOk prompt; any other answer
         ' abandons the order.
-        If Aj_1921.Aj_1953(msg1, Aj_714.PutMsgTypes.gblCancelOk, 0) <> 1 Then Exit Sub
+        If Aj_1921.Aj_1953(msg1, RegTools.PutMsgTypes.gblCancelOk, 0) <> 1 Then Exit Sub
 
         ' The payment dialog gets the already trimmed address fields and is shown modally with
         ' this form as owner; objParent is set before ShowDialog so the dialog has this form from
         ' the start.
-        Dim cc As New Aj_148
+        Dim cc As New cc
         cc.cName = Me.txtName.Text.Trim
         cc.cAddr1 = Me.txtAddr1.Text.Trim
         cc.cAddr2 = Me.txtAddr2.Text.Trim
@@ -245,7 +245,7 @@ Partial Public Class Aj_2238
         TmpMsg = TmpMsg & aj_44.aj_227("aj_1071") & Me.txtZip.Text & Chr(13) + Chr(10)
         TmpMsg = TmpMsg & aj_44.aj_227("aj_2266") & Me.lblKey.Text & Chr(13) + Chr(10)
         TmpMsg = TmpMsg & aj_44.aj_227("aj_2311") & aj_44.aj_227("aj_2312") & Chr(13) + Chr(10)
-        TmpMsg = TmpMsg & aj_44.aj_227("aj_2313") & Aj_714.g.Version & Chr(13) + Chr(10)
+        TmpMsg = TmpMsg & aj_44.aj_227("aj_2313") & RegTools.g.Version & Chr(13) + Chr(10)
         TmpMsg = TmpMsg & Me.ckDigit
 
         ' szCard is the same aj_46 text that PutFile compares file names with, so PutFile writes
@@ -254,10 +254,10 @@ Partial Public Class Aj_2238
         ' The whole text is reversed character by character before it is cut into RSA blocks, so
         ' the first block holds the end of the text.
         eMsg = Encrypted(StrReverse(TmpMsg), szCard)
-        ' Encrypted returns the aj_46 text here only when every block size tried has failed inside
-        ' PutFile.
+        ' Encrypted returns the aj_46 text here when the key file cannot be read or every block
+        ' size tried has failed inside PutFile.
         If eMsg = aj_44.aj_227("aj_46") Then
-            Aj_1921.Aj_1953(aj_44.aj_227("aj_2315") & Chr(13) + Chr(10) & aj_44.aj_227("aj_2316"), Aj_714.PutMsgTypes.gblInfo, 0)
+            Aj_1921.Aj_1953(aj_44.aj_227("aj_2315") & Chr(13) + Chr(10) & aj_44.aj_227("aj_2316"), RegTools.PutMsgTypes.gblInfo, 0)
         Else
             ' The progress values rise from 30 through 35, 40, 70, 75, 77, 80, 85 and 95 to 100
             ' across ProcessEmail, BuildMsg and SendMsg, each followed by DoEvents so the bar
@@ -287,17 +287,17 @@ Partial Public Class Aj_2238
                 TmpMsg = TmpMsg & aj_44.aj_227("aj_200") & Me.txtName.Text & Chr(13) + Chr(10)
                 TmpMsg = TmpMsg & aj_44.aj_227("aj_2259") & Me.txtemail.Text & Chr(13) + Chr(10)
                 TmpMsg = TmpMsg & aj_44.aj_227("aj_2311") & aj_44.aj_227("aj_2312") & Chr(13) + Chr(10)
-                TmpMsg = TmpMsg & aj_44.aj_227("aj_2313") & Aj_714.g.Version & Chr(13) + Chr(10)
+                TmpMsg = TmpMsg & aj_44.aj_227("aj_2313") & RegTools.g.Version & Chr(13) + Chr(10)
                 TmpMsg = TmpMsg & Me.ckDigit
                 ' Any failure to send leads to ReleaseCoFile, which resets the aj_2357 field that
                 ' SaveData set to True a few lines earlier, before the error is shown.
                 If Not Me.BuildMsg(TmpMsg, eMsg) Then
                     Call ReleaseCoFile()
-                    Aj_1921.Aj_1953(aj_44.aj_227("aj_2321") & Chr(13) + Chr(10) & aj_44.aj_227("aj_2322"), Aj_714.PutMsgTypes.gblError, 0)
+                    Aj_1921.Aj_1953(aj_44.aj_227("aj_2321") & Chr(13) + Chr(10) & aj_44.aj_227("aj_2322"), RegTools.PutMsgTypes.gblError, 0)
                 Else
                     fp.IncPBar(100)
                     System.Windows.Forms.Application.DoEvents()
-                    Aj_1921.Aj_1953(aj_44.aj_227("aj_2323"), Aj_714.PutMsgTypes.gblInfo, 0)
+                    Aj_1921.Aj_1953(aj_44.aj_227("aj_2323"), RegTools.PutMsgTypes.gblInfo, 0)
                 End If
             End If
         End If
@@ -310,7 +310,7 @@ Partial Public Class Aj_2238
         If Me.txtemail.Text.Trim = aj_44.aj_227("aj_46") Then
             ' The printed order form includes the e-mail address, so printing is refused while it
             ' is blank.
-            Call Aj_1921.Aj_1953(aj_44.aj_227("aj_2303"), Aj_714.PutMsgTypes.gblError, 0)
+            Call Aj_1921.Aj_1953(aj_44.aj_227("aj_2303"), RegTools.PutMsgTypes.gblError, 0)
             Me.txtemail.Focus()
             Exit Sub
         End If
@@ -456,7 +456,7 @@ Partial Public Class Aj_2238
         mItems.Add(mInfo)
 
         mInfo.yPos = mInfo.yPos + 1
-        mInfo.szText = aj_714.g.Version
+        mInfo.szText = RegTools.g.Version
         mItems.Add(mInfo)
 
         mInfo.yPos = mInfo.yPos + 5
@@ -508,7 +508,7 @@ Partial Public Class Aj_2238
         mItems.Add(mInfo)
 
         mInfo.yPos = mInfo.yPos + 3
-        mInfo.szText = aj_44.aj_227("aj_2339") & aj_714.g.ProdCost & aj_44.aj_227("aj_2340")
+        mInfo.szText = aj_44.aj_227("aj_2339") & RegTools.g.ProdCost & aj_44.aj_227("aj_2340")
         mItems.Add(mInfo)
 
         mInfo.yPos = mInfo.yPos + 2
@@ -651,7 +651,7 @@ Partial Public Class Aj_2238
 
         ' A record with RefuseUpdate set never shows the confirmation, even for a registration
         ' request, and the write goes ahead.
-        If Not aj_714.g.C_Info.RefuseUpdate Then
+        If Not RegTools.g.C_Info.RefuseUpdate Then
             If bUpdate Then
                 Dim msg As String
                 msg = aj_44.aj_227("aj_2354")
@@ -663,7 +663,7 @@ Partial Public Class Aj_2238
 
                 ' GoTo exit_here leaves without assigning a result, so the function returns the
                 ' Boolean default, False, and nothing is written.
-                If Aj_1921.Aj_1953(msg, Aj_714.PutMsgTypes.gblCancelOk, 0) <> 1 Then GoTo exit_here
+                If Aj_1921.Aj_1953(msg, RegTools.PutMsgTypes.gblCancelOk, 0) <> 1 Then GoTo exit_here
             End If
         End If
 
@@ -674,8 +674,8 @@ Partial Public Class Aj_2238
 
         ' Aj_886 opens the connection; if it cannot, the user sees a connection error and nothing
         ' is written.
-        If Not aj_714.Aj_886(myConn) Then
-            Call Aj_1921.Aj_1953(aj_44.aj_227("aj_881") & Chr(13) + Chr(10) & aj_44.aj_227("aj_882"), Aj_714.PutMsgTypes.gblError, 0)
+        If Not RegTools.OpenDB(myConn) Then
+            Call Aj_1921.Aj_1953(aj_44.aj_227("aj_881") & Chr(13) + Chr(10) & aj_44.aj_227("aj_882"), RegTools.PutMsgTypes.gblError, 0)
             Return False
         End If
 
@@ -690,50 +690,50 @@ Partial Public Class Aj_2238
             End If
 
             mySQL = mySQL & aj_44.aj_227("aj_394") & _
-            aj_714.aj_914(Me.txtName.Text.ToString) & aj_44.aj_227("aj_335")
+            RegTools.QuoteText(Me.txtName.Text.ToString) & aj_44.aj_227("aj_335")
 
             mySQL = mySQL & aj_44.aj_227("aj_2358") & _
-                    aj_714.aj_914(Me.txtemail.Text.ToString) & aj_44.aj_227("aj_335")
+                    RegTools.QuoteText(Me.txtemail.Text.ToString) & aj_44.aj_227("aj_335")
 
             mySQL = mySQL & aj_44.aj_227("aj_334") & _
-            aj_714.aj_914(Me.txtCompany.Text.ToString) & aj_44.aj_227("aj_335")
+            RegTools.QuoteText(Me.txtCompany.Text.ToString) & aj_44.aj_227("aj_335")
 
             mySQL = mySQL & aj_44.aj_227("aj_2359") & _
-            aj_714.aj_914(Me.txtAddr1.Text.ToString) & aj_44.aj_227("aj_335")
+            RegTools.QuoteText(Me.txtAddr1.Text.ToString) & aj_44.aj_227("aj_335")
 
             mySQL = mySQL & aj_44.aj_227("aj_2360") & _
-            aj_714.aj_914(Me.txtAddr2.Text.ToString) & aj_44.aj_227("aj_335")
+            RegTools.QuoteText(Me.txtAddr2.Text.ToString) & aj_44.aj_227("aj_335")
 
             mySQL = mySQL & aj_44.aj_227("aj_339") & _
-            aj_714.aj_914(Me.txtCity.Text.ToString) & aj_44.aj_227("aj_335")
+            RegTools.QuoteText(Me.txtCity.Text.ToString) & aj_44.aj_227("aj_335")
 
             mySQL = mySQL & aj_44.aj_227("aj_340") & _
-            aj_714.aj_914(Me.txtState.Text.ToString) & aj_44.aj_227("aj_335")
+            RegTools.QuoteText(Me.txtState.Text.ToString) & aj_44.aj_227("aj_335")
 
             mySQL = mySQL & aj_44.aj_227("aj_341") & _
-            aj_714.aj_914(Me.txtZip.Text.ToString) & aj_44.aj_227("aj_335")
+            RegTools.QuoteText(Me.txtZip.Text.ToString) & aj_44.aj_227("aj_335")
 
             mySQL = mySQL & aj_44.aj_227("aj_2361") & _
-            aj_714.aj_914(Me.lblKey.Text.ToString) & aj_44.aj_227("aj_335")
+            RegTools.QuoteText(Me.lblKey.Text.ToString) & aj_44.aj_227("aj_335")
 
             ' The stored version is Application.ProductVersion, while ProveKey and the order texts
             ' use aj_714.g.Version.
             mySQL = mySQL & aj_44.aj_227("aj_2362") & _
-            aj_714.aj_914(Application.ProductVersion) & aj_44.aj_227("aj_335")
+            RegTools.QuoteText(Application.ProductVersion) & aj_44.aj_227("aj_335")
 
             ' aj_2363 gets the aj_847 text plus today's date after a valid key; on a first run it
             ' gets DBVersionID; otherwise it is left out and its stored value stays.
             If Me.bRegistered Then
                 mySQL = mySQL & aj_44.aj_227("aj_2363") & _
-                aj_714.aj_914(aj_44.aj_227("aj_847") & Now.ToShortDateString) & aj_44.aj_227("aj_335")
-            ElseIf aj_714.bFirstTimeIn Then
+                RegTools.QuoteText(aj_44.aj_227("aj_847") & Now.ToShortDateString) & aj_44.aj_227("aj_335")
+            ElseIf RegTools.bFirstTimeIn Then
                 'we need to set the lastversion  value
                 mySQL = mySQL & aj_44.aj_227("aj_2363") & _
-                aj_714.aj_914(Me.DBVersionID) & aj_44.aj_227("aj_335")
+                RegTools.QuoteText(Me.DBVersionID) & aj_44.aj_227("aj_335")
             End If
 
             mySQL = mySQL & aj_44.aj_227("aj_2364") & _
-            aj_714.aj_914(Me.txtReg.Text.ToString) & aj_44.aj_227("aj_137")
+            RegTools.QuoteText(Me.txtReg.Text.ToString) & aj_44.aj_227("aj_137")
 
             mySQL = mySQL & aj_44.aj_227("aj_2365")
 
@@ -743,7 +743,7 @@ Partial Public Class Aj_2238
             ' Zero or several affected rows both count as failure, so the statement is expected to
             ' match a single record.
             If rowsAffected <> 1 Then
-                Aj_1921.Aj_1953(aj_44.aj_227("aj_2366"), Aj_714.PutMsgTypes.gblError, 0)
+                Aj_1921.Aj_1953(aj_44.aj_227("aj_2366"), RegTools.PutMsgTypes.gblError, 0)
                 Return False
             End If
 
@@ -753,23 +753,23 @@ Partial Public Class Aj_2238
                 Call Me.ToggleInput(False)
             End If
 
-            aj_714.g.Refresh()
+            RegTools.g.Refresh()
 
             ' The shared bDBVersionID is recomputed with Aj_844 after each successful write, so it
             ' follows the just-saved record.
-            aj_714.bDBVersionID = aj_714.Aj_844("")
+            RegTools.bDBVersionID = RegTools.IsVersionValid("")
 
             Return True
 
         Catch e As Exception
-            Aj_1921.Aj_1953(aj_44.aj_227("aj_2367") & Chr(13) + Chr(10) & e.Message, Aj_714.PutMsgTypes.gblError, 0)
+            Aj_1921.Aj_1953(aj_44.aj_227("aj_2367") & Chr(13) + Chr(10) & e.Message, RegTools.PutMsgTypes.gblError, 0)
 
             Return False
         Finally
             ' Finally closes the connection and refreshes aj_714.g on every path out of the Try,
             ' including the Return statements, so a successful save refreshes twice.
-            aj_714.Aj_913(myConn)
-            aj_714.g.Refresh()
+            RegTools.CloseDB(myConn)
+            RegTools.g.Refresh()
         End Try
 
 exit_here:
@@ -779,7 +779,7 @@ exit_here:
     Private Function ValidateData() As Boolean
         'Data must be entered
         If Me.txtName.Text.Trim = aj_44.aj_227("aj_46") Then
-            Call Aj_1921.Aj_1953(aj_44.aj_227("aj_2368"), Aj_714.PutMsgTypes.gblError, 0)
+            Call Aj_1921.Aj_1953(aj_44.aj_227("aj_2368"), RegTools.PutMsgTypes.gblError, 0)
             Me.txtName.Focus()
             Return False
         End If
@@ -800,11 +800,11 @@ exit_here:
                 ' shows aj_2370 and runs End, which stops the whole application at once.
                 Me.ErrorCount += 1
                 If ErrorCount <= 3 Then
-                    Call Aj_1921.Aj_1953(aj_44.aj_227("aj_2369"), Aj_714.PutMsgTypes.gblError, 0)
+                    Call Aj_1921.Aj_1953(aj_44.aj_227("aj_2369"), RegTools.PutMsgTypes.gblError, 0)
                     Me.txtName.Focus()
                     Return False
                 Else
-                    Call Aj_1921.Aj_1953(aj_44.aj_227("aj_2370"), Aj_714.PutMsgTypes.gblError, 0)
+                    Call Aj_1921.Aj_1953(aj_44.aj_227("aj_2370"), RegTools.PutMsgTypes.gblError, 0)
                     End
                 End If
             End If
@@ -826,11 +826,11 @@ exit_here:
                  Me.txtZip.Text.Trim & _
                  Me.txtemail.Text.Trim & _
                  Me.lblKey.Text.Trim & _
-                 Mid(Aj_714.g.Version, 1, 2)
+                 Mid(RegTools.g.Version, 1, 2)
 
         ' The comparison is case-sensitive on the untrimmed key text, so stray spaces or a change
         ' of case fail.
-        If Me.txtReg.Text = Aj_714.Aj_835(szLink) Then
+        If Me.txtReg.Text = RegTools.MakeRegCode(szLink) Then
             'this machine OK
             Return True
         Else
@@ -886,7 +886,7 @@ exit_here:
         ' On a first run whose stored name is still blank, closing still saves: a blank name is
         ' filled with the aj_2284 text in the box's own background colour, so it cannot be seen,
         ' and txtReg gets the same text so ValidateData skips the key check.
-        If Aj_714.bFirstTimeIn And Aj_714.g.C_Info.Name.Trim = aj_44.aj_227("aj_46") Then
+        If RegTools.bFirstTimeIn And RegTools.g.C_Info.Name.Trim = aj_44.aj_227("aj_46") Then
             If Me.txtName.Text.Trim = aj_44.aj_227("aj_46") Then
                 Me.txtName.ForeColor = Me.txtName.BackColor
                 Me.txtName.Text = aj_44.aj_227("aj_2284")
@@ -899,7 +899,7 @@ exit_here:
     ''' Reads a public key file (exponent bytes, then modulus bytes) from the application folder and
     ''' encrypts sz with it. Block sizes of 64, 32, 16 and 5 characters are tried in turn, and the
     ''' first non-aj_46 result from PutFile is returned. If the key file cannot be read, the result
-    ''' is CStr(False).
+    ''' is the aj_46 text too, which ProcessEmail reports as a failure.
     ''' </summary>
     Private Function Encrypted(ByVal sz As String, ByVal szFileName As String) As String
 
@@ -912,7 +912,7 @@ exit_here:
         ' must hold exactly that many exponent bytes and then modulus bytes.
         RsP = RS.ExportParameters(False)
 
-        Dim sPath As String = aj_714.Aj_937(Aj_714.g.AppPath) & aj_44.aj_227("aj_2375")
+        Dim sPath As String = RegTools.AddSlash(RegTools.g.AppPath) & aj_44.aj_227("aj_2375")
 
         Try
             Dim aFS As New System.IO.FileStream(sPath, System.IO.FileMode.Open, _
@@ -921,7 +921,7 @@ exit_here:
             aFS.Read(RsP.Modulus, 0, RsP.Modulus.Length)
             aFS.Close()
         Catch ex As Exception
-            Encrypted = CStr(False)
+            Encrypted = aj_44.aj_227("aj_46")
             Exit Function
         End Try
         RS.ImportParameters(RsP)
@@ -1010,7 +1010,7 @@ exit_here:
             End If
 
         Catch e As Exception
-            aj_714.Aj_953(aj_44.aj_227("aj_2380") & e.Message, aj_44.aj_227("aj_2381"))
+            RegTools.WriteLog(aj_44.aj_227("aj_2380") & e.Message, aj_44.aj_227("aj_2381"))
             PutFile = aj_44.aj_227("aj_46")
             Exit Function
         Finally
@@ -1021,7 +1021,7 @@ exit_here:
 
         ' Aj_1000 turns the joined ciphertext bytes into the text that ProcessEmail passes to
         ' BuildMsg as eMsg.
-        PutFile = Aj_714.Aj_1000(ByteTemp)
+        PutFile = RegTools.Base64Encode(ByteTemp)
     End Function
     ''' <summary>
     ''' Builds a two-part body, with sz as the text part and eMsg as the second part, wrapped at 76
@@ -1088,8 +1088,8 @@ exit_here:
             Case Else
                 szMailMsg = aj_44.aj_227("aj_2405") & Chr(13) + Chr(10) & _
                         aj_44.aj_227("aj_2406") & Chr(13) + Chr(10) & _
-                        Aj_714.Aj_1000(aj_714.g.emAccount.Trim) & Chr(13) & Chr(10) & _
-                       Aj_714.Aj_1000(aj_714.g.emPassword.Trim) & Chr(13) + Chr(10)
+                        RegTools.Base64Encode(RegTools.g.emAccount.Trim) & Chr(13) & Chr(10) & _
+                       RegTools.Base64Encode(RegTools.g.emPassword.Trim) & Chr(13) + Chr(10)
         End Select
 
         szMailMsg = szMailMsg & aj_44.aj_227("aj_2407") & Me.txtemail.Text & aj_44.aj_227("aj_1192") & Chr(13) + Chr(10)
@@ -1127,16 +1127,16 @@ exit_here:
         Dim lenSend, lenReceive As Integer
         Dim IPhost As System.Net.IPHostEntry
         ' emTimeOut is in seconds; for example 30 becomes 30000 ms for both send and receive.
-        Dim STIMEOUT As Integer = aj_714.g.emTimeOut * 1000
+        Dim STIMEOUT As Integer = RegTools.g.emTimeOut * 1000
         Dim smtpSocket As System.Net.Sockets.Socket = Nothing
 
         '------- Open and Connect to the server
         Try
 
             ' Find which host we should connect to
-            IPhost = System.Net.Dns.Resolve(aj_714.g.emServer)
+            IPhost = System.Net.Dns.Resolve(RegTools.g.emServer)
             ' Only the first address returned by DNS is tried.
-            hostIPEndPoint = New System.Net.IPEndPoint(IPhost.AddressList(0), aj_714.g.emPort)
+            hostIPEndPoint = New System.Net.IPEndPoint(IPhost.AddressList(0), RegTools.g.emPort)
 
             ' Create socket
             smtpSocket = New System.Net.Sockets.Socket(System.Net.Sockets.AddressFamily.InterNetwork, _
@@ -1190,7 +1190,7 @@ exit_here:
             Catch se As System.Net.Sockets.SocketException
                 'Don't care
             Catch ex As Exception
-                Call aj_714.aj_953(aj_44.aj_227("aj_2419") & ex.Message, "INFO")
+                Call RegTools.WriteLog(aj_44.aj_227("aj_2419") & ex.Message, "INFO")
 
                 Return False
             End Try
@@ -1206,7 +1206,7 @@ exit_here:
                     lenReceive = 0
                 Else
                     ' Bad login
-                    Call aj_714.aj_953(aj_44.aj_227("aj_2421") & Mid(New String(System.Text.ASCIIEncoding.ASCII.GetChars(myByte)), 1, lenReceive), "INFO")
+                    Call RegTools.WriteLog(aj_44.aj_227("aj_2421") & Mid(New String(System.Text.ASCIIEncoding.ASCII.GetChars(myByte)), 1, lenReceive), "INFO")
 
                     Return False
 
@@ -1231,7 +1231,7 @@ exit_here:
         Catch ex As Exception
             ' Failures in resolving, connecting, the greeting check or sending land here, are
             ' logged through Aj_953, and return False.
-            aj_714.Aj_953(aj_44.aj_227("aj_2422") & ex.Message, aj_44.aj_227("aj_2423"))
+            RegTools.WriteLog(aj_44.aj_227("aj_2422") & ex.Message, aj_44.aj_227("aj_2423"))
             Return False
 
         Finally
@@ -1299,8 +1299,8 @@ exit_here:
         Dim rowsAffected As Long
         Dim myCmd As New System.Data.OleDb.OleDbCommand
 
-        If Not Aj_714.Aj_886(siteConn) Then
-            Call Aj_1921.Aj_1953(aj_44.aj_227("aj_881") & Chr(13) + Chr(10) & aj_44.aj_227("aj_882"), Aj_714.PutMsgTypes.gblError, 0)
+        If Not RegTools.OpenDB(siteConn) Then
+            Call Aj_1921.Aj_1953(aj_44.aj_227("aj_881") & Chr(13) + Chr(10) & aj_44.aj_227("aj_882"), RegTools.PutMsgTypes.gblError, 0)
             Return False
         End If
 
@@ -1317,15 +1317,15 @@ exit_here:
             rowsAffected = myCmd.ExecuteNonQuery
 
             If rowsAffected <> 1 Then
-                Aj_1921.Aj_1953(aj_44.aj_227("aj_2366"), Aj_714.PutMsgTypes.gblError, 0)
+                Aj_1921.Aj_1953(aj_44.aj_227("aj_2366"), RegTools.PutMsgTypes.gblError, 0)
                 Return False
             End If
             Return True
         Catch e As Exception
-            Aj_1921.Aj_1953(aj_44.aj_227("aj_2367") & Chr(13) + Chr(10) & e.Message, Aj_714.PutMsgTypes.gblError, 0)
+            Aj_1921.Aj_1953(aj_44.aj_227("aj_2367") & Chr(13) + Chr(10) & e.Message, RegTools.PutMsgTypes.gblError, 0)
             Return False
         Finally
-            Aj_714.Aj_913(siteConn)
+            RegTools.CloseDB(siteConn)
         End Try
     End Function
 

@@ -24,7 +24,7 @@ Public Class Aj_2438
     ''' GetTemplate writes the template's file name, table, flags and display name into this.
     ''' DoBuild reads it right afterwards, so GetTemplate must succeed first.
     ''' </summary>
-    Dim CurRpt As Aj_1921.Aj_1932
+    Dim CurRpt As Aj_1921.Rptinfo
     ''' <summary>
     ''' A new one is created on each LoadReports call. lvReports_MouseMove uses it, so LoadReports
     ''' must have run before the mouse moves over the list.
@@ -84,7 +84,7 @@ Public Class Aj_2438
         Dim itmX As New ListViewItem
         ' The query runs only when Aj_714.Aj_886 returns True for the new connection. Otherwise
         ' the list is left with just its column headers.
-        If Aj_714.Aj_886(cn) Then
+        If RegTools.OpenDB(cn) Then
             Try
                 cmd.CommandText = "SELECT * FROM Reports order by rTitleText"
                 cmd.Connection = cn
@@ -93,16 +93,16 @@ Public Class Aj_2438
                     ' Every report uses image 0. The Tag set two lines below is the key that later
                     ' database calls send back.
                     itmX = lvReports.Items.Add(rs("rName"), 0)
-                    itmX.SubItems.Add(Aj_714.Aj_919(rs("rTitleText")))
-                    itmX.SubItems.Add(Aj_714.Aj_919(rs("rDesc")))
-                    itmX.Tag = Aj_714.Aj_919(rs("rID"))
+                    itmX.SubItems.Add(RegTools.DbText(rs("rTitleText")))
+                    itmX.SubItems.Add(RegTools.DbText(rs("rDesc")))
+                    itmX.Tag = RegTools.DbText(rs("rID"))
                     i = i + 1
                 Loop
                 rs.Close()
             Catch ex As Exception
                 Call Aj_1921.Aj_1957(ex, Me.Name.ToString, False)
             Finally
-                Call Aj_714.Aj_913(cn)
+                Call RegTools.CloseDB(cn)
             End Try
         End If
     End Function
@@ -153,7 +153,7 @@ Public Class Aj_2438
     Private Sub lvReports_AfterLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.LabelEditEventArgs) Handles lvReports.AfterLabelEdit
         If e.Label Is Nothing Then Exit Sub
         If e.Label.Trim = "" Then
-            Call Aj_1921.Aj_1953("Report name cannot be blank", Aj_714.PutMsgTypes.gblError, 0)
+            Call Aj_1921.Aj_1953("Report name cannot be blank", RegTools.PutMsgTypes.gblError, 0)
             e.CancelEdit = True
         ElseIf Not (DoRename(e.Label)) Then
             e.CancelEdit = True
@@ -246,7 +246,7 @@ Public Class Aj_2438
 
         ' DoBuild returns True only for a successful build without auto-launch. Its failures are
         ' reported inside DoBuild, so only success shows a message here.
-        If DoBuild() Then Call Aj_1921.Aj_1953("Report built successfully", Aj_714.PutMsgTypes.gblInfo, 0)
+        If DoBuild() Then Call Aj_1921.Aj_1953("Report built successfully", RegTools.PutMsgTypes.gblInfo, 0)
 
         Me.Cursor = Cursors.Default
         Exit Sub
@@ -276,7 +276,7 @@ Public Class Aj_2438
         If CopyID = 0 Then Exit Sub
 
         ' CloneRpt shows its own database errors, so a failure there can produce two messages.
-        If Not CloneRpt(CopyID) Then Call Aj_1921.Aj_1953("Report paste failed", Aj_714.PutMsgTypes.gblError, 0)
+        If Not CloneRpt(CopyID) Then Call Aj_1921.Aj_1953("Report paste failed", RegTools.PutMsgTypes.gblError, 0)
 
 
     End Sub
@@ -285,7 +285,7 @@ Public Class Aj_2438
         Dim szHelp As Object
         ' The help file is looked for beside the folder returned by Aj_714.Aj_937, and opens at
         ' the IndexHelp.htm topic.
-        szHelp = Aj_714.Aj_937(g.AppPath) & "\IMOHelp.chm"
+        szHelp = RegTools.AddSlash(g.AppPath) & "\IMOHelp.chm"
         System.Windows.Forms.Help.ShowHelp(Me, szHelp, HelpNavigator.Topic, "IndexHelp.htm")
     End Sub
 
@@ -384,8 +384,8 @@ Public Class Aj_2438
 #End Region
 #Region "DB functions"
     ''' <summary>
-    ''' Reads the selected report's row, loads its template into CurRpt, fills an Aj_2792 with the
-    ''' name, title, paths, dates and SQL, and builds with Aj_2804. It returns True only when the
+    ''' Reads the selected report's row, loads its template into CurRpt, fills a ReportBuilder with the
+    ''' name, title, paths, dates and SQL, and builds with Run. It returns True only when the
     ''' build succeeds and cAutoLaunch is false. A missing row or a caught exception ends with the
     ''' function's default value of False.
     ''' </summary>
@@ -396,7 +396,7 @@ Public Class Aj_2438
         Dim itmX As New ListViewItem
         itmX = lvReports.SelectedItems(0)
         If Not IsNothing(itmX) Then
-            If Aj_714.Aj_886(cn) Then
+            If RegTools.OpenDB(cn) Then
                 Try
                     ' OleDb binds parameters by position to each "?", so the "rID" name plays no
                     ' part in the binding.
@@ -409,18 +409,18 @@ Public Class Aj_2438
                         ' CurRpt must be filled before the RptTemplate and RptSQL lines below read
                         ' it.
                         If Not (GetTemplate(rs("rTemplate"))) Then
-                            Call Aj_1921.Aj_1953("Template load failed", Aj_714.PutMsgTypes.gblError, 0)
+                            Call Aj_1921.Aj_1953("Template load failed", RegTools.PutMsgTypes.gblError, 0)
                             Return False
                         End If
-                        Dim rpt As Aj_2792
-                        rpt = New Aj_2792
+                        Dim rpt As ReportBuilder
+                        rpt = New ReportBuilder
                         rpt.RptName = rs("rName").ToString
                         rpt.RptTitle = rs("rTitleText").ToString
                         rpt.RptPath = rs("rFilePath").ToString
                         rpt.RptCreatePath = rs("cPathBox")
-                        rpt.RptStartDate = Aj_714.Aj_918(rs("dStartDate"))
-                        rpt.RptEndDate = Aj_714.Aj_918(rs("dEndDate"))
-                        rpt.RptDateRange = Aj_714.Aj_919(rs("rDateRange"))
+                        rpt.RptStartDate = RegTools.DbDate(rs("dStartDate"))
+                        rpt.RptEndDate = RegTools.DbDate(rs("dEndDate"))
+                        rpt.RptDateRange = RegTools.DbText(rs("rDateRange"))
                         ' The date range and both dates go to Aj_2961.Aj_2980 before they are used
                         ' to build the SQL.
                         Call Aj_2961.Aj_2980(rpt.RptDateRange, rpt.RptStartDate, rpt.RptEndDate)
@@ -430,7 +430,7 @@ Public Class Aj_2438
                         ' Aj_2980.
                         rpt.RptSQL = Aj_2961.Aj_2965(CurRpt, rs("rOneTime"), rpt.RptDateRange, rpt.RptStartDate, rpt.RptEndDate, rs("rFieldList").ToString, rs("rOneACH"), rs("rServer").ToString)
 
-                        If rpt.Aj_2804() Then
+                        If rpt.Run() Then
                             ' With auto-launch, the built file is passed to Aj_2961.Aj_2986 and
                             ' False is returned, so the caller shows no success message.
                             If rs("cAutoLaunch") Then
@@ -440,7 +440,7 @@ Public Class Aj_2438
                                 Return True
                             End If
                         Else
-                            Call Aj_1921.Aj_1953("Report " & rpt.RptName & " failed: " & vbCrLf & rpt.RptMessage, Aj_714.PutMsgTypes.gblError, 0)
+                            Call Aj_1921.Aj_1953("Report " & rpt.RptName & " failed: " & vbCrLf & rpt.RptMessage, RegTools.PutMsgTypes.gblError, 0)
                             Return False
                         End If
                     Else
@@ -448,10 +448,10 @@ Public Class Aj_2438
                     End If
                 Catch ex As Exception
                     ' Any exception during the build is reported here with the item's text.
-                    Call Aj_1921.Aj_1953("Report " & itmX.Text & " failed: " & vbCrLf & ex.Message, Aj_714.PutMsgTypes.gblError, 0)
+                    Call Aj_1921.Aj_1953("Report " & itmX.Text & " failed: " & vbCrLf & ex.Message, RegTools.PutMsgTypes.gblError, 0)
                 Finally
                     rs.Close()
-                    Call Aj_714.Aj_913(cn)
+                    Call RegTools.CloseDB(cn)
                 End Try
             End If
         End If
@@ -465,11 +465,9 @@ Public Class Aj_2438
         Dim cn As New OleDb.OleDbConnection
         Dim rs As OleDb.OleDbDataReader
         Dim cmd As New OleDb.OleDbCommand
-        If Aj_714.Aj_886(cn) Then
+        If RegTools.OpenDB(cn) Then
             Try
-                ' The three-part name selects the database and schema whatever the connection's
-                ' default database is.
-                cmd.CommandText = "SELECT * FROM Imo_Reports.dbo.Templates WHERE rTitle = ?"
+                cmd.CommandText = "SELECT * FROM Templates WHERE rTitle = ?"
                 cmd.Parameters.Add(New OleDb.OleDbParameter("rTitle", szTemplate.ToString))
                 cmd.Connection = cn
                 rs = cmd.ExecuteReader(CommandBehavior.SingleRow)
@@ -485,7 +483,7 @@ Public Class Aj_2438
                 End If
 
             Finally
-                Call Aj_714.Aj_913(cn)
+                Call RegTools.CloseDB(cn)
             End Try
         End If
     End Function
@@ -508,7 +506,7 @@ Public Class Aj_2438
         Dim vals() As Object
         Dim v As Object
         Dim cmd As New OleDb.OleDbCommand
-        If Aj_714.Aj_886(cn) Then
+        If RegTools.OpenDB(cn) Then
             Try
                 cmd.CommandText = "SELECT * FROM Reports WHERE rID=" & ID
                 cmd.Connection = cn
@@ -529,13 +527,13 @@ Public Class Aj_2438
                         CStr(Val(rs("dHighDate").ToString)), rs("rFilePath").ToString, False.ToString, _
                         rs("cAutoLaunch").ToString, rs("rOneTime").ToString, rs("rServer").ToString, _
                         rs("rOneACH").ToString, rs("cPathBox").ToString, rs("rDateRange").ToString, _
-                        CStr(Aj_714.Aj_918(rs("dStartDate").ToString)), CStr(Aj_714.Aj_918(rs("dEndDate").ToString)), _
+                        CStr(RegTools.DbDate(rs("dStartDate").ToString)), CStr(RegTools.DbDate(rs("dEndDate").ToString)), _
                         rs("rFieldList").ToString}
                     ' The reader must be closed before cmd runs again on the same connection.
                     rs.Close()
                 End If
             Catch ex As Exception
-                Call Aj_1921.Aj_1953("Database error: " & ex.Message, Aj_714.PutMsgTypes.gblError, 0)
+                Call Aj_1921.Aj_1953("Database error: " & ex.Message, RegTools.PutMsgTypes.gblError, 0)
                 Return False
             End Try
 
@@ -561,7 +559,7 @@ Public Class Aj_2438
                         Exit Do
                     End If
                 Catch ex As Exception
-                    Call Aj_1921.Aj_1953("Database error: " & ex.Message, Aj_714.PutMsgTypes.gblError, 0)
+                    Call Aj_1921.Aj_1953("Database error: " & ex.Message, RegTools.PutMsgTypes.gblError, 0)
                     Return False
                 Finally
                     rs.Close()
@@ -580,7 +578,7 @@ Public Class Aj_2438
                 Next
                 iRet = cmd.ExecuteNonQuery
             Catch ex As Exception
-                Call Aj_1921.Aj_1953("Database error: " & ex.Message, Aj_714.PutMsgTypes.gblError, 0)
+                Call Aj_1921.Aj_1953("Database error: " & ex.Message, RegTools.PutMsgTypes.gblError, 0)
                 Return False
 
             End Try
@@ -597,16 +595,16 @@ Public Class Aj_2438
                 ' The copy is added to the list directly rather than by reloading.
                 itmX = lvReports.Items.Add(szNewName, 0)
                 itmX.Tag = cmd.ExecuteScalar
-                itmX.SubItems.Add(Aj_714.Aj_919(szTitle))
-                itmX.SubItems.Add(Aj_714.Aj_919(szDesc))
+                itmX.SubItems.Add(RegTools.DbText(szTitle))
+                itmX.SubItems.Add(RegTools.DbText(szDesc))
                 itmX.EnsureVisible()
                 Return True
 
             Catch ex As Exception
-                Call Aj_1921.Aj_1953("Database error: " & ex.Message, Aj_714.PutMsgTypes.gblError, 0)
+                Call Aj_1921.Aj_1953("Database error: " & ex.Message, RegTools.PutMsgTypes.gblError, 0)
                 Return False
             Finally
-                Call Aj_714.Aj_913(cn)
+                Call RegTools.CloseDB(cn)
             End Try
 
 
@@ -635,8 +633,8 @@ Public Class Aj_2438
                 szMsg = "Delete " & itmX.Text.ToString & "?"
             End If
             ' Continues only when Aj_1921.Aj_1953 returns 1 for the Cancel/OK prompt.
-            If Aj_1921.Aj_1953(szMsg, Aj_714.PutMsgTypes.gblCancelOk, 0) <> 1 Then Return False
-            If Aj_714.Aj_886(cn) Then
+            If Aj_1921.Aj_1953(szMsg, RegTools.PutMsgTypes.gblCancelOk, 0) <> 1 Then Return False
+            If RegTools.OpenDB(cn) Then
                 Try
                     Dim i As Integer
                     For i = 0 To lvReports.SelectedItems.Count - 1
@@ -649,7 +647,7 @@ Public Class Aj_2438
                         ' A count of 0 means no row with that rID was found. The item stays in the
                         ' list.
                         If iRet <> 1 Then
-                            Call Aj_1921.Aj_1953("Delete of report " & itmX.Text & " failed", Aj_714.PutMsgTypes.gblError, 0)
+                            Call Aj_1921.Aj_1953("Delete of report " & itmX.Text & " failed", RegTools.PutMsgTypes.gblError, 0)
                             Return False
                         End If
                         lvReports.Items.Remove(itmX)
@@ -657,9 +655,9 @@ Public Class Aj_2438
                         Aj_1921.obnetoMainref.StatusBar1.Panels(0).Text = "Report deleted"
                     Next
                 Catch ex As Exception
-                    Call Aj_1921.Aj_1953("Delete of report " & itmX.Text & " failed" & vbCrLf & ex.Message, Aj_714.PutMsgTypes.gblError, 0)
+                    Call Aj_1921.Aj_1953("Delete of report " & itmX.Text & " failed" & vbCrLf & ex.Message, RegTools.PutMsgTypes.gblError, 0)
                 Finally
-                    Call Aj_714.Aj_913(cn)
+                    Call RegTools.CloseDB(cn)
                 End Try
             End If
         End If
@@ -678,7 +676,7 @@ Public Class Aj_2438
         itmX = New ListViewItem
         itmX = lvReports.SelectedItems(0)
         If Not IsNothing(itmX) Then
-            If Aj_714.Aj_886(cn) Then
+            If RegTools.OpenDB(cn) Then
                 Try
                     ' Values bind in placeholder order, name first and then rID, matching the Add
                     ' calls below.
@@ -688,16 +686,16 @@ Public Class Aj_2438
                     cmd.Connection = cn
                     iRet = cmd.ExecuteNonQuery
                     If iRet <> 1 Then
-                        Call Aj_1921.Aj_1953("Rename of report " & itmX.Text & " failed", Aj_714.PutMsgTypes.gblError, 0)
+                        Call Aj_1921.Aj_1953("Rename of report " & itmX.Text & " failed", RegTools.PutMsgTypes.gblError, 0)
                         Return False
                     End If
                     lvReports.Refresh()
                     Return True
                 Catch ex As Exception
-                    Call Aj_1921.Aj_1953("Rename of report " & itmX.Text & " failed" & vbCrLf & ex.Message, Aj_714.PutMsgTypes.gblError, 0)
+                    Call Aj_1921.Aj_1953("Rename of report " & itmX.Text & " failed" & vbCrLf & ex.Message, RegTools.PutMsgTypes.gblError, 0)
                     Return False
                 Finally
-                    Call Aj_714.Aj_913(cn)
+                    Call RegTools.CloseDB(cn)
                 End Try
             Else
                 Return False

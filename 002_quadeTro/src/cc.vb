@@ -16,7 +16,7 @@ Public Class cc
     Public cCity As String
     Public cSt As String
     Public cZip As String
-    Public objParent As frmLeagueDatabase
+    Public objParent As Aj_2238
 	Private TotalCharge As String
 
 	Private Sub cc_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
@@ -84,7 +84,7 @@ Public Class cc
         Copies = Val(txtCopies.Text.Trim)
         ' More than 10 copies only shows a notice; the order is still returned.
         If Copies > 10 Then
-            PutMsg("A special order, You want " & Copies & ", please call the possum's to check the availability.", PutMsgTypes.gblInfo, 0)
+            Aj_1953("A special order, You want " & Copies & ", please call the possum's to check the availability.", PutMsgTypes.gblInfo, 0)
         End If
 
         Dim ccInfo As String
@@ -113,24 +113,24 @@ Public Class cc
 
     Private Function ValidateData() As Boolean
         If txtPhone.Text.Trim = "" Then
-            PutMsg("Enter phone.", PutMsgTypes.gblError, 0)
+            Aj_1953("Enter phone.", PutMsgTypes.gblError, 0)
             txtPhone.Focus()
             Return False
         End If
         If (Val(cmbYear.Text) < Now.Year) Or (Val(cmbYear.Text) = Now.Year And Val(cmbMonth.Text) < Now.Month) Then
-            PutMsg("Card expired.", PutMsgTypes.gblError, 0)
+            Aj_1953("Card expired.", PutMsgTypes.gblError, 0)
             cmbMonth.Focus()
             Return False
         End If
         ' Val stops at the first non-numeric character, so an entry starting with a letter, or all
         ' zeros, is rejected before the checksum.
         If txtcc.Text.Trim = "" Or Val(txtcc.Text.Trim) = 0 Then
-            PutMsg("Enter card number.", PutMsgTypes.gblError, 0)
+            Aj_1953("Enter card number.", PutMsgTypes.gblError, 0)
             txtcc.Focus()
             Return False
         End If
         If Not ValidateCard(txtcc.Text.Trim) Then
-            PutMsg("Invalid Card number.", PutMsgTypes.gblError, 0)
+            Aj_1953("Invalid Card number.", PutMsgTypes.gblError, 0)
             txtcc.Focus()
             Return False
         End If

@@ -6,7 +6,7 @@ Public Class clsTestData
     ''' </summary>
     Private connResources As New System.Data.OleDb.OleDbConnection
     Private sqlCommandResources As New System.Data.OleDb.OleDbCommand
-    Private nT As modGlobals.NetTest
+    Private nT As RegTools.TestInfo
     ''' <summary>
     ''' Key of the loaded record. Only LoadTest sets it, and it becomes 0 when no row is found.
     ''' SetRunning and UpdateTest append it to their statements, so both write back to whatever row
@@ -81,11 +81,11 @@ Public Class clsTestData
     ''' <summary>
     ''' Reads at most one row for lngID and returns whether one was found. When found, every column
     ''' is copied into the public fields. When not found, the fields are reset to defaults. Column
-    ''' names come from modStrings lookups, so the field-to-column mapping lives in those entries.
+    ''' names come from string-table lookups, so the field-to-column mapping lives in those entries.
     ''' </summary>
     Public Function LoadTest(ByVal lngID As Integer) As Boolean
-        modGlobals.OpenConnection(connResources)
-        sqlCommandResources.CommandText = modStrings.GetString("aj_513") & CStr(lngID)
+        OpenDB(connResources)
+        sqlCommandResources.CommandText = ResourceStrings.GetString("aj_513") & CStr(lngID)
         sqlCommandResources.Connection = connResources
         ' Only one Read is made, so if several rows matched, only the first would be loaded.
         Dim myReader As System.Data.OleDb.OleDbDataReader = sqlCommandResources.ExecuteReader(System.Data.CommandBehavior.SingleRow)
@@ -94,68 +94,68 @@ Public Class clsTestData
             ' Numeric columns are converted through their text form. A null column turns into an
             ' empty string, which CInt and CLng cannot convert, so the call throws out of LoadTest
             ' instead of defaulting to 0.
-            ID = CInt(myReader.Item(modStrings.GetString("aj_308")).ToString)
-            TestName = myReader.Item(modStrings.GetString("aj_1997")).ToString
-            ServerID = CLng(myReader.Item(modStrings.GetString("aj_465")).ToString)
-            TimeOut = myReader.Item(modStrings.GetString("aj_466")).ToString
-            Protocol = myReader.Item(modStrings.GetString("aj_467")).ToString
+            ID = CInt(myReader.Item(ResourceStrings.GetString("aj_308")).ToString)
+            TestName = myReader.Item(ResourceStrings.GetString("aj_1997")).ToString
+            ServerID = CLng(myReader.Item(ResourceStrings.GetString("aj_465")).ToString)
+            TimeOut = myReader.Item(ResourceStrings.GetString("aj_466")).ToString
+            Protocol = myReader.Item(ResourceStrings.GetString("aj_467")).ToString
             ' Attempts alone goes through Val, which reads leading digits and gives 0 for text it
             ' cannot parse. For example, "3" gives 3 and an empty value gives 0, so this column
             ' never throws.
-            Attempts = CInt(Val(myReader.Item(modStrings.GetString("aj_468")).ToString))
-            Comments = myReader.Item(modStrings.GetString("aj_469")).ToString
-            RunStatus = myReader.Item(modStrings.GetString("aj_470")).ToString
-            LastTestStatus = myReader.Item(modStrings.GetString("aj_471")).ToString
+            Attempts = CInt(Val(myReader.Item(ResourceStrings.GetString("aj_468")).ToString))
+            Comments = myReader.Item(ResourceStrings.GetString("aj_469")).ToString
+            RunStatus = myReader.Item(ResourceStrings.GetString("aj_470")).ToString
+            LastTestStatus = myReader.Item(ResourceStrings.GetString("aj_471")).ToString
             ' Each date is assigned only when its value parses as a date. Otherwise the field
             ' keeps whatever it held before this call, which may be a value left from an earlier
             ' LoadTest on the same object.
-            If IsDate(myReader.Item(modStrings.GetString("aj_473"))) = True Then
-                TestStartDate = CDate(myReader.Item(modStrings.GetString("aj_473")).ToString)
+            If IsDate(myReader.Item(ResourceStrings.GetString("aj_473"))) = True Then
+                TestStartDate = CDate(myReader.Item(ResourceStrings.GetString("aj_473")).ToString)
             End If
-            If IsDate(myReader.Item(modStrings.GetString("aj_474"))) = True Then
-                TestStopDate = CDate(myReader.Item(modStrings.GetString("aj_474")).ToString)
+            If IsDate(myReader.Item(ResourceStrings.GetString("aj_474"))) = True Then
+                TestStopDate = CDate(myReader.Item(ResourceStrings.GetString("aj_474")).ToString)
             End If
-            tInterval = CLng(myReader.Item(modStrings.GetString("aj_475")).ToString)
-            Schedule = CLng(myReader.Item(modStrings.GetString("aj_476")).ToString)
-            If IsDate(myReader.Item(modStrings.GetString("aj_477"))) = True Then
-                NextTestTime = CDate(myReader.Item(modStrings.GetString("aj_477")).ToString)
+            tInterval = CLng(myReader.Item(ResourceStrings.GetString("aj_475")).ToString)
+            Schedule = CLng(myReader.Item(ResourceStrings.GetString("aj_476")).ToString)
+            If IsDate(myReader.Item(ResourceStrings.GetString("aj_477"))) = True Then
+                NextTestTime = CDate(myReader.Item(ResourceStrings.GetString("aj_477")).ToString)
             End If
-            TestCount = CLng(myReader.Item(modStrings.GetString("aj_478")).ToString)
-            UTests = CLng(myReader.Item(modStrings.GetString("aj_479")).ToString)
-            STests = CLng(myReader.Item(modStrings.GetString("aj_480")).ToString)
-            CUTests = CLng(myReader.Item(modStrings.GetString("aj_481")).ToString)
-            CSTests = CLng(myReader.Item(modStrings.GetString("aj_482")).ToString)
-            fld1 = myReader.Item(modStrings.GetString("aj_483")).ToString
-            fld2 = myReader.Item(modStrings.GetString("aj_484")).ToString
-            fld3 = myReader.Item(modStrings.GetString("aj_485")).ToString
-            fld4 = myReader.Item(modStrings.GetString("aj_486")).ToString
-            fld5 = myReader.Item(modStrings.GetString("aj_487")).ToString
-            fld6 = myReader.Item(modStrings.GetString("aj_488")).ToString
-            fld7 = myReader.Item(modStrings.GetString("aj_489")).ToString
-            fld8 = myReader.Item(modStrings.GetString("aj_490")).ToString
-            fld9 = myReader.Item(modStrings.GetString("aj_491")).ToString
-            fld10 = myReader.Item(modStrings.GetString("aj_492")).ToString
-            fld11 = myReader.Item(modStrings.GetString("aj_493")).ToString
-            fld12 = myReader.Item(modStrings.GetString("aj_494")).ToString
-            fld13 = myReader.Item(modStrings.GetString("aj_495")).ToString
-            fld14 = myReader.Item(modStrings.GetString("aj_496")).ToString
-            fld15 = myReader.Item(modStrings.GetString("aj_497")).ToString
-            fld16 = myReader.Item(modStrings.GetString("aj_498")).ToString
-            fld17 = myReader.Item(modStrings.GetString("aj_499")).ToString
-            fld18 = myReader.Item(modStrings.GetString("aj_500")).ToString
-            fld19 = myReader.Item(modStrings.GetString("aj_501")).ToString
-            fld20 = myReader.Item(modStrings.GetString("aj_502")).ToString
-            fld21 = myReader.Item(modStrings.GetString("aj_503")).ToString
-            fld22 = myReader.Item(modStrings.GetString("aj_504")).ToString
-            fld23 = myReader.Item(modStrings.GetString("aj_505")).ToString
-            fld24 = myReader.Item(modStrings.GetString("aj_506")).ToString
-            fld25 = myReader.Item(modStrings.GetString("aj_507")).ToString
-            fld26 = myReader.Item(modStrings.GetString("aj_508")).ToString
-            fld27 = myReader.Item(modStrings.GetString("aj_509")).ToString
-            fld28 = myReader.Item(modStrings.GetString("aj_510")).ToString
-            fld29 = myReader.Item(modStrings.GetString("aj_511")).ToString
-            fld30 = myReader.Item(modStrings.GetString("aj_512")).ToString
-            Server = myReader.Item(modStrings.GetString("aj_514")).ToString
+            TestCount = CLng(myReader.Item(ResourceStrings.GetString("aj_478")).ToString)
+            UTests = CLng(myReader.Item(ResourceStrings.GetString("aj_479")).ToString)
+            STests = CLng(myReader.Item(ResourceStrings.GetString("aj_480")).ToString)
+            CUTests = CLng(myReader.Item(ResourceStrings.GetString("aj_481")).ToString)
+            CSTests = CLng(myReader.Item(ResourceStrings.GetString("aj_482")).ToString)
+            fld1 = myReader.Item(ResourceStrings.GetString("aj_483")).ToString
+            fld2 = myReader.Item(ResourceStrings.GetString("aj_484")).ToString
+            fld3 = myReader.Item(ResourceStrings.GetString("aj_485")).ToString
+            fld4 = myReader.Item(ResourceStrings.GetString("aj_486")).ToString
+            fld5 = myReader.Item(ResourceStrings.GetString("aj_487")).ToString
+            fld6 = myReader.Item(ResourceStrings.GetString("aj_488")).ToString
+            fld7 = myReader.Item(ResourceStrings.GetString("aj_489")).ToString
+            fld8 = myReader.Item(ResourceStrings.GetString("aj_490")).ToString
+            fld9 = myReader.Item(ResourceStrings.GetString("aj_491")).ToString
+            fld10 = myReader.Item(ResourceStrings.GetString("aj_492")).ToString
+            fld11 = myReader.Item(ResourceStrings.GetString("aj_493")).ToString
+            fld12 = myReader.Item(ResourceStrings.GetString("aj_494")).ToString
+            fld13 = myReader.Item(ResourceStrings.GetString("aj_495")).ToString
+            fld14 = myReader.Item(ResourceStrings.GetString("aj_496")).ToString
+            fld15 = myReader.Item(ResourceStrings.GetString("aj_497")).ToString
+            fld16 = myReader.Item(ResourceStrings.GetString("aj_498")).ToString
+            fld17 = myReader.Item(ResourceStrings.GetString("aj_499")).ToString
+            fld18 = myReader.Item(ResourceStrings.GetString("aj_500")).ToString
+            fld19 = myReader.Item(ResourceStrings.GetString("aj_501")).ToString
+            fld20 = myReader.Item(ResourceStrings.GetString("aj_502")).ToString
+            fld21 = myReader.Item(ResourceStrings.GetString("aj_503")).ToString
+            fld22 = myReader.Item(ResourceStrings.GetString("aj_504")).ToString
+            fld23 = myReader.Item(ResourceStrings.GetString("aj_505")).ToString
+            fld24 = myReader.Item(ResourceStrings.GetString("aj_506")).ToString
+            fld25 = myReader.Item(ResourceStrings.GetString("aj_507")).ToString
+            fld26 = myReader.Item(ResourceStrings.GetString("aj_508")).ToString
+            fld27 = myReader.Item(ResourceStrings.GetString("aj_509")).ToString
+            fld28 = myReader.Item(ResourceStrings.GetString("aj_510")).ToString
+            fld29 = myReader.Item(ResourceStrings.GetString("aj_511")).ToString
+            fld30 = myReader.Item(ResourceStrings.GetString("aj_512")).ToString
+            Server = myReader.Item(ResourceStrings.GetString("aj_514")).ToString
             ' Notify is cleared on every load, whether or not the row was found.
             Notify = False
         Else
@@ -167,13 +167,13 @@ Public Class clsTestData
             ' Nothing on an Integer is 0, so any later SetRunning or UpdateTest on this object
             ' will append key 0.
             ID = Nothing
-            TestName = modStrings.GetString("aj_46")
-            Server = modStrings.GetString("aj_46")
+            TestName = ResourceStrings.GetString("aj_46")
+            Server = ResourceStrings.GetString("aj_46")
             ServerID = Nothing
-            TimeOut = modStrings.GetString("aj_46")
-            Protocol = modStrings.GetString("aj_46")
-            Comments = modStrings.GetString("aj_46")
-            RunStatus = modStrings.GetString("aj_46")
+            TimeOut = ResourceStrings.GetString("aj_46")
+            Protocol = ResourceStrings.GetString("aj_46")
+            Comments = ResourceStrings.GetString("aj_46")
+            RunStatus = ResourceStrings.GetString("aj_46")
             TestStartDate = Now()
             ' The stop time is 30 minutes after the call. A call at 10:00 gives a start of 10:00
             ' and a stop of 10:30. Each Now is read separately, so the three dates can differ by a
@@ -181,48 +181,48 @@ Public Class clsTestData
             TestStopDate = DateAdd(DateInterval.Minute, 30, Now)
             tInterval = Nothing
             Schedule = Nothing
-            LastTestStatus = modStrings.GetString("aj_46")
+            LastTestStatus = ResourceStrings.GetString("aj_46")
             NextTestTime = Now()
             TestCount = Nothing
             UTests = Nothing
             STests = Nothing
             CUTests = Nothing
             CSTests = Nothing
-            fld1 = modStrings.GetString("aj_46")
-            fld2 = modStrings.GetString("aj_46")
-            fld3 = modStrings.GetString("aj_46")
-            fld4 = modStrings.GetString("aj_46")
-            fld5 = modStrings.GetString("aj_46")
-            fld6 = modStrings.GetString("aj_46")
-            fld7 = modStrings.GetString("aj_46")
-            fld8 = modStrings.GetString("aj_46")
-            fld9 = modStrings.GetString("aj_46")
-            fld10 = modStrings.GetString("aj_46")
-            fld11 = modStrings.GetString("aj_46")
-            fld12 = modStrings.GetString("aj_46")
-            fld13 = modStrings.GetString("aj_46")
-            fld14 = modStrings.GetString("aj_46")
-            fld15 = modStrings.GetString("aj_46")
-            fld16 = modStrings.GetString("aj_46")
-            fld17 = modStrings.GetString("aj_46")
-            fld18 = modStrings.GetString("aj_46")
-            fld19 = modStrings.GetString("aj_46")
-            fld20 = modStrings.GetString("aj_46")
-            fld21 = modStrings.GetString("aj_46")
-            fld22 = modStrings.GetString("aj_46")
-            fld23 = modStrings.GetString("aj_46")
-            fld24 = modStrings.GetString("aj_46")
-            fld25 = modStrings.GetString("aj_46")
-            fld26 = modStrings.GetString("aj_46")
-            fld27 = modStrings.GetString("aj_46")
-            fld28 = modStrings.GetString("aj_46")
-            fld29 = modStrings.GetString("aj_46")
-            fld30 = modStrings.GetString("aj_46")
-            Server = modStrings.GetString("aj_46")
+            fld1 = ResourceStrings.GetString("aj_46")
+            fld2 = ResourceStrings.GetString("aj_46")
+            fld3 = ResourceStrings.GetString("aj_46")
+            fld4 = ResourceStrings.GetString("aj_46")
+            fld5 = ResourceStrings.GetString("aj_46")
+            fld6 = ResourceStrings.GetString("aj_46")
+            fld7 = ResourceStrings.GetString("aj_46")
+            fld8 = ResourceStrings.GetString("aj_46")
+            fld9 = ResourceStrings.GetString("aj_46")
+            fld10 = ResourceStrings.GetString("aj_46")
+            fld11 = ResourceStrings.GetString("aj_46")
+            fld12 = ResourceStrings.GetString("aj_46")
+            fld13 = ResourceStrings.GetString("aj_46")
+            fld14 = ResourceStrings.GetString("aj_46")
+            fld15 = ResourceStrings.GetString("aj_46")
+            fld16 = ResourceStrings.GetString("aj_46")
+            fld17 = ResourceStrings.GetString("aj_46")
+            fld18 = ResourceStrings.GetString("aj_46")
+            fld19 = ResourceStrings.GetString("aj_46")
+            fld20 = ResourceStrings.GetString("aj_46")
+            fld21 = ResourceStrings.GetString("aj_46")
+            fld22 = ResourceStrings.GetString("aj_46")
+            fld23 = ResourceStrings.GetString("aj_46")
+            fld24 = ResourceStrings.GetString("aj_46")
+            fld25 = ResourceStrings.GetString("aj_46")
+            fld26 = ResourceStrings.GetString("aj_46")
+            fld27 = ResourceStrings.GetString("aj_46")
+            fld28 = ResourceStrings.GetString("aj_46")
+            fld29 = ResourceStrings.GetString("aj_46")
+            fld30 = ResourceStrings.GetString("aj_46")
+            Server = ResourceStrings.GetString("aj_46")
         End If
         ' The reader is closed before the connection is handed back to CloseConnection.
         myReader.Close()
-        modGlobals.CloseConnection(connResources)
+        CloseDB(connResources)
         Return LoadTest
     End Function
     ''' <summary>
@@ -232,19 +232,19 @@ Public Class clsTestData
     ''' </summary>
     Public Function SetRunning() As Boolean
         Dim lngRecordsLoaded As Integer
-        modGlobals.OpenConnection(connResources)
+        OpenDB(connResources)
         sqlCommandResources.Connection = connResources
-        Dim varSQL As String = modStrings.GetString("aj_528")
-        varSQL = varSQL & modStrings.GetString("aj_535") & modGlobals.SqlQuote("I") & modStrings.GetString("aj_335")
+        Dim varSQL As String = ResourceStrings.GetString("aj_528")
+        varSQL = varSQL & ResourceStrings.GetString("aj_535") & QuoteText("I") & ResourceStrings.GetString("aj_335")
         ' CStr(Now) formats the date with the current culture settings, so the text placed in the
         ' statement follows the machine's date format.
-        varSQL = varSQL & modStrings.GetString("aj_1999") & CStr(Now) & modStrings.GetString("aj_117")
+        varSQL = varSQL & ResourceStrings.GetString("aj_1999") & CStr(Now) & ResourceStrings.GetString("aj_117")
         ' The key comes last, so this method relies on an earlier successful LoadTest. After a
         ' not-found load, ID is 0.
-        varSQL = varSQL & modStrings.GetString("aj_572") & CStr(ID)
+        varSQL = varSQL & ResourceStrings.GetString("aj_572") & CStr(ID)
         sqlCommandResources.CommandText = varSQL
         lngRecordsLoaded = UpdateRec(sqlCommandResources)
-        modGlobals.CloseConnection(connResources)
+        CloseDB(connResources)
         If lngRecordsLoaded = 0 Then
             Return False
         Else
@@ -258,29 +258,29 @@ Public Class clsTestData
     ''' </summary>
     Public Function UpdateTest() As Boolean
         Dim lngRecordsLoaded As Integer
-        modGlobals.OpenConnection(connResources)
+        OpenDB(connResources)
         sqlCommandResources.Connection = connResources
-        Dim varSQL As String = modStrings.GetString("aj_528")
+        Dim varSQL As String = ResourceStrings.GetString("aj_528")
         ' Only RunStatus and LastTestStatus pass through SqlQuote. Dates and counters are placed
         ' in the statement with CStr.
-        varSQL = varSQL & modStrings.GetString("aj_535") & modGlobals.SqlQuote(RunStatus) & modStrings.GetString("aj_335")
+        varSQL = varSQL & ResourceStrings.GetString("aj_535") & QuoteText(RunStatus) & ResourceStrings.GetString("aj_335")
         ' StatusDate, TestStopDate and NextTestTime use the same culture-dependent CStr formatting
         ' as SetRunning.
-        varSQL = varSQL & modStrings.GetString("aj_1999") & CStr(StatusDate) & modStrings.GetString("aj_537")
-        varSQL = varSQL & modStrings.GetString("aj_538") & CStr(TestStopDate) & modStrings.GetString("aj_537")
-        varSQL = varSQL & modStrings.GetString("aj_2001") & modGlobals.SqlQuote(LastTestStatus) & modStrings.GetString("aj_335")
-        varSQL = varSQL & modStrings.GetString("aj_541") & CStr(NextTestTime) & modStrings.GetString("aj_537")
+        varSQL = varSQL & ResourceStrings.GetString("aj_1999") & CStr(StatusDate) & ResourceStrings.GetString("aj_537")
+        varSQL = varSQL & ResourceStrings.GetString("aj_538") & CStr(TestStopDate) & ResourceStrings.GetString("aj_537")
+        varSQL = varSQL & ResourceStrings.GetString("aj_2001") & QuoteText(LastTestStatus) & ResourceStrings.GetString("aj_335")
+        varSQL = varSQL & ResourceStrings.GetString("aj_541") & CStr(NextTestTime) & ResourceStrings.GetString("aj_537")
         ' The five counters are written in a fixed order, with the aj_128 text between each pair
         ' and none after CSTests, which is followed directly by the key clause.
-        varSQL = varSQL & modStrings.GetString("aj_2002") & CStr(TestCount) & modStrings.GetString("aj_128")
-        varSQL = varSQL & modStrings.GetString("aj_2003") & CStr(UTests) & modStrings.GetString("aj_128")
-        varSQL = varSQL & modStrings.GetString("aj_2004") & CStr(STests) & modStrings.GetString("aj_128")
-        varSQL = varSQL & modStrings.GetString("aj_2005") & CStr(CUTests) & modStrings.GetString("aj_128")
-        varSQL = varSQL & modStrings.GetString("aj_2006") & CStr(CSTests)
-        varSQL = varSQL & modStrings.GetString("aj_572") & CStr(ID)
+        varSQL = varSQL & ResourceStrings.GetString("aj_2002") & CStr(TestCount) & ResourceStrings.GetString("aj_128")
+        varSQL = varSQL & ResourceStrings.GetString("aj_2003") & CStr(UTests) & ResourceStrings.GetString("aj_128")
+        varSQL = varSQL & ResourceStrings.GetString("aj_2004") & CStr(STests) & ResourceStrings.GetString("aj_128")
+        varSQL = varSQL & ResourceStrings.GetString("aj_2005") & CStr(CUTests) & ResourceStrings.GetString("aj_128")
+        varSQL = varSQL & ResourceStrings.GetString("aj_2006") & CStr(CSTests)
+        varSQL = varSQL & ResourceStrings.GetString("aj_572") & CStr(ID)
         sqlCommandResources.CommandText = varSQL
         lngRecordsLoaded = UpdateRec(sqlCommandResources)
-        modGlobals.CloseConnection(connResources)
+        CloseDB(connResources)
         If lngRecordsLoaded = 0 Then
             Return False
         Else
@@ -304,14 +304,14 @@ Public Class clsTestData
                 ' matching failures and then a success make three attempts, wait 1 second in total
                 ' and return the row count. Four matching failures wait four times, end the loop
                 ' without a log entry and return 0.
-                If i <= 4 AndAlso ex.Errors(0).SQLState = modStrings.GetString("aj_2009") Then Threading.Thread.Sleep(500) : Continue For
+                If i <= 4 AndAlso ex.Errors(0).SQLState = ResourceStrings.GetString("aj_2009") Then Threading.Thread.Sleep(500) : Continue For
                 ' The message combines the aj_2010 text, the job name and the OleDb error details
                 ' from FormatOleDbError on a new line.
-                modLog.PutMsg(modStrings.GetString("aj_2010") & TestName & vbCrLf & modGlobals.FormatOleDbError(ex), modGlobals.PutMsgTypes.gblCriticalError, 0)
+                Aj_1921.Aj_1953(ResourceStrings.GetString("aj_2010") & TestName & vbCrLf & FormatOleDbError(ex), PutMsgTypes.gblCriticalError, 0)
             Catch ex As Exception
                 ' Non-OleDb failures log only the exception message after the aj_696 separator and
                 ' are never retried.
-                modLog.PutMsg(modStrings.GetString("aj_2010") & TestName & modStrings.GetString("aj_696") & ex.Message, modGlobals.PutMsgTypes.gblCriticalError, 0)
+                Aj_1921.Aj_1953(ResourceStrings.GetString("aj_2010") & TestName & ResourceStrings.GetString("aj_696") & ex.Message, PutMsgTypes.gblCriticalError, 0)
             End Try
             ' Reached after a success or a logged error. Only the matching SQLState skips this
             ' line and causes another attempt.

@@ -8,7 +8,7 @@ Option Explicit On
 ''' items are tagged "A" followed by the record ID.
 ''' </summary>
 Public Class clsTests_Active
-	Implements Aj_1089
+	Implements IRecordManager
 	
 	Dim connResources As New OleDb.OleDbConnection
 	Dim sqlCommandResources As New OleDb.OleDbCommand
@@ -81,11 +81,11 @@ Public Class clsTests_Active
         ' implies that we are going to add the Tests
         ' to the node
         NotifyList = New Collection
-        OpenDBConn(connResources)
+        OpenDB(connResources)
 
         tNode = t
 
-        sqlCommandResources.CommandText = GetRes("aj_461") 'select ID, name from Tests order by name"
+        sqlCommandResources.CommandText = ResourceStrings.GetString("aj_461") 'select ID, name from Tests order by name"
         sqlCommandResources.Connection = connResources
 
         Dim drResources As OleDb.OleDbDataReader
@@ -98,12 +98,12 @@ Public Class clsTests_Active
         ' at the end.
         tvParent.Sorted = False
         While drResources.Read
-            t3 = New TreeNode(CStr(drResources(GetRes("aj_462")))) 'name
-            t3.Tag = "A" & drResources(GetRes("aj_308")).ToString 'ID
+            t3 = New TreeNode(CStr(drResources(ResourceStrings.GetString("aj_462")))) 'name
+            t3.Tag = "A" & drResources(ResourceStrings.GetString("aj_308")).ToString 'ID
             tNode.Nodes.Add(t3)
         End While
         drResources.Close()
-        CloseDBConn(connResources)
+        CloseDB(connResources)
         tvParent.Sorted = True
         tvParent.EndUpdate()
 
@@ -127,15 +127,15 @@ Public Class clsTests_Active
     ''' Loads one test and its notification settings into the fields. Status reports whether the
     ''' record was found. The NotifyList is rebuilt only when it was.
     ''' </summary>
-    Public Function GetTestsbyID(ByVal ID As Integer) As Boolean Implements Aj_1089.Aj_309
+    Public Function GetTestsbyID(ByVal ID As Integer) As Boolean Implements IRecordManager.Open
         'this gets all the information for one Id
 
         Dim i As Integer
         Dim drResources As OleDb.OleDbDataReader
-        Dim CurrentNotify As clsNotificiation
+        Dim CurrentNotify As ContactAlerts
 
-        OpenDBConn(connResources)
-        sqlCommandResources.CommandText = GetRes("aj_464") & ID
+        OpenDB(connResources)
+        sqlCommandResources.CommandText = ResourceStrings.GetString("aj_464") & ID
 
         sqlCommandResources.Connection = connResources
         drResources = sqlCommandResources.ExecuteReader()
@@ -145,88 +145,88 @@ Public Class clsTests_Active
 
             ' Inside this method ID is the parameter, which hides the private field of the same
             ' name. These assignments change the parameter only.
-            ID = CInt(drResources(GetRes("aj_308")).ToString)
-            TestName = drResources(GetRes("aj_462")).ToString
-            ServerID = CLng(drResources(GetRes("aj_465")).ToString)
-            TimeOut = drResources(GetRes("aj_466")).ToString
+            ID = CInt(drResources(ResourceStrings.GetString("aj_308")).ToString)
+            TestName = drResources(ResourceStrings.GetString("aj_462")).ToString
+            ServerID = CLng(drResources(ResourceStrings.GetString("aj_465")).ToString)
+            TimeOut = drResources(ResourceStrings.GetString("aj_466")).ToString
 
-            Protocol = drResources(GetRes("aj_467")).ToString
-            Attempts = CInt(drResources(GetRes("aj_468")))
-            Comments = drResources(GetRes("aj_469")).ToString
-            RunStatus = drResources(GetRes("aj_470")).ToString
-            LastTestStatus = drResources(GetRes("aj_471")).ToString
+            Protocol = drResources(ResourceStrings.GetString("aj_467")).ToString
+            Attempts = CInt(drResources(ResourceStrings.GetString("aj_468")))
+            Comments = drResources(ResourceStrings.GetString("aj_469")).ToString
+            RunStatus = drResources(ResourceStrings.GetString("aj_470")).ToString
+            LastTestStatus = drResources(ResourceStrings.GetString("aj_471")).ToString
             ' A value that is not a date, such as a database null, falls back to the current time.
             ' The other date fields below follow the same rule.
-            If IsDate(drResources(GetRes("aj_472"))) Then
-                StatusDate = CDate(drResources(GetRes("aj_472")).ToString)
+            If IsDate(drResources(ResourceStrings.GetString("aj_472"))) Then
+                StatusDate = CDate(drResources(ResourceStrings.GetString("aj_472")).ToString)
             Else
                 StatusDate = Now()
             End If
-            If IsDate(drResources(GetRes("aj_473"))) Then
-                TestStartDate = CDate(drResources(GetRes("aj_473")).ToString)
+            If IsDate(drResources(ResourceStrings.GetString("aj_473"))) Then
+                TestStartDate = CDate(drResources(ResourceStrings.GetString("aj_473")).ToString)
             Else
                 TestStartDate = Now()
             End If
-            If IsDate(drResources(GetRes("aj_474"))) Then
-                TestStopDate = CDate(drResources(GetRes("aj_474")).ToString)
+            If IsDate(drResources(ResourceStrings.GetString("aj_474"))) Then
+                TestStopDate = CDate(drResources(ResourceStrings.GetString("aj_474")).ToString)
             Else
                 TestStopDate = Now()
             End If
 
-            tInterval = CLng(drResources(GetRes("aj_475")).ToString)
-            Schedule = CLng(drResources(GetRes("aj_476")).ToString)
+            tInterval = CLng(drResources(ResourceStrings.GetString("aj_475")).ToString)
+            Schedule = CLng(drResources(ResourceStrings.GetString("aj_476")).ToString)
 
-            If IsDate(drResources(GetRes("aj_477"))) Then
-                NextTestTime = CDate(drResources(GetRes("aj_477")).ToString)
+            If IsDate(drResources(ResourceStrings.GetString("aj_477"))) Then
+                NextTestTime = CDate(drResources(ResourceStrings.GetString("aj_477")).ToString)
             Else
                 NextTestTime = Now()
             End If
 
-            TestCount = CLng(drResources(GetRes("aj_478")).ToString)
-            UTests = CLng(drResources(GetRes("aj_479")).ToString)
-            STests = CLng(drResources(GetRes("aj_480")).ToString)
+            TestCount = CLng(drResources(ResourceStrings.GetString("aj_478")).ToString)
+            UTests = CLng(drResources(ResourceStrings.GetString("aj_479")).ToString)
+            STests = CLng(drResources(ResourceStrings.GetString("aj_480")).ToString)
 
-            CUTests = CLng(drResources(GetRes("aj_481")).ToString)
-            CSTests = CLng(drResources(GetRes("aj_482")).ToString)
-            fld1 = drResources(GetRes("aj_483")).ToString
-            fld2 = drResources(GetRes("aj_484")).ToString
-            fld3 = drResources(GetRes("aj_485")).ToString
-            fld4 = drResources(GetRes("aj_486")).ToString
-            fld5 = drResources(GetRes("aj_487")).ToString
-            fld6 = drResources(GetRes("aj_488")).ToString
-            fld7 = drResources(GetRes("aj_489")).ToString
-            fld8 = drResources(GetRes("aj_490")).ToString
-            fld9 = drResources(GetRes("aj_491")).ToString
-            fld10 = drResources(GetRes("aj_492")).ToString
-            fld11 = drResources(GetRes("aj_493")).ToString
-            fld12 = drResources(GetRes("aj_494")).ToString
-            fld13 = drResources(GetRes("aj_495")).ToString
-            fld14 = drResources(GetRes("aj_496")).ToString
-            fld15 = drResources(GetRes("aj_497")).ToString
-            fld16 = drResources(GetRes("aj_498")).ToString
-            fld17 = drResources(GetRes("aj_499")).ToString
-            fld18 = drResources(GetRes("aj_500")).ToString
-            fld19 = drResources(GetRes("aj_501")).ToString
-            fld20 = drResources(GetRes("aj_502")).ToString
-            fld21 = drResources(GetRes("aj_503")).ToString
-            fld22 = drResources(GetRes("aj_504")).ToString
-            fld23 = drResources(GetRes("aj_505")).ToString
-            fld24 = drResources(GetRes("aj_506")).ToString
-            fld25 = drResources(GetRes("aj_507")).ToString
-            fld26 = drResources(GetRes("aj_508")).ToString
-            fld27 = drResources(GetRes("aj_509")).ToString
-            fld28 = drResources(GetRes("aj_510")).ToString
-            fld29 = drResources(GetRes("aj_511")).ToString
-            fld30 = drResources(GetRes("aj_512")).ToString
+            CUTests = CLng(drResources(ResourceStrings.GetString("aj_481")).ToString)
+            CSTests = CLng(drResources(ResourceStrings.GetString("aj_482")).ToString)
+            fld1 = drResources(ResourceStrings.GetString("aj_483")).ToString
+            fld2 = drResources(ResourceStrings.GetString("aj_484")).ToString
+            fld3 = drResources(ResourceStrings.GetString("aj_485")).ToString
+            fld4 = drResources(ResourceStrings.GetString("aj_486")).ToString
+            fld5 = drResources(ResourceStrings.GetString("aj_487")).ToString
+            fld6 = drResources(ResourceStrings.GetString("aj_488")).ToString
+            fld7 = drResources(ResourceStrings.GetString("aj_489")).ToString
+            fld8 = drResources(ResourceStrings.GetString("aj_490")).ToString
+            fld9 = drResources(ResourceStrings.GetString("aj_491")).ToString
+            fld10 = drResources(ResourceStrings.GetString("aj_492")).ToString
+            fld11 = drResources(ResourceStrings.GetString("aj_493")).ToString
+            fld12 = drResources(ResourceStrings.GetString("aj_494")).ToString
+            fld13 = drResources(ResourceStrings.GetString("aj_495")).ToString
+            fld14 = drResources(ResourceStrings.GetString("aj_496")).ToString
+            fld15 = drResources(ResourceStrings.GetString("aj_497")).ToString
+            fld16 = drResources(ResourceStrings.GetString("aj_498")).ToString
+            fld17 = drResources(ResourceStrings.GetString("aj_499")).ToString
+            fld18 = drResources(ResourceStrings.GetString("aj_500")).ToString
+            fld19 = drResources(ResourceStrings.GetString("aj_501")).ToString
+            fld20 = drResources(ResourceStrings.GetString("aj_502")).ToString
+            fld21 = drResources(ResourceStrings.GetString("aj_503")).ToString
+            fld22 = drResources(ResourceStrings.GetString("aj_504")).ToString
+            fld23 = drResources(ResourceStrings.GetString("aj_505")).ToString
+            fld24 = drResources(ResourceStrings.GetString("aj_506")).ToString
+            fld25 = drResources(ResourceStrings.GetString("aj_507")).ToString
+            fld26 = drResources(ResourceStrings.GetString("aj_508")).ToString
+            fld27 = drResources(ResourceStrings.GetString("aj_509")).ToString
+            fld28 = drResources(ResourceStrings.GetString("aj_510")).ToString
+            fld29 = drResources(ResourceStrings.GetString("aj_511")).ToString
+            fld30 = drResources(ResourceStrings.GetString("aj_512")).ToString
             drResources.Close()
             'we need to get the Server and Schedule Name
-            sqlCommandResources.CommandText = GetRes("aj_513") & ID
+            sqlCommandResources.CommandText = ResourceStrings.GetString("aj_513") & ID
             sqlCommandResources.Connection = connResources
 
             drResources = sqlCommandResources.ExecuteReader()
             If drResources.Read Then
-                Server = drResources(GetRes("aj_514")).ToString
-                ScheduleName = drResources(GetRes("aj_515")).ToString
+                Server = drResources(ResourceStrings.GetString("aj_514")).ToString
+                ScheduleName = drResources(ResourceStrings.GetString("aj_515")).ToString
             End If
             drResources.Close()
             'Get a listing of all the notificaitons that this tests has
@@ -234,26 +234,26 @@ Public Class clsTests_Active
                 NotifyList.Remove(1)
             Next
 
-            sqlCommandResources.CommandText = GetRes("aj_517") & ID
+            sqlCommandResources.CommandText = ResourceStrings.GetString("aj_517") & ID
             sqlCommandResources.Connection = connResources
             ' From here to the end of the method, any runtime error is skipped. A failed
             ' notification query shows a message box, but the method carries on.
             On Error Resume Next
             drResources = sqlCommandResources.ExecuteReader()
             If Err.Number Then
-                MsgBox(GetRes("aj_518") & CStr(Err.Number) & GetRes("aj_137") & Err.Description)
+                MsgBox(ResourceStrings.GetString("aj_518") & CStr(Err.Number) & ResourceStrings.GetString("aj_137") & Err.Description)
             End If
             While drResources.Read
-                CurrentNotify = New clsNotificiation
-                CurrentNotify.ContactID = CInt(drResources(GetRes("aj_520"))) 'Contact
-                CurrentNotify.HomePhone = CBool(drResources(GetRes("aj_315"))) 'Table1View.HomePhone
-                CurrentNotify.WorkPhone = CBool(drResources(GetRes("aj_316"))) 'Table1View.WorkPhone
-                CurrentNotify.Pager1 = CBool(drResources(GetRes("aj_318"))) 'Table1View.Pager1
-                CurrentNotify.CellPhone = CBool(drResources(GetRes("aj_317"))) 'Table1View.CellPhone
-                CurrentNotify.Pager2 = CBool(drResources(GetRes("aj_319"))) 'Table1View.Pager2
-                CurrentNotify.Pager3 = CBool(drResources(GetRes("aj_320"))) 'Table1View.Pager3
-                CurrentNotify.email1 = CBool(drResources(GetRes("aj_322"))) 'Table1View.Email1
-                CurrentNotify.email2 = CBool(drResources(GetRes("aj_323"))) 'Table1View.Email2
+                CurrentNotify = New ContactAlerts
+                CurrentNotify.ContactID = CInt(drResources(ResourceStrings.GetString("aj_520"))) 'Contact
+                CurrentNotify.HomePhone = CBool(drResources(ResourceStrings.GetString("aj_315"))) 'Table1View.HomePhone
+                CurrentNotify.WorkPhone = CBool(drResources(ResourceStrings.GetString("aj_316"))) 'Table1View.WorkPhone
+                CurrentNotify.Pager1 = CBool(drResources(ResourceStrings.GetString("aj_318"))) 'Table1View.Pager1
+                CurrentNotify.CellPhone = CBool(drResources(ResourceStrings.GetString("aj_317"))) 'Table1View.CellPhone
+                CurrentNotify.Pager2 = CBool(drResources(ResourceStrings.GetString("aj_319"))) 'Table1View.Pager2
+                CurrentNotify.Pager3 = CBool(drResources(ResourceStrings.GetString("aj_320"))) 'Table1View.Pager3
+                CurrentNotify.email1 = CBool(drResources(ResourceStrings.GetString("aj_322"))) 'Table1View.Email1
+                CurrentNotify.email2 = CBool(drResources(ResourceStrings.GetString("aj_323"))) 'Table1View.Email2
                 NotifyList.Add(CurrentNotify)
             End While
         Else
@@ -262,21 +262,21 @@ Public Class clsTests_Active
             ' example 10:00 today becomes 10:00 on the same clock time 30 days later.
             Status = False
             ID = 0
-            TestName = GetRes("aj_46") '""
-            Server = GetRes("aj_46") '""
+            TestName = ResourceStrings.GetString("aj_46") '""
+            Server = ResourceStrings.GetString("aj_46") '""
             ServerID = 0
-            TimeOut = GetRes("aj_46") '""
+            TimeOut = ResourceStrings.GetString("aj_46") '""
 
-            Protocol = GetRes("aj_46") '""
+            Protocol = ResourceStrings.GetString("aj_46") '""
             Attempts = 1
-            Comments = GetRes("aj_46") '""
-            RunStatus = GetRes("aj_521") 'U
+            Comments = ResourceStrings.GetString("aj_46") '""
+            RunStatus = ResourceStrings.GetString("aj_521") 'U
             StatusDate = Now()
             TestStartDate = Now()
             TestStopDate = DateAdd(DateInterval.Day, 30, Now())
             tInterval = 0
             Schedule = 0
-            LastTestStatus = GetRes("aj_46") '""
+            LastTestStatus = ResourceStrings.GetString("aj_46") '""
             StatusDate = Now()
             NextTestTime = Now()
             TestCount = 0
@@ -284,53 +284,53 @@ Public Class clsTests_Active
             STests = 0
             CUTests = 0
             CSTests = 0
-            fld1 = GetRes("aj_46") '""
-            fld2 = GetRes("aj_46") '""
-            fld3 = GetRes("aj_46") '""
-            fld4 = GetRes("aj_46") '""
-            fld5 = GetRes("aj_46") '""
-            fld6 = GetRes("aj_46") '""
-            fld7 = GetRes("aj_46") '""
-            fld8 = GetRes("aj_46") '""
-            fld9 = GetRes("aj_46") '""
-            fld10 = GetRes("aj_46") '""
-            fld11 = GetRes("aj_46") '""
-            fld12 = GetRes("aj_46") '""
-            fld13 = GetRes("aj_46") '""
-            fld14 = GetRes("aj_46") '""
-            fld15 = GetRes("aj_46") '""
-            fld16 = GetRes("aj_46") '""
-            fld17 = GetRes("aj_46") '""
-            fld18 = GetRes("aj_46") '""
-            fld19 = GetRes("aj_46") '""
-            fld20 = GetRes("aj_46") '""
-            fld21 = GetRes("aj_46") '""
-            fld22 = GetRes("aj_46") '""
-            fld23 = GetRes("aj_46") '""
-            fld24 = GetRes("aj_46") '""
-            fld25 = GetRes("aj_46") '""
-            fld26 = GetRes("aj_46") '""
-            fld27 = GetRes("aj_46") '""
-            fld28 = GetRes("aj_46") '""
-            fld29 = GetRes("aj_46") '""
-            fld30 = GetRes("aj_46") '""
+            fld1 = ResourceStrings.GetString("aj_46") '""
+            fld2 = ResourceStrings.GetString("aj_46") '""
+            fld3 = ResourceStrings.GetString("aj_46") '""
+            fld4 = ResourceStrings.GetString("aj_46") '""
+            fld5 = ResourceStrings.GetString("aj_46") '""
+            fld6 = ResourceStrings.GetString("aj_46") '""
+            fld7 = ResourceStrings.GetString("aj_46") '""
+            fld8 = ResourceStrings.GetString("aj_46") '""
+            fld9 = ResourceStrings.GetString("aj_46") '""
+            fld10 = ResourceStrings.GetString("aj_46") '""
+            fld11 = ResourceStrings.GetString("aj_46") '""
+            fld12 = ResourceStrings.GetString("aj_46") '""
+            fld13 = ResourceStrings.GetString("aj_46") '""
+            fld14 = ResourceStrings.GetString("aj_46") '""
+            fld15 = ResourceStrings.GetString("aj_46") '""
+            fld16 = ResourceStrings.GetString("aj_46") '""
+            fld17 = ResourceStrings.GetString("aj_46") '""
+            fld18 = ResourceStrings.GetString("aj_46") '""
+            fld19 = ResourceStrings.GetString("aj_46") '""
+            fld20 = ResourceStrings.GetString("aj_46") '""
+            fld21 = ResourceStrings.GetString("aj_46") '""
+            fld22 = ResourceStrings.GetString("aj_46") '""
+            fld23 = ResourceStrings.GetString("aj_46") '""
+            fld24 = ResourceStrings.GetString("aj_46") '""
+            fld25 = ResourceStrings.GetString("aj_46") '""
+            fld26 = ResourceStrings.GetString("aj_46") '""
+            fld27 = ResourceStrings.GetString("aj_46") '""
+            fld28 = ResourceStrings.GetString("aj_46") '""
+            fld29 = ResourceStrings.GetString("aj_46") '""
+            fld30 = ResourceStrings.GetString("aj_46") '""
 
         End If
         drResources.Close()
-        CloseDBConn(connResources)
+        CloseDB(connResources)
 
     End Function
     ''' <summary>
     ''' Returns 0 when no test has the name, because CInt of a missing scalar (Nothing) is 0.
     ''' </summary>
-    Public Function GetIDByName(ByVal rName As String) As Integer Implements Aj_1089.Aj_325
-        OpenDBConn(connResources)
-        sqlCommandResources.CommandText = GetRes("aj_522") & Clean(rName)
+    Public Function GetIDByName(ByVal rName As String) As Integer Implements IRecordManager.FindID
+        OpenDB(connResources)
+        sqlCommandResources.CommandText = ResourceStrings.GetString("aj_522") & QuoteText(rName)
 
         sqlCommandResources.Connection = connResources
 
         GetIDByName = CInt(sqlCommandResources.ExecuteScalar())
-        CloseDBConn(connResources)
+        CloseDB(connResources)
 
     End Function
 
@@ -364,35 +364,35 @@ Public Class clsTests_Active
 
     End Function
 
-    Public Function TestTest(ByVal Obj As Object) As Boolean Implements Aj_1089.Aj_367
+    Public Function TestTest(ByVal Obj As Object) As Boolean Implements IRecordManager.Update
         'call back function from TestEvent
         'Runs Test
     End Function
 
-    Public Function UpdateTest(ByVal ID As Integer) As Boolean Implements Aj_1089.Aj_327
+    Public Function UpdateTest(ByVal ID As Integer) As Boolean Implements IRecordManager.Save
         Dim rAffected As long
         Dim sSql As String
         Dim tNodeChild As treenode
         Dim lvItem As ListViewItem
-        Dim CurrentNotify As clsNotificiation
+        Dim CurrentNotify As ContactAlerts
         Dim i As Integer
         Dim dr As OleDb.OleDbDataReader
         Dim tvParent As TreeView = tNode.TreeView
-        OpenDBConn(connResources)
+        OpenDB(connResources)
         sqlCommandResources.Connection = connResources
         ' ID 0 means the caller has no record ID. The name is looked up first, so saving under an
         ' existing name updates that record instead of inserting a duplicate, but only after the
         ' user confirms.
         If ID = 0 Then
             'if ID = 0 then
-            sqlCommandResources.CommandText = GetRes("aj_522") & Clean(TestName)
+            sqlCommandResources.CommandText = ResourceStrings.GetString("aj_522") & QuoteText(TestName)
             ' With no matching name, ExecuteScalar returns Nothing, which converts to 0 here and
             ' leads to the insert branch below.
             ID = sqlCommandResources.ExecuteScalar()
             If ID > 0 Then
-                If PutMsg((GetRes("aj_527") & vbCrLf & GetRes("aj_332")), PutMsgTypes.gblCancelOk, 0) <> MsgBoxResult.Ok Then
+                If Aj_1953((ResourceStrings.GetString("aj_527") & vbCrLf & ResourceStrings.GetString("aj_332")), PutMsgTypes.gblCancelOk, 0) <> MsgBoxResult.Ok Then
                     ID = 0
-                    CloseDBConn(connResources)
+                    CloseDB(connResources)
                     UpdateTest = False
                     Exit Function
                 End If
@@ -420,59 +420,59 @@ Public Class clsTests_Active
             End If
 
 
-            sSql = GetRes("aj_528") '"update tblTests set "
-            sSql = sSql & GetRes("aj_529") & Clean(TestName) & GetRes("aj_335") '"Name = '" & & "', "
-            sSql = sSql & GetRes("aj_530") & ServerID & GetRes("aj_335") '"ServerID = " & ServerID & ", "
-            sSql = sSql & GetRes("aj_531") & Clean(TimeOut) & GetRes("aj_335") '"TimeOut = '" & Clean(TimeOut) & "', "
-            sSql = sSql & GetRes("aj_532") & Clean(Protocol) & GetRes("aj_335") '"Protocol = '" & Clean(Protocol) & "', "
-            sSql = sSql & GetRes("aj_533") & Attempts & GetRes("aj_335") '"Attempts = " & Attempts & ", "
-            sSql = sSql & GetRes("aj_534") & Clean(Comments) & GetRes("aj_335") '"Comments = '" & Clean(Comments) & "', "
-            sSql = sSql & GetRes("aj_535") & Clean(RunStatus) & GetRes("aj_335") '"RunStatus = '" & Clean(RunStatus) & "', "
-            sSql = sSql & GetRes("aj_536") & NextTestTime & GetRes("aj_537") '"NextTestTime = #" & & "#, "
-            sSql = sSql & GetRes("aj_538") & TestStopDate & GetRes("aj_537") '"TestStopDate = #" & & "#, "
-            sSql = sSql & GetRes("aj_539") & tInterval & GetRes("aj_335") '"tInterval = " & tInterval & ", "
-            sSql = sSql & GetRes("aj_540") & Schedule & GetRes("aj_335") '"Schedule = " & Schedule & ", "
-            sSql = sSql & GetRes("aj_541") & NextTestTime & GetRes("aj_537") '"NextScheduledRun = #" & NextTestTime & "#, "
-            sSql = sSql & GetRes("aj_542") & Clean(fld1) & GetRes("aj_335") '"fld1 = '" & & "', "
-            sSql = sSql & GetRes("aj_543") & Clean(fld2) & GetRes("aj_335") '"fld2 = '" & & "', "
-            sSql = sSql & GetRes("aj_544") & Clean(fld3) & GetRes("aj_335") '"fld3 = '" & & "', "
-            sSql = sSql & GetRes("aj_545") & Clean(fld4) & GetRes("aj_335") '"fld4 = '" & & "', "
-            sSql = sSql & GetRes("aj_546") & Clean(fld5) & GetRes("aj_335") '"fld5 = '" & & "', "
-            sSql = sSql & GetRes("aj_547") & Clean(fld6) & GetRes("aj_335") '"fld6 = '" & & "', "
-            sSql = sSql & GetRes("aj_548") & Clean(fld7) & GetRes("aj_335") '"fld7 = '" & & "', "
-            sSql = sSql & GetRes("aj_549") & Clean(fld8) & GetRes("aj_335") '"fld8 = '" & & "', "
-            sSql = sSql & GetRes("aj_550") & Clean(fld9) & GetRes("aj_335") '"fld9 = '" & & "', "
-            sSql = sSql & GetRes("aj_551") & Clean(fld10) & GetRes("aj_335") '"fld10 = '" & & "', "
-            sSql = sSql & GetRes("aj_552") & Clean(fld11) & GetRes("aj_335") '"fld11 = '" & & "', "
-            sSql = sSql & GetRes("aj_553") & Clean(fld12) & GetRes("aj_335") '"fld12 = '" & & "', "
-            sSql = sSql & GetRes("aj_554") & Clean(fld13) & GetRes("aj_335") '"fld13 = '" & & "', "
-            sSql = sSql & GetRes("aj_555") & Clean(fld14) & GetRes("aj_335") '"fld14 = '" & & "', "
-            sSql = sSql & GetRes("aj_556") & Clean(fld15) & GetRes("aj_335") '"fld15 = '" & & "', "
-            sSql = sSql & GetRes("aj_557") & Clean(fld16) & GetRes("aj_335") '"fld16 = '" & & "', "
-            sSql = sSql & GetRes("aj_558") & Clean(fld17) & GetRes("aj_335") '"fld17 = '" & & "', "
-            sSql = sSql & GetRes("aj_559") & Clean(fld18) & GetRes("aj_335") '"fld18 = '" & & "', "
-            sSql = sSql & GetRes("aj_560") & Clean(fld19) & GetRes("aj_335") '"fld19 = '" & & "', "
-            sSql = sSql & GetRes("aj_561") & Clean(fld20) & GetRes("aj_335") '"fld20 = '" & & "', "
-            sSql = sSql & GetRes("aj_562") & Clean(fld21) & GetRes("aj_335") '"fld21 = '" & & "', "
-            sSql = sSql & GetRes("aj_563") & Clean(fld22) & GetRes("aj_335") '"fld22 = '" & & "', "
-            sSql = sSql & GetRes("aj_564") & Clean(fld23) & GetRes("aj_335") '"fld23 = '" & & "', "
-            sSql = sSql & GetRes("aj_565") & Clean(fld24) & GetRes("aj_335") '"fld24 = '" & & "', "
-            sSql = sSql & GetRes("aj_566") & Clean(fld25) & GetRes("aj_335") '"fld25 = '" & & "', "
-            sSql = sSql & GetRes("aj_567") & Clean(fld26) & GetRes("aj_335") '"fld26 = '" & & "', "
-            sSql = sSql & GetRes("aj_568") & Clean(fld27) & GetRes("aj_335") '"fld27 = '" & & "', "
-            sSql = sSql & GetRes("aj_569") & Clean(fld28) & GetRes("aj_335") '"fld28 = '" & & "', "
-            sSql = sSql & GetRes("aj_570") & Clean(fld29) & GetRes("aj_335") '"fld29 = '" & & "', "
+            sSql = ResourceStrings.GetString("aj_528") '"update tblTests set "
+            sSql = sSql & ResourceStrings.GetString("aj_529") & QuoteText(TestName) & ResourceStrings.GetString("aj_335") '"Name = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_530") & ServerID & ResourceStrings.GetString("aj_335") '"ServerID = " & ServerID & ", "
+            sSql = sSql & ResourceStrings.GetString("aj_531") & QuoteText(TimeOut) & ResourceStrings.GetString("aj_335") '"TimeOut = '" & QuoteText(TimeOut) & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_532") & QuoteText(Protocol) & ResourceStrings.GetString("aj_335") '"Protocol = '" & QuoteText(Protocol) & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_533") & Attempts & ResourceStrings.GetString("aj_335") '"Attempts = " & Attempts & ", "
+            sSql = sSql & ResourceStrings.GetString("aj_534") & QuoteText(Comments) & ResourceStrings.GetString("aj_335") '"Comments = '" & QuoteText(Comments) & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_535") & QuoteText(RunStatus) & ResourceStrings.GetString("aj_335") '"RunStatus = '" & QuoteText(RunStatus) & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_536") & NextTestTime & ResourceStrings.GetString("aj_537") '"NextTestTime = #" & & "#, "
+            sSql = sSql & ResourceStrings.GetString("aj_538") & TestStopDate & ResourceStrings.GetString("aj_537") '"TestStopDate = #" & & "#, "
+            sSql = sSql & ResourceStrings.GetString("aj_539") & tInterval & ResourceStrings.GetString("aj_335") '"tInterval = " & tInterval & ", "
+            sSql = sSql & ResourceStrings.GetString("aj_540") & Schedule & ResourceStrings.GetString("aj_335") '"Schedule = " & Schedule & ", "
+            sSql = sSql & ResourceStrings.GetString("aj_541") & NextTestTime & ResourceStrings.GetString("aj_537") '"NextScheduledRun = #" & NextTestTime & "#, "
+            sSql = sSql & ResourceStrings.GetString("aj_542") & QuoteText(fld1) & ResourceStrings.GetString("aj_335") '"fld1 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_543") & QuoteText(fld2) & ResourceStrings.GetString("aj_335") '"fld2 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_544") & QuoteText(fld3) & ResourceStrings.GetString("aj_335") '"fld3 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_545") & QuoteText(fld4) & ResourceStrings.GetString("aj_335") '"fld4 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_546") & QuoteText(fld5) & ResourceStrings.GetString("aj_335") '"fld5 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_547") & QuoteText(fld6) & ResourceStrings.GetString("aj_335") '"fld6 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_548") & QuoteText(fld7) & ResourceStrings.GetString("aj_335") '"fld7 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_549") & QuoteText(fld8) & ResourceStrings.GetString("aj_335") '"fld8 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_550") & QuoteText(fld9) & ResourceStrings.GetString("aj_335") '"fld9 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_551") & QuoteText(fld10) & ResourceStrings.GetString("aj_335") '"fld10 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_552") & QuoteText(fld11) & ResourceStrings.GetString("aj_335") '"fld11 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_553") & QuoteText(fld12) & ResourceStrings.GetString("aj_335") '"fld12 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_554") & QuoteText(fld13) & ResourceStrings.GetString("aj_335") '"fld13 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_555") & QuoteText(fld14) & ResourceStrings.GetString("aj_335") '"fld14 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_556") & QuoteText(fld15) & ResourceStrings.GetString("aj_335") '"fld15 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_557") & QuoteText(fld16) & ResourceStrings.GetString("aj_335") '"fld16 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_558") & QuoteText(fld17) & ResourceStrings.GetString("aj_335") '"fld17 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_559") & QuoteText(fld18) & ResourceStrings.GetString("aj_335") '"fld18 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_560") & QuoteText(fld19) & ResourceStrings.GetString("aj_335") '"fld19 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_561") & QuoteText(fld20) & ResourceStrings.GetString("aj_335") '"fld20 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_562") & QuoteText(fld21) & ResourceStrings.GetString("aj_335") '"fld21 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_563") & QuoteText(fld22) & ResourceStrings.GetString("aj_335") '"fld22 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_564") & QuoteText(fld23) & ResourceStrings.GetString("aj_335") '"fld23 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_565") & QuoteText(fld24) & ResourceStrings.GetString("aj_335") '"fld24 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_566") & QuoteText(fld25) & ResourceStrings.GetString("aj_335") '"fld25 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_567") & QuoteText(fld26) & ResourceStrings.GetString("aj_335") '"fld26 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_568") & QuoteText(fld27) & ResourceStrings.GetString("aj_335") '"fld27 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_569") & QuoteText(fld28) & ResourceStrings.GetString("aj_335") '"fld28 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_570") & QuoteText(fld29) & ResourceStrings.GetString("aj_335") '"fld29 = '" & & "', "
             ' fld30 is the last assignment, so no separator follows it. The where clause comes
             ' straight after.
-            sSql = sSql & GetRes("aj_571") & Clean(fld30) '"fld30 = '" & & "', "
-            sSql = sSql & GetRes("aj_572") & ID '" where ID = " & ID)
+            sSql = sSql & ResourceStrings.GetString("aj_571") & QuoteText(fld30) '"fld30 = '" & & "', "
+            sSql = sSql & ResourceStrings.GetString("aj_572") & ID '" where ID = " & ID)
 
             sqlCommandResources.CommandText = sSql
             Try
                 rAffected = sqlCommandResources.ExecuteNonQuery()
             Catch tExp As Exception
-                PutMsg(GetRes("aj_352") & tExp.Message, PutMsgTypes.gblError, 0)
-                CloseDBConn(connResources)
+                Aj_1953(ResourceStrings.GetString("aj_352") & tExp.Message, PutMsgTypes.gblError, 0)
+                CloseDB(connResources)
                 UpdateTest = False
                 Exit Function
             End Try
@@ -507,70 +507,70 @@ Public Class clsTests_Active
 
         Else
             'Insert This Test
-            sSql = GetRes("aj_573") '"insert into tblTests ("
-            sSql = sSql & GetRes("aj_574")
-            sSql = sSql & GetRes("aj_575") & Clean(TestName) & GetRes("aj_128") '"Name, "
-            sSql = sSql & ServerID & GetRes("aj_128") '"ServerID, "
-            sSql = sSql & Clean(TimeOut) & GetRes("aj_335") '"TimeOut, "
-            sSql = sSql & Clean(Protocol) & GetRes("aj_335") '"Protocol, "
-            sSql = sSql & Attempts & GetRes("aj_335") '"Attempts, "
-            sSql = sSql & Clean(Comments) & GetRes("aj_335") '"Comments, "
-            sSql = sSql & Clean(RunStatus) & GetRes("aj_576") '"RunStatus, "
-            sSql = sSql & TestStartDate & GetRes("aj_577") '"TestStartDate, "
-            sSql = sSql & TestStopDate & GetRes("aj_537") '"TestStopDate, "
-            sSql = sSql & Schedule & GetRes("aj_335") '"Schedule, "
-            sSql = sSql & tInterval & GetRes("aj_576") '"tInterval, "
+            sSql = ResourceStrings.GetString("aj_573") '"insert into tblTests ("
+            sSql = sSql & ResourceStrings.GetString("aj_574")
+            sSql = sSql & ResourceStrings.GetString("aj_575") & QuoteText(TestName) & ResourceStrings.GetString("aj_128") '"Name, "
+            sSql = sSql & ServerID & ResourceStrings.GetString("aj_128") '"ServerID, "
+            sSql = sSql & QuoteText(TimeOut) & ResourceStrings.GetString("aj_335") '"TimeOut, "
+            sSql = sSql & QuoteText(Protocol) & ResourceStrings.GetString("aj_335") '"Protocol, "
+            sSql = sSql & Attempts & ResourceStrings.GetString("aj_335") '"Attempts, "
+            sSql = sSql & QuoteText(Comments) & ResourceStrings.GetString("aj_335") '"Comments, "
+            sSql = sSql & QuoteText(RunStatus) & ResourceStrings.GetString("aj_576") '"RunStatus, "
+            sSql = sSql & TestStartDate & ResourceStrings.GetString("aj_577") '"TestStartDate, "
+            sSql = sSql & TestStopDate & ResourceStrings.GetString("aj_537") '"TestStopDate, "
+            sSql = sSql & Schedule & ResourceStrings.GetString("aj_335") '"Schedule, "
+            sSql = sSql & tInterval & ResourceStrings.GetString("aj_576") '"tInterval, "
             ' A new test's next run time is its start date.
-            sSql = sSql & TestStartDate & GetRes("aj_537") '"NextTestTime, "
-            sSql = sSql & TestCount & GetRes("aj_335") '"TestCount, "
-            sSql = sSql & UTests & GetRes("aj_335") '"UTests, "
-            sSql = sSql & STests & GetRes("aj_335") '"STests, "
-            sSql = sSql & CUTests & GetRes("aj_335") '"CUTests, "
-            sSql = sSql & CSTests & GetRes("aj_335") '"CSTests, "
+            sSql = sSql & TestStartDate & ResourceStrings.GetString("aj_537") '"NextTestTime, "
+            sSql = sSql & TestCount & ResourceStrings.GetString("aj_335") '"TestCount, "
+            sSql = sSql & UTests & ResourceStrings.GetString("aj_335") '"UTests, "
+            sSql = sSql & STests & ResourceStrings.GetString("aj_335") '"STests, "
+            sSql = sSql & CUTests & ResourceStrings.GetString("aj_335") '"CUTests, "
+            sSql = sSql & CSTests & ResourceStrings.GetString("aj_335") '"CSTests, "
             ' The insert supplies fld1 to fld20 only. fld21 to fld30 are not written for a new
             ' test.
-            sSql = sSql & Clean(fld1) & GetRes("aj_335") '"fld1, "
-            sSql = sSql & Clean(fld2) & GetRes("aj_335") '"fld2, "
-            sSql = sSql & Clean(fld3) & GetRes("aj_335") '"fld3, "
-            sSql = sSql & Clean(fld4) & GetRes("aj_335") '"fld4, "
-            sSql = sSql & Clean(fld5) & GetRes("aj_335") '"fld5, "
-            sSql = sSql & Clean(fld6) & GetRes("aj_335") '"fld6, "
-            sSql = sSql & Clean(fld7) & GetRes("aj_335") '"fld7, "
-            sSql = sSql & Clean(fld8) & GetRes("aj_335") '"fld8, "
-            sSql = sSql & Clean(fld9) & GetRes("aj_335") '"fld9, "
-            sSql = sSql & Clean(fld10) & GetRes("aj_335") '"fld10, "
-            sSql = sSql & Clean(fld11) & GetRes("aj_335") '"fld11, "
-            sSql = sSql & Clean(fld12) & GetRes("aj_335") '"fld12, "
-            sSql = sSql & Clean(fld13) & GetRes("aj_335") '"fld13, "
-            sSql = sSql & Clean(fld14) & GetRes("aj_335") '"fld14, "
-            sSql = sSql & Clean(fld15) & GetRes("aj_335") '"fld15, "
-            sSql = sSql & Clean(fld16) & GetRes("aj_335") '"fld16, "
-            sSql = sSql & Clean(fld17) & GetRes("aj_335") '"fld17, "
-            sSql = sSql & Clean(fld18) & GetRes("aj_335") '"fld18, "
-            sSql = sSql & Clean(fld19) & GetRes("aj_335") '"fld19, "
-            sSql = sSql & Clean(fld20) & GetRes("aj_578") '"fld20 )"
+            sSql = sSql & QuoteText(fld1) & ResourceStrings.GetString("aj_335") '"fld1, "
+            sSql = sSql & QuoteText(fld2) & ResourceStrings.GetString("aj_335") '"fld2, "
+            sSql = sSql & QuoteText(fld3) & ResourceStrings.GetString("aj_335") '"fld3, "
+            sSql = sSql & QuoteText(fld4) & ResourceStrings.GetString("aj_335") '"fld4, "
+            sSql = sSql & QuoteText(fld5) & ResourceStrings.GetString("aj_335") '"fld5, "
+            sSql = sSql & QuoteText(fld6) & ResourceStrings.GetString("aj_335") '"fld6, "
+            sSql = sSql & QuoteText(fld7) & ResourceStrings.GetString("aj_335") '"fld7, "
+            sSql = sSql & QuoteText(fld8) & ResourceStrings.GetString("aj_335") '"fld8, "
+            sSql = sSql & QuoteText(fld9) & ResourceStrings.GetString("aj_335") '"fld9, "
+            sSql = sSql & QuoteText(fld10) & ResourceStrings.GetString("aj_335") '"fld10, "
+            sSql = sSql & QuoteText(fld11) & ResourceStrings.GetString("aj_335") '"fld11, "
+            sSql = sSql & QuoteText(fld12) & ResourceStrings.GetString("aj_335") '"fld12, "
+            sSql = sSql & QuoteText(fld13) & ResourceStrings.GetString("aj_335") '"fld13, "
+            sSql = sSql & QuoteText(fld14) & ResourceStrings.GetString("aj_335") '"fld14, "
+            sSql = sSql & QuoteText(fld15) & ResourceStrings.GetString("aj_335") '"fld15, "
+            sSql = sSql & QuoteText(fld16) & ResourceStrings.GetString("aj_335") '"fld16, "
+            sSql = sSql & QuoteText(fld17) & ResourceStrings.GetString("aj_335") '"fld17, "
+            sSql = sSql & QuoteText(fld18) & ResourceStrings.GetString("aj_335") '"fld18, "
+            sSql = sSql & QuoteText(fld19) & ResourceStrings.GetString("aj_335") '"fld19, "
+            sSql = sSql & QuoteText(fld20) & ResourceStrings.GetString("aj_578") '"fld20 )"
 
             sqlCommandResources.CommandText = sSql
 
             Try
                 rAffected = sqlCommandResources.ExecuteNonQuery()
             Catch tExp As Exception
-                PutMsg(GetRes("aj_352") & tExp.Message, PutMsgTypes.gblError, 0)
-                CloseDBConn(connResources)
+                Aj_1953(ResourceStrings.GetString("aj_352") & tExp.Message, PutMsgTypes.gblError, 0)
+                CloseDB(connResources)
                 UpdateTest = False
                 Exit Function
             End Try
 
-            sqlCommandResources.CommandText = GetRes("aj_579") '"select * from tblTests order by id desc"
+            sqlCommandResources.CommandText = ResourceStrings.GetString("aj_579") '"select * from tblTests order by id desc"
             dr = sqlCommandResources.ExecuteReader()
             If dr.Read Then
-                tNodeChild = New TreeNode(dr(GetRes("aj_514")).ToString & GetRes("aj_335") & dr(GetRes("aj_467")).ToString) 'Protocol
-                tNodeChild.Tag = "A" & dr(GetRes("aj_308")).ToString
+                tNodeChild = New TreeNode(dr(ResourceStrings.GetString("aj_462")).ToString) 'name, as the tree is filled and renamed
+                tNodeChild.Tag = "A" & dr(ResourceStrings.GetString("aj_308")).ToString
                 tNode.Nodes.Add(tNodeChild)
                 tvParent.EndUpdate()
                 ' The first row of this query is taken as the new test. Its ID replaces the local
                 ' ID so the notification rows written below belong to it.
-                ID = dr(GetRes("aj_308")).ToString 'Getting the Test's ID after Update 
+                ID = dr(ResourceStrings.GetString("aj_308")).ToString 'Getting the Test's ID after Update 
             End If
 
             ' AddItemToList is given the reader still positioned on the row just read, so it must
@@ -582,15 +582,15 @@ Public Class clsTests_Active
         End If
 
         'Notificaiton Records
-        sSql = GetRes("aj_580") 'delete tblTestNotify where testid = "
+        sSql = ResourceStrings.GetString("aj_580") 'delete tblTestNotify where testid = "
         sSql = sSql & ID
         sqlCommandResources.CommandText = sSql
 
         Try
             rAffected = sqlCommandResources.ExecuteNonQuery()
         Catch tExp As Exception
-            PutMsg(GetRes("aj_352") & tExp.Message, PutMsgTypes.gblError, 0)
-            CloseDBConn(connResources)
+            Aj_1953(ResourceStrings.GetString("aj_352") & tExp.Message, PutMsgTypes.gblError, 0)
+            CloseDB(connResources)
             UpdateTest = False
             Exit Function
         End Try
@@ -598,25 +598,25 @@ Public Class clsTests_Active
         ' NotifyList is a 1-based Collection, so the loop runs from 1 to Count.
         For i = 1 To NotifyList.Count
             CurrentNotify = NotifyList.Item(i)
-            sSql = GetRes("aj_581") '"insert into tblTestNotify("
-            sSql = sSql & GetRes("aj_582") & GetRes("aj_575") & ID & GetRes("aj_128")
-            sSql = sSql & CurrentNotify.ContactID & GetRes("aj_335") '"ContactID, "
-            sSql = sSql & CurrentNotify.HomePhone & GetRes("aj_335") '"HomePhone, "
-            sSql = sSql & CurrentNotify.WorkPhone & GetRes("aj_335") '"WorkPhone, "
-            sSql = sSql & CurrentNotify.Pager1 & GetRes("aj_335") '"Pager1, "
-            sSql = sSql & CurrentNotify.CellPhone & GetRes("aj_335") '"CellPhone, "
-            sSql = sSql & CurrentNotify.Pager2 & GetRes("aj_335") '"Pager2, "
-            sSql = sSql & CurrentNotify.Pager3 & GetRes("aj_335") '"Pager3, "
-            sSql = sSql & CurrentNotify.email1 & GetRes("aj_335") '"email1, "
-            sSql = sSql & CurrentNotify.email2 & GetRes("aj_578") '"email2 )"
+            sSql = ResourceStrings.GetString("aj_581") '"insert into tblTestNotify("
+            sSql = sSql & ResourceStrings.GetString("aj_582") & ResourceStrings.GetString("aj_575") & ID & ResourceStrings.GetString("aj_128")
+            sSql = sSql & CurrentNotify.ContactID & ResourceStrings.GetString("aj_335") '"ContactID, "
+            sSql = sSql & CurrentNotify.HomePhone & ResourceStrings.GetString("aj_335") '"HomePhone, "
+            sSql = sSql & CurrentNotify.WorkPhone & ResourceStrings.GetString("aj_335") '"WorkPhone, "
+            sSql = sSql & CurrentNotify.Pager1 & ResourceStrings.GetString("aj_335") '"Pager1, "
+            sSql = sSql & CurrentNotify.CellPhone & ResourceStrings.GetString("aj_335") '"CellPhone, "
+            sSql = sSql & CurrentNotify.Pager2 & ResourceStrings.GetString("aj_335") '"Pager2, "
+            sSql = sSql & CurrentNotify.Pager3 & ResourceStrings.GetString("aj_335") '"Pager3, "
+            sSql = sSql & CurrentNotify.email1 & ResourceStrings.GetString("aj_335") '"email1, "
+            sSql = sSql & CurrentNotify.email2 & ResourceStrings.GetString("aj_578") '"email2 )"
 
             sqlCommandResources.CommandText = sSql
 
             Try
                 rAffected = sqlCommandResources.ExecuteNonQuery
             Catch tExp As Exception
-                PutMsg(GetRes("aj_352") & tExp.Message, PutMsgTypes.gblError, 0)
-                CloseDBConn(connResources)
+                Aj_1953(ResourceStrings.GetString("aj_352") & tExp.Message, PutMsgTypes.gblError, 0)
+                CloseDB(connResources)
                 UpdateTest = False
                 Exit Function
             End Try
@@ -624,13 +624,13 @@ Public Class clsTests_Active
         Next
 
 
-        CloseDBConn(connResources)
+        CloseDB(connResources)
         UpdateTest = True
 
     End Function
 
 
-    Public Function DeleteTest(ByVal ID As Integer) As Boolean Implements Aj_1089.Aj_360
+    Public Function DeleteTest(ByVal ID As Integer) As Boolean Implements IRecordManager.Delete
         'Removes Test records
         'Removes Tests - Date - Help - Testing - Notificicaiton
         Dim rAffected As long
@@ -641,7 +641,7 @@ Public Class clsTests_Active
 
         ' An ID of 0 or less deletes nothing and still returns True.
         If ID > 0 Then
-            OpenDBConn(connResources)
+            OpenDB(connResources)
             sqlCommandResources.Connection = connResources
 
             Dim sqlTrans As OleDb.OleDbTransaction
@@ -651,32 +651,32 @@ Public Class clsTests_Active
             sqlCommandResources.Transaction = sqlTrans
 
             Try
-                sSql = GetRes("aj_583") '"Delete from tblTests where "
-                sSql = sSql & GetRes("aj_351") & ID '"ID=" & ID
+                sSql = ResourceStrings.GetString("aj_583") '"Delete from tblTests where "
+                sSql = sSql & ResourceStrings.GetString("aj_351") & ID '"ID=" & ID
 
                 sqlCommandResources.CommandText = sSql
                 rAffected = sqlCommandResources.ExecuteNonQuery()
 
-                sSql = GetRes("aj_584") & ID '"delete tblTestHouses where test = "
+                sSql = ResourceStrings.GetString("aj_584") & ID '"delete tblTestHouses where test = "
                 sqlCommandResources.CommandText = sSql
                 sqlCommandResources.ExecuteNonQuery()
 
-                sSql = GetRes("aj_363") & ID '"delete tblTestNotify where testid = "
+                sSql = ResourceStrings.GetString("aj_580") & ID '"delete tblTestNotify where testid = "
                 sqlCommandResources.CommandText = sSql
                 sqlCommandResources.ExecuteNonQuery()
 
-                sSql = GetRes("aj_585") & ID '"delete tblTestNotifyDetails where "
+                sSql = ResourceStrings.GetString("aj_585") & ID '"delete tblTestNotifyDetails where "
                 sqlCommandResources.CommandText = sSql
                 sqlCommandResources.ExecuteNonQuery()
 
                 sqlTrans.Commit()
             Catch tExp As Exception
                 sqlTrans.Rollback()
-                PutMsg(GetRes("aj_365") & tExp.Message, PutMsgTypes.gblError, 0)
+                Aj_1953(ResourceStrings.GetString("aj_365") & tExp.Message, PutMsgTypes.gblError, 0)
                 DeleteTest = False
                 Exit Function
             Finally
-                CloseDBConn(connResources)
+                CloseDB(connResources)
             End Try
 
             ' Take care of the main tree
@@ -703,13 +703,13 @@ Public Class clsTests_Active
     ''' <summary>
     ''' Rows are appended. The list view is not cleared here, so existing items stay.
     ''' </summary>
-    Public Function LoadAllTests(ByVal lv As ListView) As Boolean Implements Aj_1089.Aj_372
+    Public Function LoadAllTests(ByVal lv As ListView) As Boolean Implements IRecordManager.FillList
         'Loads all the tests into the ListView for paging
         Dim drResources As OleDb.OleDbDataReader
 
-        OpenDBConn(connResources)
+        OpenDB(connResources)
         'SQL Command
-        sqlCommandResources.CommandText = GetRes("aj_586")
+        sqlCommandResources.CommandText = ResourceStrings.GetString("aj_586")
         sqlCommandResources.Connection = connResources
 
         drResources = sqlCommandResources.ExecuteReader()
@@ -717,7 +717,7 @@ Public Class clsTests_Active
             AddItemToList(lv, drResources)
         End While
         drResources.Close()
-        CloseDBConn(connResources)
+        CloseDB(connResources)
 
 
     End Function
@@ -733,44 +733,44 @@ Public Class clsTests_Active
         AddItemToList = True
 
         Dim l As New ListViewItem
-        l.Text = dr(GetRes("aj_462")).ToString 'Name
-        l.SubItems.Add(dr(GetRes("aj_514")).ToString) 'Server
-        l.SubItems.Add(dr(GetRes("aj_467")).ToString) 'Protocol
-        If dr(GetRes("aj_470")).ToString = "S" Then  'State
-            l.SubItems.Add(GetRes("aj_587")) 'Manually Stopped
-        ElseIf dr(GetRes("aj_470")).ToString = "I" Then
-            l.SubItems.Add(GetRes("aj_588")) 'NT Service Intialization
+        l.Text = dr(ResourceStrings.GetString("aj_462")).ToString 'Name
+        l.SubItems.Add(dr(ResourceStrings.GetString("aj_514")).ToString) 'Server
+        l.SubItems.Add(dr(ResourceStrings.GetString("aj_467")).ToString) 'Protocol
+        If dr(ResourceStrings.GetString("aj_470")).ToString = "S" Then  'State
+            l.SubItems.Add(ResourceStrings.GetString("aj_587")) 'Manually Stopped
+        ElseIf dr(ResourceStrings.GetString("aj_470")).ToString = "I" Then
+            l.SubItems.Add(ResourceStrings.GetString("aj_588")) 'NT Service Intialization
         Else
-            l.SubItems.Add(GetRes("aj_589")) 'Pass Fail
+            l.SubItems.Add(ResourceStrings.GetString("aj_589")) 'Pass Fail
         End If
         ' The last result is shown only after at least one test has run. With a TestCount of 0 it
         ' shows N/A.
-        If CInt(dr(GetRes("aj_478")).ToString) > 0 Then 'TestCount
-            If dr(GetRes("aj_471")).ToString = "P" Then 'LastTestStatus
-                l.SubItems.Add(GetRes("aj_590")) 'Pass
+        If CInt(dr(ResourceStrings.GetString("aj_478")).ToString) > 0 Then 'TestCount
+            If dr(ResourceStrings.GetString("aj_471")).ToString = "P" Then 'LastTestStatus
+                l.SubItems.Add(ResourceStrings.GetString("aj_590")) 'Pass
             Else
-                l.SubItems.Add(GetRes("aj_591")) 'Fail
+                l.SubItems.Add(ResourceStrings.GetString("aj_591")) 'Fail
             End If
         Else
-            l.SubItems.Add(GetRes("aj_592")) 'N/A
+            l.SubItems.Add(ResourceStrings.GetString("aj_592")) 'N/A
         End If
         ' A stopped test has no next run, so N/A is shown in place of NextTestTime.
-        If dr(GetRes("aj_470")).ToString = "S" Then 'RunSTatus
-            l.SubItems.Add(GetRes("aj_592")) 'N/A
+        If dr(ResourceStrings.GetString("aj_470")).ToString = "S" Then 'RunSTatus
+            l.SubItems.Add(ResourceStrings.GetString("aj_592")) 'N/A
         Else
-            l.SubItems.Add(dr(GetRes("aj_477")).ToString) 'NextTestTime
+            l.SubItems.Add(dr(ResourceStrings.GetString("aj_477")).ToString) 'NextTestTime
         End If
         ' A stop date falling on 12/31/2099, at any time of day, is shown as "Never" instead of a
         ' date.
-        If CDate(dr(GetRes("aj_474"))).Date = #12/31/2099# Then 'TestStopDate
-            l.SubItems.Add(GetRes("aj_593")) 'Never
+        If CDate(dr(ResourceStrings.GetString("aj_474"))).Date = #12/31/2099# Then 'TestStopDate
+            l.SubItems.Add(ResourceStrings.GetString("aj_593")) 'Never
         Else
-            l.SubItems.Add(dr(GetRes("aj_474")).ToString)
+            l.SubItems.Add(dr(ResourceStrings.GetString("aj_474")).ToString)
         End If
-        l.SubItems.Add(dr(GetRes("aj_478")).ToString) 'TestCount
-        l.SubItems.Add(dr(GetRes("aj_480")).ToString) 'STests
-        l.SubItems.Add(dr(GetRes("aj_479")).ToString) 'NUTests
-        l.Tag = "A" & dr(GetRes("aj_308")).ToString 'ID
+        l.SubItems.Add(dr(ResourceStrings.GetString("aj_478")).ToString) 'TestCount
+        l.SubItems.Add(dr(ResourceStrings.GetString("aj_480")).ToString) 'STests
+        l.SubItems.Add(dr(ResourceStrings.GetString("aj_479")).ToString) 'NUTests
+        l.Tag = "A" & dr(ResourceStrings.GetString("aj_308")).ToString 'ID
         lv.Items.Add(l)
 
     End Function
@@ -784,28 +784,28 @@ Public Class clsTests_Active
         l.SubItems(1).Text = Server 'Server
         l.SubItems(2).Text = Protocol 'Protocol
         If RunStatus = "S" Then  'State
-            l.SubItems(3).Text = GetRes("aj_587") 'Manually Stopped
+            l.SubItems(3).Text = ResourceStrings.GetString("aj_587") 'Manually Stopped
         ElseIf RunStatus = "I" Then
-            l.SubItems(3).Text = GetRes("aj_588") 'NT Service Intialization
+            l.SubItems(3).Text = ResourceStrings.GetString("aj_588") 'NT Service Intialization
         Else
-            l.SubItems(3).Text = GetRes("aj_589") 'Pass Fail
+            l.SubItems(3).Text = ResourceStrings.GetString("aj_589") 'Pass Fail
         End If
         If TestCount > 0 Then 'TestCount
             If LastTestStatus = "P" Then 'LastTestStatus
-                l.SubItems(4).Text = GetRes("aj_590") 'Pass
+                l.SubItems(4).Text = ResourceStrings.GetString("aj_590") 'Pass
             Else
-                l.SubItems(4).Text = GetRes("aj_591") 'Fail
+                l.SubItems(4).Text = ResourceStrings.GetString("aj_591") 'Fail
             End If
         Else
-            l.SubItems(4).Text = GetRes("aj_592") 'N/A
+            l.SubItems(4).Text = ResourceStrings.GetString("aj_592") 'N/A
         End If
         If RunStatus.ToString = "S" Then 'RunSTatus
-            l.SubItems(5).Text = GetRes("aj_592") 'N/A
+            l.SubItems(5).Text = ResourceStrings.GetString("aj_592") 'N/A
         Else
             l.SubItems(5).Text = NextTestTime.ToString 'NextTestTime
         End If
         If TestStopDate.Date = #12/31/2099# Then 'TestStopDate
-            l.SubItems(6).Text = GetRes("aj_593") 'Never
+            l.SubItems(6).Text = ResourceStrings.GetString("aj_593") 'Never
         Else
             l.SubItems(6).Text = TestStopDate.ToString
         End If
@@ -831,10 +831,10 @@ Public Class clsTests_Active
         Dim rSql As New OleDb.OleDbCommand
         Dim lvItem As ListViewItem
 
-        OpenDBConn(rlv)
+        OpenDB(rlv)
 
         'SQL Command
-        rSql.CommandText = GetRes("aj_513") & rID
+        rSql.CommandText = ResourceStrings.GetString("aj_513") & rID
         rSql.Connection = rlv
 
 
@@ -848,7 +848,7 @@ Public Class clsTests_Active
             Next
         End If
         rData.Close()
-        CloseDBConn(rlv)
+        CloseDB(rlv)
 
     End Function
     ''' <summary>
@@ -856,37 +856,37 @@ Public Class clsTests_Active
     ''' changed here.
     ''' </summary>
     Private Function UpdItemsAsync(ByVal l As ListViewItem, ByVal dr As OleDb.OleDbDataReader) As Boolean
-        l.SubItems(2).Text = dr(GetRes("aj_467")).ToString 'Protocol
-        If dr(GetRes("aj_470")).ToString = "S" Then  'State
-            l.SubItems(3).Text = GetRes("aj_587") 'Manually Stopped
-        ElseIf dr(GetRes("aj_470")).ToString = "I" Then
-            l.SubItems(3).Text = GetRes("aj_588") 'NT Service Intialization
+        l.SubItems(2).Text = dr(ResourceStrings.GetString("aj_467")).ToString 'Protocol
+        If dr(ResourceStrings.GetString("aj_470")).ToString = "S" Then  'State
+            l.SubItems(3).Text = ResourceStrings.GetString("aj_587") 'Manually Stopped
+        ElseIf dr(ResourceStrings.GetString("aj_470")).ToString = "I" Then
+            l.SubItems(3).Text = ResourceStrings.GetString("aj_588") 'NT Service Intialization
         Else
-            l.SubItems(3).Text = GetRes("aj_589") 'Pass Fail
+            l.SubItems(3).Text = ResourceStrings.GetString("aj_589") 'Pass Fail
         End If
-        If CInt(dr(GetRes("aj_478")).ToString) > 0 Then 'TestCount
-            If dr(GetRes("aj_471")).ToString = "P" Then 'LastTestStatus
-                l.SubItems(4).Text = GetRes("aj_590") 'Pass
+        If CInt(dr(ResourceStrings.GetString("aj_478")).ToString) > 0 Then 'TestCount
+            If dr(ResourceStrings.GetString("aj_471")).ToString = "P" Then 'LastTestStatus
+                l.SubItems(4).Text = ResourceStrings.GetString("aj_590") 'Pass
             Else
-                l.SubItems(4).Text = GetRes("aj_591") 'Fail
+                l.SubItems(4).Text = ResourceStrings.GetString("aj_591") 'Fail
             End If
         Else
-            l.SubItems(4).Text = GetRes("aj_592") 'N/A
+            l.SubItems(4).Text = ResourceStrings.GetString("aj_592") 'N/A
         End If
-        If dr(GetRes("aj_470")).ToString = "S" Then 'RunSTatus
-            l.SubItems(5).Text = GetRes("aj_592") 'N/A
+        If dr(ResourceStrings.GetString("aj_470")).ToString = "S" Then 'RunSTatus
+            l.SubItems(5).Text = ResourceStrings.GetString("aj_592") 'N/A
         Else
-            l.SubItems(5).Text = dr(GetRes("aj_477")).ToString 'NextTestTime
+            l.SubItems(5).Text = dr(ResourceStrings.GetString("aj_477")).ToString 'NextTestTime
         End If
-        If CDate(dr(GetRes("aj_474"))).Date = #12/31/2099# Then 'TestStopDate
-            l.SubItems(6).Text = GetRes("aj_593") 'Never
+        If CDate(dr(ResourceStrings.GetString("aj_474"))).Date = #12/31/2099# Then 'TestStopDate
+            l.SubItems(6).Text = ResourceStrings.GetString("aj_593") 'Never
         Else
-            l.SubItems(6).Text = dr(GetRes("aj_474")).ToString
+            l.SubItems(6).Text = dr(ResourceStrings.GetString("aj_474")).ToString
         End If
-        l.SubItems(7).Text = dr(GetRes("aj_478")).ToString 'TestCount
-        l.SubItems(8).Text = dr(GetRes("aj_480")).ToString 'STests
-        l.SubItems(9).Text = dr(GetRes("aj_479")).ToString 'NUTests
-        l.Text = dr(GetRes("aj_462")).ToString 'Name
+        l.SubItems(7).Text = dr(ResourceStrings.GetString("aj_478")).ToString 'TestCount
+        l.SubItems(8).Text = dr(ResourceStrings.GetString("aj_480")).ToString 'STests
+        l.SubItems(9).Text = dr(ResourceStrings.GetString("aj_479")).ToString 'NUTests
+        l.Text = dr(ResourceStrings.GetString("aj_462")).ToString 'Name
     End Function
 
     ''' <summary>

@@ -14,7 +14,7 @@ Public Class tsDetails
 	''' Copies the server's details into fields instead of onto the controls, because the controls
 	''' exist only after InitializeComponent; the Load handler later moves them onto the labels.
 	''' </summary>
-	Public Sub New(ByVal ts As TerminalServer)
+	Public Sub New(ByVal ts As Aj_689)
 		MyBase.New()
 		szServerName = ts.Server
 		szContact = ts.Contact
@@ -37,7 +37,7 @@ Public Class tsDetails
 	Private szLocation As String
 
 	Private Sub tsDetails_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-		FormHelper.Prologue(Me)
+		Aj_1921.Prologue(Me)
 		lblName.Text = szServerName
 		lblContact.Text = szContact
 		lblLocation.Text = szLocation
@@ -65,7 +65,7 @@ Public Class tsDetails
 		szNotify = szNotify & "Current Scan Rating: " & "%0D%0D"
 		szNotify = szNotify & "Current Machine Specifications (Processor, RAM): " & "%0D"
 		' The contact and server name are joined into the link as they are, with no escaping, and
-		' the finished link is passed to ShellHelper.OpenDocument.
-		ShellHelper.OpenDocument(szNotify)
+		' the finished link is passed to RegTools.ShellOpen.
+		RegTools.ShellOpen(szNotify)
 	End Sub
 End Class

@@ -1,0 +1,170 @@
+Imports System.Collections.Generic
+Imports System.IO
+Imports System.Linq
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Reflection
+Imports System.Threading.Tasks
+Imports System.Windows.Forms
+Imports Mono.Data.Sqlite
+Imports Xunit
+Imports quadeTro
+
+' quadeTro's tests, contacts and servers (issue 7): Test now from the test editor (Aj_2544) with
+' the probes it builds, and the editor's schedule picker against the database. The other jobs of
+' the issue stop at SQL read from the empty string table.
+Public Class QuadetroTestsTests
+
+    Private Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
+
+    Private Shared Function CallMember(ByVal o As Object, ByVal t As Type, ByVal name As String, ByVal ParamArray args() As Object) As Object
+        Return t.GetMethod(name, Flags).Invoke(o, args)
+    End Function
+
+    Private Shared Function Ctl(Of T As Control)(ByVal f As Form, ByVal name As String) As T
+        Return DirectCast(f.Controls.Find(name, True)(0), T)
+    End Function
+
+    ' A server on 127.0.0.1 for one client: it sends the greeting, then answers each line it reads;
+    ' with greeting Nothing it accepts and stays silent.
+    Private Shared Function Serve(ByVal greeting As String, ByVal answer As String) As TcpListener
+        Dim l As New TcpListener(IPAddress.Loopback, 0)
+        l.Start()
+        Task.Run(Sub()
+                     Using c As TcpClient = l.AcceptTcpClient(), s As NetworkStream = c.GetStream()
+                         Dim r As New StreamReader(s)
+                         If greeting Is Nothing Then
+                             Threading.Thread.Sleep(5000)
+                             Return
+                         End If
+                         Dim w As New StreamWriter(s) With {.AutoFlush = True, .NewLine = vbCrLf}
+                         w.WriteLine(greeting)
+                         While r.ReadLine() IsNot Nothing
+                             w.WriteLine(answer)
+                         End While
+                     End Using
+                 End Sub)
+        Return l
+    End Function
+
+    ' Runs the probe as the editor's RunTest does (verbose, log handler) and gives its result; a
+    ' probe that does not end within 20 s fails the test.
+    Private Shared Function RunProbe(ByVal q As IServerQuery, ByVal log As List(Of String)) As Boolean
+        q.Verbose = True
+        AddHandler q.Log, Sub(sender As Object, e As Aj_1618) log.Add(e.Msg)
+        Dim t As Task(Of Boolean) = Task.Run(Function() q.Execute())
+        Assert.True(t.Wait(20000), "the probe did not end")
+        Return t.Result
+    End Function
+
+    ' Test now in the editor: server and protocol on the General tab, then the Test button. Returns
+    ' the list of the message window the editor opened.
+    Private Shared Function TestNow(ByVal server As String, ByVal protocol As String) As ListBox
+        Dim f As New Aj_2544(Nothing, Nothing, Nothing, 0)
+        Ctl(Of ComboBox)(f, "cmbServer").Text = server
+        Dim p As ComboBox = Ctl(Of ComboBox)(f, "cmbProtocol")
+        p.Items.Add(protocol)
+        p.SelectedIndex = 0
+        Ctl(Of NumericUpDown)(f, "numTimeOut").Value = 2000
+        CallMember(f, GetType(Aj_2544), "cmdTest_Click", f, EventArgs.Empty)
+        Return DirectCast(GetType(Aj_2544).GetField("mBox", Flags).GetValue(f), ListBox)
+    End Function
+
+    ' A fresh database from db/schema.sql, and RegTools.g loaded from it as the program starts it.
+    Private Shared Function NewDatabase() As String
+        Dim db As String = Path.Combine(Path.GetTempPath(), "qtests-" & Guid.NewGuid().ToString("N") & ".mdb")
+        Using c As New SqliteConnection("Data Source=" & db)
+            c.Open()
+            Using cmd As SqliteCommand = c.CreateCommand()
+                cmd.CommandText = File.ReadAllText(Path.Combine("..", "..", "..", "..", "db", "schema.sql"))
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
+        ' (g.Refresh reads the location from the registry, but stops before it at a folder name
+        ' read from the empty string table; the location is set as it would have read it.)
+        Dim g As New ScoutSettings
+        GetType(ScoutSettings).GetField("mdbLocation", Flags).SetValue(g, db)
+        Type.GetType("quadeTro.RegTools, quadeTro").GetField("g").SetValue(Nothing, g)
+        g.LoadStaticData()
+        Return db
+    End Function
+
+    Private Shared Sub Exec(ByVal db As String, ByVal sql As String)
+        Using c As New SqliteConnection("Data Source=" & db)
+            c.Open()
+            Using cmd As SqliteCommand = c.CreateCommand()
+                cmd.CommandText = sql
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TestNow_PingOfAnsweringHost_ReportsSuccess_AndTheWindowClosesOnClick()
+        Dim lb As ListBox = TestNow("127.0.0.1", "Ping")
+        Assert.Equal("TEST SUCCESSFUL", lb.Items(lb.Items.Count - 1))
+        Dim w As Form = lb.FindForm()
+        Assert.IsType(Of Aj_1987)(w)
+        ' a click on the list goes to the window's done check, which closes it once the run is over
+        CallMember(w, GetType(Aj_1987), "ChkifDone")
+        Assert.True(w.IsDisposed)
+    End Sub
+
+    <Fact>
+    Public Sub TestNow_PingOfUnknownHost_ReportsFailure()
+        Dim lb As ListBox = TestNow("no-such-host.invalid", "Ping")
+        Assert.Equal("TEST FAILED", lb.Items(lb.Items.Count - 1))
+        lb.FindForm().Close()
+    End Sub
+
+    <Fact>
+    Public Sub Pop3Probe_ServerThatAnswers_Passes()
+        Dim l As TcpListener = Serve("+OK POP3 ready", "+OK")
+        Dim q As New Aj_2229(0) With {.Server = "127.0.0.1", .Port = CType(l.LocalEndpoint, IPEndPoint).Port, .MaxWaitTime = 2000, .LogonID = "u", .Password = "p"}
+        Dim log As New List(Of String)
+        Assert.True(RunProbe(q, log))
+        Assert.Equal("P"c, q.Status)
+        ' the password is masked in the log
+        Assert.DoesNotContain(log, Function(m) m.Contains("PASS p"))
+        l.Stop()
+    End Sub
+
+    <Fact>
+    Public Sub Pop3Probe_ServerThatRefusesOrDoesNotAnswer_Fails()
+        Dim l As TcpListener = Serve("-ERR go away", "-ERR")
+        Dim q As New Aj_2229(0) With {.Server = "127.0.0.1", .Port = CType(l.LocalEndpoint, IPEndPoint).Port, .MaxWaitTime = 2000, .LogonID = "u", .Password = "p"}
+        Assert.False(RunProbe(q, New List(Of String)))
+        Assert.Contains("Invalid Banner Response", q.LogMsgs.Cast(Of String))
+        l.Stop()
+
+        l = Serve(Nothing, Nothing)
+        q = New Aj_2229(0) With {.Server = "127.0.0.1", .Port = CType(l.LocalEndpoint, IPEndPoint).Port, .MaxWaitTime = 500, .LogonID = "u", .Password = "p"}
+        Assert.False(RunProbe(q, New List(Of String)))
+        Assert.Equal("F"c, q.Status)
+        l.Stop()
+    End Sub
+
+    <Fact>
+    Public Sub SmtpProbe_ServerThatAnswers_PassesWithoutHangingOnItsLineBreaks()
+        NewDatabase()
+        Dim l As TcpListener = Serve("220 mail ready", "250 ok")
+        Dim q As New Aj_3086(0) With {.Server = "127.0.0.1", .Port = CType(l.LocalEndpoint, IPEndPoint).Port, .MaxWaitTime = 2000, .LogonID = "", .Password = "", .ToAddress = "", .MsgText = ""}
+        Assert.True(RunProbe(q, New List(Of String)))
+        l.Stop()
+    End Sub
+
+    <Fact>
+    Public Sub ScheduleTab_ListsSchedulesByName_AndSavesTheChosenOnesID()
+        Dim db As String = NewDatabase()
+        Exec(db, "INSERT INTO Schedules (SchedName) VALUES ('Weekly'); INSERT INTO Schedules (SchedName) VALUES ('Daily')")
+        Dim f As New Aj_2544(Nothing, Nothing, Nothing, 0)
+        CallMember(f, GetType(Aj_2544), "LoadSchedules")
+        Assert.Equal({"Daily", "Weekly"}, Ctl(Of ComboBox)(f, "cmbSchedule").Items.Cast(Of Object).Select(Function(o) o.ToString).ToArray)
+        Assert.Equal(1, CallMember(f, GetType(Aj_2544), "GetScheduleID", "Weekly"))
+        ' no schedule chosen, or one that is gone, is stored as 0
+        Assert.Equal(0, CallMember(f, GetType(Aj_2544), "GetScheduleID", " "))
+        Assert.Equal(0, CallMember(f, GetType(Aj_2544), "GetScheduleID", "Monthly"))
+        Assert.Equal("Daily", CallMember(f, GetType(Aj_2544), "GetScheduleName", 2))
+    End Sub
+
+End Class
