@@ -1,11 +1,7 @@
 -- The tables and columns that the programs' given SQL and readers name (SQLite, for the Jet stand-in in stubs/).
 -- Yes/No columns are BOOLEAN and dates DATETIME, so that they read back as Boolean and Date; DOUBLE reads back as Double.
 
--- 001_TrayScout: TestWorker.vb
-CREATE TABLE TestLog (LogID INTEGER PRIMARY KEY AUTOINCREMENT, TestID INTEGER, ServerName TEXT, ProtocolType TEXT,
-  Attempts INTEGER, TestDT DATETIME, Status TEXT, ElapsedTime DOUBLE, ReturnDetails TEXT, ErrorMessage TEXT);
-CREATE TABLE Schedule (ScheduleID INTEGER PRIMARY KEY AUTOINCREMENT, ScheduleData TEXT, SkipHoliday BOOLEAN);
-CREATE TABLE Holiday (HolidayDateID INTEGER PRIMARY KEY AUTOINCREMENT, HolidayDate DATETIME);
+-- 001_TrayScout: TestWorker.vb (it writes the console's Log table, and reads Schedules and tblHoliday)
 CREATE TABLE ContactMedia (TestID INTEGER, ContactID INTEGER, M1 BOOLEAN, Me BOOLEAN, HP BOOLEAN, WP BOOLEAN,
   CP BOOLEAN, P1 BOOLEAN, P2 BOOLEAN, P3 BOOLEAN);
 CREATE TABLE TestNotification (TestID INTEGER, LogID INTEGER, ContactID INTEGER, ContactMedia INTEGER, Addressee TEXT,
@@ -26,23 +22,18 @@ CREATE TABLE Config (scoutWebSite TEXT, scoutDefTimeOut INTEGER, scoutLogLength 
 -- 002_quadeTro: Aj_1620.vb (main window)
 CREATE TABLE Resource (ResID INTEGER PRIMARY KEY AUTOINCREMENT, Name TEXT);
 CREATE TABLE Log (LogID INTEGER PRIMARY KEY AUTOINCREMENT, ResID INTEGER, dtAdded DATETIME, cType TEXT, CheckName TEXT,
-  CheckResult TEXT);
+  CheckResult TEXT, ElapsedTime DOUBLE, Data TEXT);
 CREATE TABLE Status (StatusCode TEXT, EqLogCode TEXT, CreatedAt DATETIME, Active INTEGER);
--- Reports: Aj_1620.vb (rptName, ShowOnMenu), aj_2438.vb (rID ... rFieldList), ScheduleBuilder.vb (rSchedID, rFlags)
+-- Reports: Aj_1620.vb (rptDispName, rptPlaceOnMenu), aj_2438.vb (rID ... rFieldList), ScheduleBuilder.vb (rSchedID, rFlags)
 CREATE TABLE Reports (rID INTEGER PRIMARY KEY AUTOINCREMENT, rName TEXT, rTitleText TEXT, rTemplate TEXT, rDesc TEXT,
   dHighDate INTEGER, rFilePath TEXT, cStaticPath BOOLEAN, cAutoLaunch BOOLEAN, rOneTime BOOLEAN, rServer TEXT,
   rOneACH BOOLEAN, cPathBox BOOLEAN, rDateRange TEXT, dStartDate DATETIME, dEndDate DATETIME, rFieldList TEXT,
-  rptName TEXT, ShowOnMenu BOOLEAN, rSchedID INTEGER, rFlags INTEGER);
--- Schedules: ScheduleBuilder.vb (SchedulesPK ... IdxMap), TrayScout Aj_95.vb (SchedID, Schedules)
+  rptDispName TEXT, rptPlaceOnMenu BOOLEAN, rSchedID INTEGER, rFlags INTEGER);
+CREATE TABLE Templates (rTitle TEXT, rFilePath TEXT, rTable TEXT, tServer BOOLEAN, tDates BOOLEAN, rTemplate TEXT);
+-- Schedules: ScheduleBuilder.vb, Aj_2544.vb, TrayScout TestWorker.vb and Aj_95.vb
 CREATE TABLE Schedules (SchedulesPK INTEGER PRIMARY KEY AUTOINCREMENT, SchedName TEXT, Description TEXT,
-  ReadOnly BOOLEAN, Holiday BOOLEAN, IdxMap TEXT, SchedID INTEGER, Schedules TEXT);
--- 002_quadeTro: Holiday.vb, ViewExecDtl.vb, ViewExecLog.vb, Aj_2544.vb, Aj_48.vb
+  ReadOnly BOOLEAN, Holiday BOOLEAN, IdxMap TEXT);
+-- 002_quadeTro: Holiday.vb, Aj_48.vb
 CREATE TABLE tblHoliday (ID INTEGER PRIMARY KEY AUTOINCREMENT, Holiday DATETIME);
-CREATE TABLE tblMonitorRec (ID INTEGER PRIMARY KEY AUTOINCREMENT, ServerName TEXT, ServiceProtocol TEXT,
-  LastRunTime DATETIME, ElapsedTime DATETIME, LastStatus TEXT, MonSuccess TEXT, Data TEXT);
-CREATE TABLE tblMonitorNot (Host INTEGER, Notification TEXT, Type INTEGER, Msg TEXT, Status BOOLEAN, Occurred DATETIME);
-CREATE TABLE ResourceExecLog (ResourceID INTEGER, SDATE DATETIME, Log TEXT, Interp TEXT, pstatus TEXT, Delay DOUBLE,
-  Descrip TEXT);
-CREATE TABLE tblResCheckSchedule (nID INTEGER PRIMARY KEY AUTOINCREMENT, cName TEXT);
 CREATE TABLE wksource (wksourceid INTEGER PRIMARY KEY AUTOINCREMENT, wksrctypeid TEXT, wksordate DATETIME);
 CREATE TABLE wksourcehistory (wksourceid INTEGER PRIMARY KEY AUTOINCREMENT, wksrctypeid TEXT, wksordate DATETIME);
