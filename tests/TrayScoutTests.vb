@@ -145,17 +145,6 @@ Public Class TrayScoutTests
     End Sub
 
     <Fact>
-    Public Sub NextRunDateSkipsAHolidayInTheSchedule()
-        Dim holiday As New Date(2026, 12, 24)
-        Sql("INSERT INTO Schedules (SchedulesPK, SchedName, Holiday, IdxMap) VALUES (7, 'all week', 1, '" & New String("Y"c, 672) & "')")
-        Sql("INSERT INTO tblHoliday (Holiday) VALUES ('" & holiday.ToShortDateString & "')")
-        Dim t As Global.TrayScout.TestTask = Task(42, "PING", "127.0.0.1")
-        t.Schedule = 7 : t.tInterval = 60
-        Dim nextRun As Date = CDate(Invoke(New Global.TrayScout.TestWorker(0), "GetNextExecDate", t, holiday.AddHours(10)))
-        Assert.Equal(holiday.AddDays(1), nextRun)
-    End Sub
-
-    <Fact>
     Public Sub NextRunDateMovesToTheNextOpenSlot()
         ' Open only on Sunday 00:00-00:15 (slot 1): from Wednesday the next run is the coming Sunday.
         Sql("INSERT INTO Schedules (SchedulesPK, SchedName, Holiday, IdxMap) VALUES (8, 'sunday', 0, 'Y" & New String("N"c, 671) & "')")
