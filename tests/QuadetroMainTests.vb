@@ -1,11 +1,8 @@
 Imports System.Collections.Generic
-Imports System.IO
 Imports System.Linq
 Imports System.Net
 Imports System.Net.Sockets
-Imports System.Reflection
 Imports System.Windows.Forms
-Imports Mono.Data.Sqlite
 Imports Xunit
 Imports quadeTro
 
@@ -16,53 +13,6 @@ Imports quadeTro
 ''' each test sets up RegTools.g over a fresh database and starts at the window's own code.
 ''' </summary>
 Public Class QuadetroMainTests
-
-    Private Shared ReadOnly Q As Assembly = GetType(Aj_1620).Assembly
-    Private Const AnyMember As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
-
-    ' A fresh database from db/schema.sql with one Config row, and quadeTro's settings (RegTools.g)
-    ' loaded from it by the settings class itself once its location is set.
-    Private Shared Function NewDb(Optional ByVal mailPort As Integer = 25, Optional ByVal owner As Boolean = False) As String
-        Dim db As String = Path.Combine(Path.GetTempPath(), "qmain-" & Guid.NewGuid().ToString("N") & ".mdb")
-        SqliteConnection.CreateFile(db)
-        Exec(db, File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../db/schema.sql")))
-        Exec(db, "INSERT INTO Config (scoutLogLength, scoutMaxLogLength, emServer, emPort, emTimeOut) VALUES (200, 500, '127.0.0.1', " & mailPort & ", 5)")
-        ' The owner's details only: no serial and no version key.
-        If owner Then Exec(db, "INSERT INTO registration (RefuseUpdate, scoutRegContact, scoutRegEMail, scoutRegCompanyName, scoutRegAddr1, scoutRegCity, scoutRegSt, scoutRegZip, scoutRegCPUID, RegUpdate) " & _
-            "VALUES (0, 'Ann Smith', 'ann@example.test', 'Smith Ltd', '1 Main St', 'Lansing', 'MI', '48901', 'CPU-1', 0)")
-        Dim s As New ScoutSettings
-        SetMember(s, "mdbLocation", db)
-        SetMember(Q.GetType("quadeTro.RegTools"), "g", s)
-        s.LoadStaticData()
-        Return db
-    End Function
-
-    Private Shared Function Exec(ByVal db As String, ByVal sql As String) As Object
-        Using cn As New SqliteConnection("Data Source=" & db)
-            cn.Open()
-            Using cmd As SqliteCommand = cn.CreateCommand()
-                cmd.CommandText = sql
-                Return cmd.ExecuteScalar()
-            End Using
-        End Using
-    End Function
-
-    Private Shared Function Member(ByVal o As Object, ByVal name As String) As Object
-        Dim t As Type = If(TypeOf o Is Type, CType(o, Type), o.GetType())
-        Dim target As Object = If(TypeOf o Is Type, Nothing, o)
-        Dim p As PropertyInfo = t.GetProperty(name, AnyMember)
-        If p IsNot Nothing Then Return p.GetValue(target, Nothing)
-        Return t.GetField(name, AnyMember).GetValue(target)
-    End Function
-
-    Private Shared Sub SetMember(ByVal o As Object, ByVal name As String, ByVal value As Object)
-        Dim t As Type = If(TypeOf o Is Type, CType(o, Type), o.GetType())
-        t.GetField(name, AnyMember).SetValue(If(TypeOf o Is Type, Nothing, o), value)
-    End Sub
-
-    Private Shared Function Run(ByVal o As Object, ByVal name As String, ByVal ParamArray args() As Object) As Object
-        Return o.GetType().GetMethod(name, AnyMember).Invoke(o, args)
-    End Function
 
     ' The main window as its Load leaves it for the code tested here: the log list alias, the
     ' message panel, the status icons from the "quadeTro" resources, and the shared references
@@ -84,49 +34,6 @@ Public Class QuadetroMainTests
         End Using
         Return w
     End Function
-
-    ''' <summary>
-    ''' Answers the message boxes and modal dialogs the code opens, one answer each (the text of a
-    ''' button to press; none closes the window), and keeps the texts they showed.
-    ''' </summary>
-    Private Class Answers
-        Implements IDisposable
-        Public ReadOnly Shown As New List(Of String)
-        Private ReadOnly Queue As Queue(Of String)
-        Private WithEvents Tm As New Timer With {.Interval = 50}
-
-        Public Sub New(ByVal ParamArray answers() As String)
-            Queue = New Queue(Of String)(answers)
-            Tm.Start()
-        End Sub
-
-        Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Tm.Tick
-            For Each f As Form In Application.OpenForms
-                If f.Modal AndAlso f.Visible Then
-                    Dim text As FieldInfo = f.GetType().GetField("msgbox_text", AnyMember)
-                    Shown.Add(If(text Is Nothing, f.Name, CStr(text.GetValue(f))))
-                    Dim answer As String = If(Queue.Count > 0, Queue.Dequeue(), "")
-                    For Each c As Control In AllControls(f)
-                        If TypeOf c Is Button AndAlso c.Text.Replace("&", "") = answer Then CType(c, Button).PerformClick() : Exit Sub
-                    Next
-                    f.Close()
-                    Exit Sub
-                End If
-            Next
-        End Sub
-
-        Private Shared Function AllControls(ByVal c As Control) As List(Of Control)
-            Dim l As New List(Of Control)
-            For Each k As Control In c.Controls
-                l.Add(k) : l.AddRange(AllControls(k))
-            Next
-            Return l
-        End Function
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Tm.Stop()
-        End Sub
-    End Class
 
     <Fact>
     Public Sub LogListShowsTheJoinedRowsNewestFirstThenOnlyNewOnes()

@@ -1,7 +1,6 @@
 Imports System.IO
 Imports System.Data
 Imports System.Linq
-Imports System.Reflection
 Imports System.Windows.Forms
 Imports Mono.Data.Sqlite
 Imports quadeTro
@@ -17,20 +16,14 @@ Public Class QuadetroReportsTests
 
     Private ReadOnly work As String = Path.Combine(Path.GetTempPath(), "qrep-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly db As String = Path.Combine(work, "quadeTro.mdb")
-    Private Const Flags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance Or BindingFlags.Static
-    Private Shared ReadOnly Program As Assembly = GetType(ScoutSettings).Assembly
-    Private Shared ReadOnly RegToolsModule As Type = Program.GetType("quadeTro.RegTools")
+    Private Shared ReadOnly RegToolsModule As Type = Q.GetType("quadeTro.RegTools")
 
     Public Sub New()
         Directory.CreateDirectory(work)
-        SqliteConnection.CreateFile(db)
-        Sql(File.ReadAllText("../../../../db/schema.sql"))
+        CreateDb(db)
         ' RegTools.g as Aj_1921.Main makes it; its registry and path steps read the (empty) string
         ' table, so the database location and the program folder are set on the settings object.
-        Dim s As New ScoutSettings
-        SetMember(s, "mdbLocation", db)
-        SetMember(s, "mAppPath", Path.GetDirectoryName(Program.Location))
-        SetMember(Nothing, "g", s, RegToolsModule)
+        SetMember(UseDb(db), "mAppPath", Path.GetDirectoryName(Q.Location))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -40,34 +33,8 @@ Public Class QuadetroReportsTests
 
     ' ---------- helpers ----------
 
-    Private Function Sql(ByVal text As String, ParamArray values() As Object) As Object
-        Using cn As New SqliteConnection("Data Source=" & db), cm As New SqliteCommand(text, cn)
-            cn.Open()
-            For Each v In values
-                cm.Parameters.Add(New SqliteParameter With {.Value = v})
-            Next
-            Return cm.ExecuteScalar()
-        End Using
-    End Function
-
-    Private Shared Function Member(ByVal o As Object, ByVal name As String, Optional ByVal t As Type = Nothing) As Object
-        t = If(t, o.GetType())
-        Dim f = t.GetField(name, Flags)
-        If f IsNot Nothing Then Return f.GetValue(o)
-        Return t.GetProperty(name, Flags).GetValue(o, Nothing)
-    End Function
-
-    Private Shared Sub SetMember(ByVal o As Object, ByVal name As String, ByVal v As Object, Optional ByVal t As Type = Nothing)
-        t = If(t, o.GetType())
-        t.GetField(name, Flags).SetValue(o, v)
-    End Sub
-
-    Private Shared Function CallPrivate(ByVal o As Object, ByVal name As String, ParamArray args() As Object) As Object
-        Return o.GetType().GetMethod(name, Flags).Invoke(o, args)
-    End Function
-
     Private Sub AddLog(ByVal resID As Integer, ByVal added As Date, ByVal kind As String, ByVal check As String, ByVal result As String)
-        Sql("INSERT INTO Log (ResID, dtAdded, cType, CheckName, CheckResult) VALUES (?, ?, ?, ?, ?)", resID, added, kind, check, result)
+        Exec(db, "INSERT INTO Log (ResID, dtAdded, cType, CheckName, CheckResult) VALUES (?, ?, ?, ?, ?)", resID, added, kind, check, result)
     End Sub
 
     ''' <summary>Runs the builder; past the written file, its image copy splits the output path with
@@ -142,7 +109,7 @@ Public Class QuadetroReportsTests
 
     <Fact>
     Public Sub ReportsMenu_ListsTheReportsSavedToBePlacedOnIt()
-        Sql("INSERT INTO Reports (rptDispName, rptPlaceOnMenu) VALUES ('Weekly', 1), ('Hidden', 0)")
+        Exec(db, "INSERT INTO Reports (rptDispName, rptPlaceOnMenu) VALUES ('Weekly', 1), ('Hidden', 0)")
         Using main As New Aj_1620
             main.BuildReportItems()
             Dim texts = (From m As MenuItem In CType(Member(main, "mnuReports"), MenuItem).MenuItems Select m.Text).ToList()
@@ -155,24 +122,24 @@ Public Class QuadetroReportsTests
 
     <Fact>
     Public Sub ReportList_LoadsCopiesAndRenames()
-        Sql("INSERT INTO Reports (rName, rTitleText, rDesc) VALUES ('Daily', 'Daily checks', 'd')")
+        Exec(db, "INSERT INTO Reports (rName, rTitleText, rDesc) VALUES ('Daily', 'Daily checks', 'd')")
         Using lst As New Aj_2438
-            CallPrivate(lst, "LoadReports")
+            Run(lst, "LoadReports")
             Dim lv = CType(Member(lst, "lvReports"), ListView)
             Assert.Equal(1, lv.Items.Count)
             Dim id = CInt(lv.Items(0).Tag)
 
-            Assert.True(CBool(CallPrivate(lst, "CloneRpt", id)))
-            Assert.True(CBool(CallPrivate(lst, "CloneRpt", id)))
-            Assert.Equal(1L, Sql("SELECT count(*) FROM Reports WHERE rName = 'Copy of Daily' AND rTitleText = 'Daily checks'"))
-            Assert.Equal(1L, Sql("SELECT count(*) FROM Reports WHERE rName = 'Copy of (1) of Daily'"))
+            Assert.True(CBool(Run(lst, "CloneRpt", id)))
+            Assert.True(CBool(Run(lst, "CloneRpt", id)))
+            Assert.Equal(1L, Exec(db, "SELECT count(*) FROM Reports WHERE rName = 'Copy of Daily' AND rTitleText = 'Daily checks'"))
+            Assert.Equal(1L, Exec(db, "SELECT count(*) FROM Reports WHERE rName = 'Copy of (1) of Daily'"))
             Assert.Equal(3, lv.Items.Count)
 
             Dim h = lv.Handle ' an item's selection is kept by the list's window
             lv.Items(0).Selected = True
             Dim renamed = lv.SelectedItems(0).Tag
-            Assert.True(CBool(CallPrivate(lst, "DoRename", "Monthly")))
-            Assert.Equal("Monthly", Sql("SELECT rName FROM Reports WHERE rID = ?", renamed))
+            Assert.True(CBool(Run(lst, "DoRename", "Monthly")))
+            Assert.Equal("Monthly", Exec(db, "SELECT rName FROM Reports WHERE rID = ?", renamed))
         End Using
     End Sub
 
@@ -186,15 +153,15 @@ Public Class QuadetroReportsTests
         AddLog(3, Now, "P", "Web", "ok")
         Dim outFile = Path.Combine(work, "export.txt")
         ' the program's OleDb (stubs/), as its forms use it
-        Dim cn As Object = Activator.CreateInstance(Program.GetType("System.Data.OleDb.OleDbConnection"))
-        Dim cm As Object = Activator.CreateInstance(Program.GetType("System.Data.OleDb.OleDbCommand"))
+        Dim cn As Object = Activator.CreateInstance(Q.GetType("System.Data.OleDb.OleDbConnection"))
+        Dim cm As Object = Activator.CreateInstance(Q.GetType("System.Data.OleDb.OleDbCommand"))
         Using ex As New Export
             RegToolsModule.GetMethod("OpenDB").Invoke(Nothing, New Object() {cn})
             cm.Connection = cn
             cm.CommandText = "SELECT LogID, cType, ResID FROM [Log]"
             Dim dr = cm.ExecuteReader()
             Dim schema As DataTable = dr.GetSchemaTable()
-            Dim fdType = GetType(Export).GetNestedType("fldDescriptor", Flags)
+            Dim fdType = GetType(Export).GetNestedType("fldDescriptor", AnyMember)
             Dim fDesc = Array.CreateInstance(fdType, schema.Rows.Count)
             For i = 0 To schema.Rows.Count - 1
                 Dim fd As ValueType = CType(Activator.CreateInstance(fdType), ValueType)
@@ -207,7 +174,7 @@ Public Class QuadetroReportsTests
             SetMember(ex, "bComma", False)
             Using fs As New StreamWriter(outFile)
                 While dr.Read()
-                    CallPrivate(ex, "WriteExportFile", dr, fs)
+                    Run(ex, "WriteExportFile", dr, fs)
                 End While
             End Using
             dr.Close()
@@ -227,14 +194,14 @@ Public Class QuadetroReportsTests
     <Fact>
     Public Sub Archive_WritesOldRowsToTheFileAndRemovesThem()
         Dim old = Now.AddDays(-100)
-        Sql("INSERT INTO wksource (wksrctypeid, wksordate) VALUES ('F', ?), ('S', ?), ('F', ?)", old, old, Now)
-        Sql("INSERT INTO wksourcehistory (wksrctypeid, wksordate) VALUES ('F', ?), ('P', ?), ('F', ?)", old, old, Now)
+        Exec(db, "INSERT INTO wksource (wksrctypeid, wksordate) VALUES ('F', ?), ('S', ?), ('F', ?)", old, old, Now)
+        Exec(db, "INSERT INTO wksourcehistory (wksrctypeid, wksordate) VALUES ('F', ?), ('P', ?), ('F', ?)", old, old, Now)
         Dim file1 = Path.Combine(work, "archive.txt")
         Using arc As New Aj_48
             CType(Member(arc, "txtArchiveFileName"), TextBox).Text = file1
             CType(Member(arc, "chkInclFail"), CheckBox).Checked = False
-            Assert.True(CBool(CallPrivate(arc, "DoArchiveResource")))
-            Assert.True(CBool(CallPrivate(arc, "DoArchiveHistory")))
+            Assert.True(CBool(Run(arc, "DoArchiveResource")))
+            Assert.True(CBool(Run(arc, "DoArchiveHistory")))
         End Using
 
         Dim lines = File.ReadAllLines(file1)
@@ -243,8 +210,8 @@ Public Class QuadetroReportsTests
         Assert.StartsWith("1,F,", lines(1))
         Assert.StartsWith("1,F,", lines(2))
         ' the archived rows are gone; the system row, the passed history row and the recent rows stay
-        Assert.Equal("2,3", Sql("SELECT group_concat(wksourceid) FROM wksource"))
-        Assert.Equal("2,3", Sql("SELECT group_concat(wksourceid) FROM wksourcehistory"))
+        Assert.Equal("2,3", Exec(db, "SELECT group_concat(wksourceid) FROM wksource"))
+        Assert.Equal("2,3", Exec(db, "SELECT group_concat(wksourceid) FROM wksourcehistory"))
     End Sub
 
     ' ---------- Execution history (ViewExecLog, the Aj_3191 of the main window) ----------
@@ -254,10 +221,10 @@ Public Class QuadetroReportsTests
         AddLog(7, #2/1/2024#, "P", "Web", "ok")
         AddLog(8, #2/2/2024#, "F", "Other", "no")
         AddLog(7, #2/3/2024#, "F", "Web", "down")
-        Sql("UPDATE Log SET ElapsedTime = 1.5")
+        Exec(db, "UPDATE Log SET ElapsedTime = 1.5")
         Using v As New ViewExecLog(7)
-            CallPrivate(v, "BuildColumns")
-            CallPrivate(v, "LoadColumns")
+            Run(v, "BuildColumns")
+            Run(v, "LoadColumns")
             Dim items = CType(Member(v, "ListView1"), ListView).Items
             Assert.Equal(2, items.Count)
             Assert.Equal("Passed", items(0).SubItems(2).Text)

@@ -1,9 +1,6 @@
-Imports System.Collections.Generic
-Imports System.IO
 Imports System.Linq
 Imports System.Reflection
 Imports System.Windows.Forms
-Imports Mono.Data.Sqlite
 Imports Xunit
 Imports quadeTro
 
@@ -12,47 +9,6 @@ Imports quadeTro
 ''' calendar, and the schedule/holiday rows that TrayScout's monitoring cycle reads.
 ''' </summary>
 Public Class QuadetroSettingsTests
-
-    Private Shared ReadOnly Q As Assembly = GetType(ScheduleBuilder).Assembly
-    Private Const AnyMember As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
-
-    ' A fresh database from db/schema.sql, with quadeTro's settings (RegTools.g) pointing at it.
-    Private Shared Function NewDb() As String
-        Dim db As String = Path.Combine(Path.GetTempPath(), "qset-" & Guid.NewGuid().ToString("N") & ".mdb")
-        SqliteConnection.CreateFile(db)
-        Exec(db, File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../db/schema.sql")))
-        Dim s As New ScoutSettings
-        SetMember(s, "mdbLocation", db)
-        SetMember(Q.GetType("quadeTro.RegTools"), "g", s)
-        Return db
-    End Function
-
-    Private Shared Function Exec(ByVal db As String, ByVal sql As String) As Object
-        Using cn As New SqliteConnection("Data Source=" & db)
-            cn.Open()
-            Using cmd As SqliteCommand = cn.CreateCommand()
-                cmd.CommandText = sql
-                Return cmd.ExecuteScalar()
-            End Using
-        End Using
-    End Function
-
-    Private Shared Function Member(ByVal o As Object, ByVal name As String) As Object
-        Dim t As Type = If(TypeOf o Is Type, CType(o, Type), o.GetType())
-        Dim target As Object = If(TypeOf o Is Type, Nothing, o)
-        Dim p As PropertyInfo = t.GetProperty(name, AnyMember)
-        If p IsNot Nothing Then Return p.GetValue(target, Nothing)
-        Return t.GetField(name, AnyMember).GetValue(target)
-    End Function
-
-    Private Shared Sub SetMember(ByVal o As Object, ByVal name As String, ByVal value As Object)
-        Dim t As Type = If(TypeOf o Is Type, CType(o, Type), o.GetType())
-        t.GetField(name, AnyMember).SetValue(If(TypeOf o Is Type, Nothing, o), value)
-    End Sub
-
-    Private Shared Function Run(ByVal o As Object, ByVal name As String, ByVal ParamArray args() As Object) As Object
-        Return o.GetType().GetMethod(name, AnyMember).Invoke(o, args)
-    End Function
 
     ' The main window the forms report to (Prologue, status bar), as Aj_1921 holds it once the console runs.
     Private Shared Function Show(Of T As Form)(ByVal f As T) As T
@@ -70,41 +26,6 @@ Public Class QuadetroSettingsTests
         f.Show()
         Return f
     End Function
-
-    ''' <summary>
-    ''' Answers the message boxes (and closes the dialogs) that the code opens while it runs, one
-    ''' answer each, and keeps the texts they showed.
-    ''' </summary>
-    Private Class Answers
-        Implements IDisposable
-        Public ReadOnly Shown As New List(Of String)
-        Private ReadOnly Queue As Queue(Of String)
-        Private WithEvents Tm As New System.Windows.Forms.Timer With {.Interval = 50}
-
-        Public Sub New(ByVal ParamArray answers() As String)
-            Queue = New Queue(Of String)(answers)
-            Tm.Start()
-        End Sub
-
-        Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Tm.Tick
-            For Each f As Form In Application.OpenForms
-                If f.Modal AndAlso f.Visible Then
-                    Dim text As Object = f.GetType().GetField("msgbox_text", AnyMember)
-                    Shown.Add(If(text Is Nothing, f.Text, CStr(CType(text, FieldInfo).GetValue(f))))
-                    Dim answer As String = If(Queue.Count > 0, Queue.Dequeue(), "")
-                    For Each c As Control In f.Controls
-                        If TypeOf c Is Button AndAlso c.Text.Replace("&", "") = answer Then CType(c, Button).PerformClick() : Exit Sub
-                    Next
-                    f.Close()
-                    Exit Sub
-                End If
-            Next
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Tm.Stop()
-        End Sub
-    End Class
 
     ' Presses the grid cells of one weekday (1 = Sunday) from slot a to slot b as the user does:
     ' a left press on each corner, then a right press to end marking.

@@ -3,10 +3,8 @@ Imports System.IO
 Imports System.Linq
 Imports System.Net
 Imports System.Net.Sockets
-Imports System.Reflection
 Imports System.Threading.Tasks
 Imports System.Windows.Forms
-Imports Mono.Data.Sqlite
 Imports Xunit
 Imports quadeTro
 
@@ -14,12 +12,6 @@ Imports quadeTro
 ' the probes it builds, and the editor's schedule picker against the database. The other jobs of
 ' the issue stop at SQL read from the empty string table.
 Public Class QuadetroTestsTests
-
-    Private Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
-
-    Private Shared Function CallMember(ByVal o As Object, ByVal t As Type, ByVal name As String, ByVal ParamArray args() As Object) As Object
-        Return t.GetMethod(name, Flags).Invoke(o, args)
-    End Function
 
     Private Shared Function Ctl(Of T As Control)(ByVal f As Form, ByVal name As String) As T
         Return DirectCast(f.Controls.Find(name, True)(0), T)
@@ -66,38 +58,9 @@ Public Class QuadetroTestsTests
         p.Items.Add(protocol)
         p.SelectedIndex = 0
         Ctl(Of NumericUpDown)(f, "numTimeOut").Value = 2000
-        CallMember(f, GetType(Aj_2544), "cmdTest_Click", f, EventArgs.Empty)
-        Return DirectCast(GetType(Aj_2544).GetField("mBox", Flags).GetValue(f), ListBox)
+        Run(f, "cmdTest_Click", f, EventArgs.Empty)
+        Return DirectCast(Member(f, "mBox"), ListBox)
     End Function
-
-    ' A fresh database from db/schema.sql, and RegTools.g loaded from it as the program starts it.
-    Private Shared Function NewDatabase() As String
-        Dim db As String = Path.Combine(Path.GetTempPath(), "qtests-" & Guid.NewGuid().ToString("N") & ".mdb")
-        Using c As New SqliteConnection("Data Source=" & db)
-            c.Open()
-            Using cmd As SqliteCommand = c.CreateCommand()
-                cmd.CommandText = File.ReadAllText(Path.Combine("..", "..", "..", "..", "db", "schema.sql"))
-                cmd.ExecuteNonQuery()
-            End Using
-        End Using
-        ' (g.Refresh reads the location from the registry, but stops before it at a folder name
-        ' read from the empty string table; the location is set as it would have read it.)
-        Dim g As New ScoutSettings
-        GetType(ScoutSettings).GetField("mdbLocation", Flags).SetValue(g, db)
-        Type.GetType("quadeTro.RegTools, quadeTro").GetField("g").SetValue(Nothing, g)
-        g.LoadStaticData()
-        Return db
-    End Function
-
-    Private Shared Sub Exec(ByVal db As String, ByVal sql As String)
-        Using c As New SqliteConnection("Data Source=" & db)
-            c.Open()
-            Using cmd As SqliteCommand = c.CreateCommand()
-                cmd.CommandText = sql
-                cmd.ExecuteNonQuery()
-            End Using
-        End Using
-    End Sub
 
     <Fact>
     Public Sub TestNow_PingOfAnsweringHost_ReportsSuccess_AndTheWindowClosesOnClick()
@@ -106,7 +69,7 @@ Public Class QuadetroTestsTests
         Dim w As Form = lb.FindForm()
         Assert.IsType(Of Aj_1987)(w)
         ' a click on the list goes to the window's done check, which closes it once the run is over
-        CallMember(w, GetType(Aj_1987), "ChkifDone")
+        Run(w, "ChkifDone")
         Assert.True(w.IsDisposed)
     End Sub
 
@@ -146,7 +109,7 @@ Public Class QuadetroTestsTests
 
     <Fact>
     Public Sub SmtpProbe_ServerThatAnswers_PassesWithoutHangingOnItsLineBreaks()
-        NewDatabase()
+        NewDb()
         Dim l As TcpListener = Serve("220 mail ready", "250 ok")
         Dim q As New Aj_3086(0) With {.Server = "127.0.0.1", .Port = CType(l.LocalEndpoint, IPEndPoint).Port, .MaxWaitTime = 2000, .LogonID = "", .Password = "", .ToAddress = "", .MsgText = ""}
         Assert.True(RunProbe(q, New List(Of String)))
@@ -155,16 +118,16 @@ Public Class QuadetroTestsTests
 
     <Fact>
     Public Sub ScheduleTab_ListsSchedulesByName_AndSavesTheChosenOnesID()
-        Dim db As String = NewDatabase()
+        Dim db As String = NewDb()
         Exec(db, "INSERT INTO Schedules (SchedName) VALUES ('Weekly'); INSERT INTO Schedules (SchedName) VALUES ('Daily')")
         Dim f As New Aj_2544(Nothing, Nothing, Nothing, 0)
-        CallMember(f, GetType(Aj_2544), "LoadSchedules")
+        Run(f, "LoadSchedules")
         Assert.Equal({"Daily", "Weekly"}, Ctl(Of ComboBox)(f, "cmbSchedule").Items.Cast(Of Object).Select(Function(o) o.ToString).ToArray)
-        Assert.Equal(1, CallMember(f, GetType(Aj_2544), "GetScheduleID", "Weekly"))
+        Assert.Equal(1, Run(f, "GetScheduleID", "Weekly"))
         ' no schedule chosen, or one that is gone, is stored as 0
-        Assert.Equal(0, CallMember(f, GetType(Aj_2544), "GetScheduleID", " "))
-        Assert.Equal(0, CallMember(f, GetType(Aj_2544), "GetScheduleID", "Monthly"))
-        Assert.Equal("Daily", CallMember(f, GetType(Aj_2544), "GetScheduleName", 2))
+        Assert.Equal(0, Run(f, "GetScheduleID", " "))
+        Assert.Equal(0, Run(f, "GetScheduleID", "Monthly"))
+        Assert.Equal("Daily", Run(f, "GetScheduleName", 2))
     End Sub
 
 End Class

@@ -1,10 +1,8 @@
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
-Imports System.Reflection
 Imports System.Text
 Imports System.Threading
-Imports Mono.Data.Sqlite
 
 ' TrayScout's jobs through its own code: the probes against small servers on 127.0.0.1, the worker's
 ' Log row and next-run date through the Jet stand-in, the failure mail to a local SMTP server.
@@ -12,35 +10,13 @@ Public Class TrayScoutTests
     Private Shared ReadOnly Db As String = Path.Combine(Path.GetTempPath(), "trayscout-tests.db")
 
     Shared Sub New()
-        Dim dir As String = AppDomain.CurrentDomain.BaseDirectory
-        Do Until File.Exists(Path.Combine(dir, "db", "schema.sql"))
-            dir = Path.GetDirectoryName(dir.TrimEnd("/"c, "\"c))
-        Loop
-        File.Delete(Db)
-        Sql(File.ReadAllText(Path.Combine(dir, "db", "schema.sql")))
+        CreateDb(Db)
         ' The settings the jobs read from Aj_95.g (its loader's SQL comes from the hidden table).
         Dim g As New Global.TrayScout.AppGlobals
         GetType(Global.TrayScout.AppGlobals).Assembly.GetType("TrayScout.Aj_95").GetField("g").SetValue(Nothing, g)
-        SetG(g, "mdbLocation", Db) : SetG(g, "mAppPath", Path.GetTempPath()) : SetG(g, "mMinInterval", 1)
-        SetG(g, "mDefTimeOut", 3000) : SetG(g, "memAddr", "scout@localhost") : SetG(g, "memTimeOut", 5)
+        SetMember(g, "mdbLocation", Db) : SetMember(g, "mAppPath", Path.GetTempPath()) : SetMember(g, "mMinInterval", 1)
+        SetMember(g, "mDefTimeOut", 3000) : SetMember(g, "memAddr", "scout@localhost") : SetMember(g, "memTimeOut", 5)
     End Sub
-
-    Private Shared Sub SetG(ByVal g As Object, ByVal name As String, ByVal value As Object)
-        GetType(Global.TrayScout.AppGlobals).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(g, value)
-    End Sub
-
-    Private Shared Function Sql(ByVal text As String) As Object
-        Using c As New SqliteConnection("Data Source=" & Db)
-            c.Open()
-            Using cmd As New SqliteCommand(text, c)
-                Return cmd.ExecuteScalar()
-            End Using
-        End Using
-    End Function
-
-    Private Shared Function Invoke(ByVal o As Object, ByVal name As String, ByVal ParamArray args() As Object) As Object
-        Return o.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(o, args)
-    End Function
 
     ' A line server on 127.0.0.1: sends the greeting, answers each line with reply(line) (Nothing
     ' sends no answer), and records everything it received.
@@ -102,7 +78,7 @@ Public Class TrayScoutTests
 
     Private Shared Function Task(ByVal id As Integer, ByVal protocol As String, ByVal server As String) As Global.TrayScout.TestTask
         Dim t As New Global.TrayScout.TestTask
-        GetType(Global.TrayScout.TestTask).GetField("ID", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(t, id)
+        SetMember(t, "ID", id)
         t.Protocol = protocol : t.Server = server : t.Attempts = 1 : t.ServerID = 7 : t.TestName = protocol & " check"
         Return t
     End Function
@@ -119,9 +95,9 @@ Public Class TrayScoutTests
         Assert.Contains("RCPT TO:ops@localhost", srv.Received())
 
         ' The worker writes the result as a row of the console's Log table and returns its LogID.
-        Dim logId As Integer = CInt(Invoke(New Global.TrayScout.TestWorker(0), "PutLogMsg", Task(41, "SMTP", "127.0.0.1"), probe))
+        Dim logId As Integer = CInt(Run(New Global.TrayScout.TestWorker(0), "PutLogMsg", Task(41, "SMTP", "127.0.0.1"), probe))
         Assert.True(logId > 0)
-        Assert.Equal("P", CStr(Sql("SELECT cType FROM Log WHERE LogID=" & logId & " AND ResID=7 AND CheckName='SMTP check'")))
+        Assert.Equal("P", CStr(Exec(Db, "SELECT cType FROM Log WHERE LogID=" & logId & " AND ResID=7 AND CheckName='SMTP check'")))
     End Sub
 
     <Fact>
@@ -147,10 +123,10 @@ Public Class TrayScoutTests
     <Fact>
     Public Sub NextRunDateMovesToTheNextOpenSlot()
         ' Open only on Sunday 00:00-00:15 (slot 1): from Wednesday the next run is the coming Sunday.
-        Sql("INSERT INTO Schedules (SchedulesPK, SchedName, Holiday, IdxMap) VALUES (8, 'sunday', 0, 'Y" & New String("N"c, 671) & "')")
+        Exec(Db, "INSERT INTO Schedules (SchedulesPK, SchedName, Holiday, IdxMap) VALUES (8, 'sunday', 0, 'Y" & New String("N"c, 671) & "')")
         Dim t As Global.TrayScout.TestTask = Task(43, "PING", "127.0.0.1")
         t.Schedule = 8 : t.tInterval = 5
-        Dim nextRun As Date = CDate(Invoke(New Global.TrayScout.TestWorker(0), "GetNextExecDate", t, New Date(2026, 12, 16, 14, 7, 0)))
+        Dim nextRun As Date = CDate(Run(New Global.TrayScout.TestWorker(0), "GetNextExecDate", t, New Date(2026, 12, 16, 14, 7, 0)))
         Assert.Equal(New Date(2026, 12, 20), nextRun)
     End Sub
 
@@ -160,12 +136,12 @@ Public Class TrayScoutTests
         ' answers the end of the message and QUIT.
         Dim srv As New LineServer("220 localhost ESMTP", Function(l) If(l = ".", "250 queued", If(l.StartsWith("QUIT"), "221 bye", Nothing)))
         Dim g As Object = GetType(Global.TrayScout.AppGlobals).Assembly.GetType("TrayScout.Aj_95").GetField("g").GetValue(Nothing)
-        SetG(g, "memServer", "127.0.0.1") : SetG(g, "memPort", srv.Port)
-        SetG(g, "memUseLogon", True) : SetG(g, "memAccount", "mailer") : SetG(g, "memPassword", "pw")
+        SetMember(g, "memServer", "127.0.0.1") : SetMember(g, "memPort", srv.Port)
+        SetMember(g, "memUseLogon", True) : SetMember(g, "memAccount", "mailer") : SetMember(g, "memPassword", "pw")
         Dim mail As New Global.TrayScout.Aj_1113
         mail.MailFrom = "scout@localhost" : mail.MailTo = "ops@localhost" : mail.Subject = "alert"
         Dim sent As Boolean = mail.Aj_1118("test failed")
-        SetG(g, "memUseLogon", False)
+        SetMember(g, "memUseLogon", False)
         Assert.True(sent, mail.ErrMsg)
         Dim got As String = srv.Received()
         Assert.Contains(Convert.ToBase64String(Encoding.ASCII.GetBytes("mailer")), got)
@@ -176,7 +152,7 @@ Public Class TrayScoutTests
     <Fact>
     Public Sub PingChecksumMakesTheHeaderSumToAllOnes()
         Dim packet() As Byte = {8, 0, 0, 0, 225, 0, 0, 0, 200, 201, 202, 203, 204, 205, 0, 64}
-        Dim sum As Integer = CInt(Invoke(New Global.TrayScout.Aj_1039(1), "CheckSum", packet))
+        Dim sum As Integer = CInt(Run(New Global.TrayScout.Aj_1039(1), "CheckSum", packet))
         packet(2) = CByte(sum And &HFF) : packet(3) = CByte((sum And &HFF00) \ &H100)
         Dim total As Integer = 0
         For i As Integer = 0 To packet.Length - 1 Step 2
