@@ -84,6 +84,32 @@ Public Class TrayScoutTests
     End Function
 
     <Fact>
+    Public Sub StopTurnsTheTrayIconYellowAndStartTurnsItGreenAgain()
+        ' The tray form as its start leaves it: the start itself ends at the settings read (key and
+        ' queries hidden), so the form's fields are set here and its own menu and icon code runs.
+        Dim tray As Global.TrayScout.TrayScout = Runtime.Serialization.FormatterServices.GetUninitializedObject(GetType(Global.TrayScout.TrayScout))
+        GC.SuppressFinalize(tray)
+        Dim icons As New Resources.ResourceManager("aj_1139", GetType(Global.TrayScout.TrayScout).Assembly)
+        tray.icoGreen = icons.GetObject("aj_1140") : tray.icoYellow = icons.GetObject("aj_1141")
+        Run(tray, "InitializeNotifyIcon")
+        SetMember(tray, "ajmService", New Global.TrayScout.TrayMonitor)
+        Dim control As Type = GetType(Global.TrayScout.TrayScout).Assembly.GetType("TrayScout.Aj_840")
+        Dim icon As System.Windows.Forms.NotifyIcon = Member(tray, "NotifyIcon")
+        Try
+            Run(tray, "StopExecutive", Nothing, EventArgs.Empty)
+            Assert.Same(tray.icoYellow, icon.Icon)
+            Assert.Equal("H"c, Member(control, "ServiceStat"))
+            Assert.True(icon.ContextMenu.MenuItems(2).DefaultItem)   ' Start
+            Run(tray, "StartExecutive", Nothing, EventArgs.Empty)
+            Assert.Same(tray.icoGreen, icon.Icon)
+            Assert.Equal("R"c, Member(control, "ServiceStat"))
+            Assert.True(icon.ContextMenu.MenuItems(3).DefaultItem)   ' Stop
+        Finally
+            icon.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SmtpProbePassesAgainstALocalServerAndTheWorkerLogsIt()
         Dim srv As LineServer = Smtp()
         Dim probe As New Global.TrayScout.MailService(0)
