@@ -3,7 +3,7 @@ Imports System.Data.OleDb
 ''' <summary>
 ''' Each worker is built with a sequence number that it passes to every test object it creates.
 ''' In a loop it takes one task at a time from the shared TaskQueueManager queue, runs the
-''' matching test with retries and saves the task's new status. It then writes a TestLog row and
+''' matching test with retries and saves the task's new status. It then writes a Log row and
 ''' e-mails the contacts when the final result is a failure.
 ''' </summary>
 Public Class TestWorker
@@ -32,7 +32,7 @@ Public Class TestWorker
     End Structure
     ''' <summary>
     ''' Set by UpdNotify from PutLogMsg's return value just before SendNotifications runs, and
-    ''' read by ProcessEmail to link each TestNotification row to that TestLog row. Logging must
+    ''' read by ProcessEmail to link each TestNotification row to that Log row. Logging must
     ''' therefore come before notifying.
     ''' </summary>
     Private mLogID As Integer
@@ -223,8 +223,8 @@ Public Class TestWorker
         UpdNotify(nT, tEx)
     End Function
     ''' <summary>
-    ''' Joins the test's messages, one line each after CleanText, and inserts one TestLog row.
-    ''' It then finds the new row again by TestID and the same dtCur text and returns its LogID.
+    ''' Joins the test's messages, one line each after CleanText, and inserts one Log row.
+    ''' It then finds the new row again by the server (ResID) and the same dtCur text and returns its LogID.
     ''' It returns 0 if the insert never succeeds.
     ''' </summary>
     Private Function PutLogMsg(ByVal nT As TestTask, ByVal tstObj As Aj_517) As Integer
