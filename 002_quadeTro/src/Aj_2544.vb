@@ -477,7 +477,7 @@ Public Class Aj_2544
                 ' drawn in that font; UseItemStyleForSubItems was set False so that per-cell fonts
                 ' and colours take effect.
                 newListItem.SubItems(i).Font = New Font(txtWingding.Font, newListItem.Font.Style)
-                If srcItem.SubItems(i).Text.ToString = aj_44.aj_227("aj_370") Then
+                If srcItem.SubItems(i).Text.ToString = "" Then
                     newListItem.SubItems(i).ForeColor = Color.LightGray
                 End If
             Next
@@ -494,8 +494,8 @@ Public Class Aj_2544
 
     ''' <summary>
     ''' Moves the selected lvNotify rows back to lvContacts in the layout the contact list uses: the
-    ''' name, eight channel flags rebuilt from the grey cells (as c.GetMRUs writes them), and the ID
-    ''' from the Tag as subitem 9. The ticked state is not carried back.
+    ''' name, eight blank subitems, and the ID from the Tag as subitem 9. The ticked state is not
+    ''' carried back.
     ''' </summary>
     Private Sub cmdRemove_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdRemove.Click
 
@@ -511,9 +511,9 @@ Public Class Aj_2544
 
             For i = 1 To 8
                 If srcItem.SubItems(i).ForeColor.ToString <> Color.LightGray.ToString Then
-                    newListItem.SubItems.Add(aj_44.aj_227("aj_371"))
+                    newListItem.SubItems.Add("")
                 Else
-                    newListItem.SubItems.Add(aj_44.aj_227("aj_370"))
+                    newListItem.SubItems.Add("")
                 End If
             Next i
             newListItem.SubItems.Add(srcItem.Tag.ToString)
@@ -644,7 +644,7 @@ Public Class Aj_2544
                         nlvItem.SubItems(s).Font = New Font(txtWingding.Font, nlvItem.Font.Style)
                         ' A blank contact field greys the cell and ignores the stored flag;
                         ' otherwise the marker appears only where the stored flag is True.
-                        If lvItem.SubItems(s).Text.ToString = aj_44.aj_227("aj_370") Then
+                        If lvItem.SubItems(s).Text.ToString = "" Then
                             nlvItem.SubItems(s).ForeColor = Color.LightGray
                         Else
                             Select Case s

@@ -3,8 +3,8 @@ Option Explicit On
 
 Imports VB = Microsoft.VisualBasic
 ''' <summary>
-''' Shows the application's log file, the one RegTools.WriteLog writes in the application path,
-''' in a read-only box and lets the user wipe it. Load sets SysLogFile, which Clear later
+''' Shows the application's log file, Log.rtf in the folder built by Aj_937 from the application
+''' path, in a read-only box and lets the user wipe it. Load sets SysLogFile, which Clear later
 ''' overwrites, so clearing relies on Load having run first. Prologue in Load and Epilogue in
 ''' Closing bracket the form's life.
 ''' </summary>
@@ -28,8 +28,7 @@ Public Class ViewSysLog
         Aj_1921.Prologue(Me)
         Dim FLen As Long = 0
         Me.Cursor = Cursors.AppStarting
-        ' The same file RegTools.WriteLog appends to.
-        SysLogFile = RegTools.AddSlash(RegTools.g.AppPath) & aj_44.aj_227("aj_942")
+        SysLogFile = RegTools.AddSlash(RegTools.g.AppPath) & "Log.rtf"
         Try
             FLen = FileLen(SysLogFile)
             ' Sizes are divided by 1,000,000 with integer division: 25,400,000 bytes reports 25Mb

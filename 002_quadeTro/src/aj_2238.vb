@@ -254,8 +254,8 @@ Partial Public Class Aj_2238
         ' The whole text is reversed character by character before it is cut into RSA blocks, so
         ' the first block holds the end of the text.
         eMsg = Encrypted(StrReverse(TmpMsg), szCard)
-        ' Encrypted returns the aj_46 text here when the key file cannot be read or every block
-        ' size tried has failed inside PutFile.
+        ' Encrypted returns the aj_46 text here only when every block size tried has failed inside
+        ' PutFile.
         If eMsg = aj_44.aj_227("aj_46") Then
             Aj_1921.Aj_1953(aj_44.aj_227("aj_2315") & Chr(13) + Chr(10) & aj_44.aj_227("aj_2316"), RegTools.PutMsgTypes.gblInfo, 0)
         Else
@@ -899,7 +899,7 @@ exit_here:
     ''' Reads a public key file (exponent bytes, then modulus bytes) from the application folder and
     ''' encrypts sz with it. Block sizes of 64, 32, 16 and 5 characters are tried in turn, and the
     ''' first non-aj_46 result from PutFile is returned. If the key file cannot be read, the result
-    ''' is the aj_46 text too, which ProcessEmail reports as a failure.
+    ''' is CStr(False).
     ''' </summary>
     Private Function Encrypted(ByVal sz As String, ByVal szFileName As String) As String
 
@@ -921,7 +921,7 @@ exit_here:
             aFS.Read(RsP.Modulus, 0, RsP.Modulus.Length)
             aFS.Close()
         Catch ex As Exception
-            Encrypted = aj_44.aj_227("aj_46")
+            Encrypted = CStr(False)
             Exit Function
         End Try
         RS.ImportParameters(RsP)

@@ -564,7 +564,7 @@ Public Class clsTests_Active
             sqlCommandResources.CommandText = ResourceStrings.GetString("aj_579") '"select * from tblTests order by id desc"
             dr = sqlCommandResources.ExecuteReader()
             If dr.Read Then
-                tNodeChild = New TreeNode(dr(ResourceStrings.GetString("aj_462")).ToString) 'name, as the tree is filled and renamed
+                tNodeChild = New TreeNode(dr(ResourceStrings.GetString("aj_514")).ToString & ResourceStrings.GetString("aj_335") & dr(ResourceStrings.GetString("aj_467")).ToString) 'Protocol
                 tNodeChild.Tag = "A" & dr(ResourceStrings.GetString("aj_308")).ToString
                 tNode.Nodes.Add(tNodeChild)
                 tvParent.EndUpdate()
@@ -661,7 +661,7 @@ Public Class clsTests_Active
                 sqlCommandResources.CommandText = sSql
                 sqlCommandResources.ExecuteNonQuery()
 
-                sSql = ResourceStrings.GetString("aj_580") & ID '"delete tblTestNotify where testid = "
+                sSql = ResourceStrings.GetString("aj_363") & ID '"delete tblTestNotify where testid = "
                 sqlCommandResources.CommandText = sSql
                 sqlCommandResources.ExecuteNonQuery()
 
