@@ -9,8 +9,8 @@ Imports Xunit
 Imports quadeTro
 
 ' quadeTro's tests, contacts and servers (issue 7): Test now from the test editor (Aj_2544) with
-' the probes it builds, and the editor's schedule picker against the database. The other jobs of
-' the issue stop at SQL read from the empty string table.
+' the probes it builds, the editor's notify list, and its schedule picker against the database. The
+' other jobs of the issue stop at SQL read from the empty string table.
 Public Class QuadetroTestsTests
 
     Private Shared Function Ctl(Of T As Control)(ByVal f As Form, ByVal name As String) As T
@@ -114,6 +114,26 @@ Public Class QuadetroTestsTests
         Dim q As New Aj_3086(0) With {.Server = "127.0.0.1", .Port = CType(l.LocalEndpoint, IPEndPoint).Port, .MaxWaitTime = 2000, .LogonID = "", .Password = "", .ToAddress = "", .MsgText = ""}
         Assert.True(RunProbe(q, New List(Of String)))
         l.Stop()
+    End Sub
+
+    <Fact>
+    Public Sub NotifyTab_MovesAContactOverWithItsBlankChannelsGreyed_AndBack()
+        Dim f As New Aj_2544(Nothing, Nothing, Nothing, 0)
+        Dim contacts As ListView = Ctl(Of ListView)(f, "lvContacts"), notify As ListView = Ctl(Of ListView)(f, "lvNotify")
+        ' Mono's ListView reports no selection before its window exists.
+        Dim h As IntPtr = contacts.Handle : h = notify.Handle
+        contacts.Items.Add(New ListViewItem({"Ann", "555-1234", "", "", "", "", "", "", "", "7"})).Selected = True
+        Run(f, "cmdAdd_Click", f, EventArgs.Empty)
+        Assert.Equal(1, notify.Items.Count)
+        Assert.Empty(contacts.Items)
+        Dim row As ListViewItem = notify.Items(0)
+        Assert.Equal("7", row.Tag)
+        Assert.NotEqual(Drawing.Color.LightGray, row.SubItems(1).ForeColor)
+        Assert.Equal(Drawing.Color.LightGray, row.SubItems(2).ForeColor)
+        row.Selected = True
+        Run(f, "cmdRemove_Click", f, EventArgs.Empty)
+        Assert.Empty(notify.Items)
+        Assert.Equal({"Ann", "", "", "", "", "", "", "", "", "7"}, contacts.Items(0).SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(c) c.Text).ToArray)
     End Sub
 
     <Fact>
