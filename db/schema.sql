@@ -35,5 +35,5 @@ CREATE TABLE Schedules (SchedulesPK INTEGER PRIMARY KEY AUTOINCREMENT, SchedName
   ReadOnly BOOLEAN, Holiday BOOLEAN, IdxMap TEXT);
 -- 002_quadeTro: Holiday.vb, Aj_48.vb
 CREATE TABLE tblHoliday (ID INTEGER PRIMARY KEY AUTOINCREMENT, Holiday DATETIME);
-CREATE TABLE wksource (wksourceid INTEGER PRIMARY KEY AUTOINCREMENT, wksrctypeid TEXT, wksordate DATETIME);
+CREATE TABLE wksource (wksourceid INTEGER PRIMARY KEY AUTOINCREMENT, Evthid INTEGER, wksrctypeid TEXT, wksordate DATETIME);
 CREATE TABLE wksourcehistory (wksourceid INTEGER PRIMARY KEY AUTOINCREMENT, wksrctypeid TEXT, wksordate DATETIME);

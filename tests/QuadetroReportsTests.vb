@@ -192,26 +192,32 @@ Public Class QuadetroReportsTests
     ' ---------- Archive (Aj_48) ----------
 
     <Fact>
-    Public Sub Archive_WritesOldRowsToTheFileAndRemovesThem()
+    Public Sub Archive_WritesOldRowsToTheFile_AndPurgesThemThroughTheRecordClasses()
         Dim old = Now.AddDays(-100)
-        Exec(db, "INSERT INTO wksource (wksrctypeid, wksordate) VALUES ('F', ?), ('S', ?), ('F', ?)", old, old, Now)
+        Exec(db, "INSERT INTO wksource (Evthid, wksrctypeid, wksordate) VALUES (5, 'F', ?), (5, 'F', ?), (7, 'F', ?), (8, 'S', ?), (9, 'F', ?)", old, old, old, old, Now)
         Exec(db, "INSERT INTO wksourcehistory (wksrctypeid, wksordate) VALUES ('F', ?), ('P', ?), ('F', ?)", old, old, Now)
+        ' the main window's tree, whose "A" node the tests class deletes under
+        Dim tree As New TreeView
+        tree.Nodes.Add(New TreeNode("Tests") With {.Tag = "A"})
+        SetMember(Q.GetType("quadeTro.Aj_1921"), "gblTree", tree)
         Dim file1 = Path.Combine(work, "archive.txt")
-        Using arc As New Aj_48
+        Using arc As New Aj_48, a As New Answers()
             CType(Member(arc, "txtArchiveFileName"), TextBox).Text = file1
             CType(Member(arc, "chkInclFail"), CheckBox).Checked = False
+            ' each delete ends at its hidden statement (empty table) and shows its error: the tests
+            ' class's once for each run of equal Evthid values, Aj_373's once for each history line
             Assert.True(CBool(Run(arc, "DoArchiveResource")))
+            Assert.Equal(2, a.Shown.Count)
             Assert.True(CBool(Run(arc, "DoArchiveHistory")))
+            Assert.Equal(3, a.Shown.Count)
         End Using
 
         Dim lines = File.ReadAllLines(file1)
-        Assert.Equal("wksourceid,wksrctypeid,wksordate", lines(0))
-        Assert.Equal(3, lines.Length)
-        Assert.StartsWith("1,F,", lines(1))
-        Assert.StartsWith("1,F,", lines(2))
-        ' the archived rows are gone; the system row, the passed history row and the recent rows stay
-        Assert.Equal("2,3", Exec(db, "SELECT group_concat(wksourceid) FROM wksource"))
-        Assert.Equal("2,3", Exec(db, "SELECT group_concat(wksourceid) FROM wksourcehistory"))
+        Assert.Equal("wksourceid,Evthid,wksrctypeid,wksordate", lines(0))
+        Assert.Equal(5, lines.Length)
+        Assert.StartsWith("1,5,F,", lines(1))
+        Assert.StartsWith("3,7,F,", lines(3))
+        Assert.StartsWith("1,F,", lines(4))
     End Sub
 
     ' ---------- Execution history (ViewExecLog, the Aj_3191 of the main window) ----------

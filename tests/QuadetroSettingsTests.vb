@@ -132,7 +132,7 @@ Public Class QuadetroSettingsTests
     End Sub
 
     <Fact>
-    Public Sub HolidayCalendar_TogglesDates_InDateOrder_AndSaveRewritesTheTable()
+    Public Sub HolidayCalendar_TogglesDates_InTextOrder_AndSaveRewritesTheTable()
         Dim db As String = NewDb()
         Exec(db, "INSERT INTO tblHoliday (Holiday) VALUES ('2020-01-01')")
         Using f As Holiday = Show(New Holiday)
@@ -141,7 +141,7 @@ Public Class QuadetroSettingsTests
             For Each d As Date In {#1/5/2031#, #12/25/2030#, #1/1/2020#, #7/4/2030#, #7/4/2030#}
                 Run(f, "calHoliday_DateSelected", cal, New DateRangeEventArgs(d, d))
             Next
-            Assert.Equal({"2030-12-25", "2031-01-05"}, list.Items.Cast(Of String)())
+            Assert.Equal({"01/05/2031", "12/25/2030"}, list.Items.Cast(Of String)())
             Assert.Equal(2, cal.BoldedDates.Count(Function(d) d <> Date.MinValue))
             Assert.True(Run(f, "SaveDates"))
         End Using

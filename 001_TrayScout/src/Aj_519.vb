@@ -460,7 +460,6 @@ Public Class Aj_519
                 strX = ControlChars.CrLf & Mid(strTmp, 1, 3) & aj_44.aj_227("aj_361")
                 Do While InStr(strTmp, strX) = 0
                     countX = s.Receive(c, 4096, SocketFlags.None)
-                    If countX = 0 Then Exit Do
                     strTmp = strTmp & Left(New String(ASCII.GetChars(c)), countX)
                 Loop
             End If

@@ -188,9 +188,9 @@ Public Class Aj_1568
         mStatus = CChar(vbNullChar)
         p = New Aj_378
         p.Aj_309(Me.ProxyID)
-        ' A proxy record whose Addr is empty means no proxy, and the host in Server is
+        ' A proxy record whose Addr is vbNullChar means no proxy, and the host in Server is
         ' resolved instead.
-        If p.Addr <> "" Then UseProxy = True
+        If p.Addr <> vbNullChar Then UseProxy = True
         Dim IPHE As System.Net.IPHostEntry
         If UseProxy Then
             If Verbose = True Then Call Lg("Resolving " & p.Addr)

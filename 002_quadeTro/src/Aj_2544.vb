@@ -553,7 +553,6 @@ Public Class Aj_2544
             cellWid = PtR.X + lvNotify.Columns(cellNo).Width
             While cellWid < e.X
                 cellNo += 1
-                If cellNo >= lvNotify.Columns.Count Then Exit Sub
                 cellWid = cellWid + lvNotify.Columns(cellNo).Width
             End While
             ' you have to translate index->column number ala subitems index->columns collum index 

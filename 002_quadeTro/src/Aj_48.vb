@@ -223,6 +223,8 @@ Public Class Aj_48
 
     Private Function PurgeTestRecords() As Boolean
 
+        Dim cLast As Integer = 0
+        Dim objTstEvt As New clsTests_Active(Aj_1921.gblTree, "A")
         Dim rtfs As IO.StreamReader
 
         Try
@@ -240,11 +242,17 @@ Public Class Aj_48
 
             For i As Integer = 0 To Me.ResTestPurged - 1
                 szLine = rtfs.ReadLine()
-                ' With a limit of cID + 2, Split keeps the wanted column whole and lumps the
-                ' rest into the last element, e.g. cID = 2 on "a,b,7,x,y" gives a, b, 7,
+                ' With a limit of cTest + 2, Split keeps the wanted column whole and lumps the
+                ' rest into the last element, e.g. cTest = 2 on "a,b,7,x,y" gives a, b, 7,
                 ' "x,y".
-                acols = Split(szLine, ",", cID + 2, CompareMethod.Text)
-                DeleteArchivedRow("wksource", Val(acols(cID)))
+                acols = Split(szLine, ",", cTest + 2, CompareMethod.Text)
+                ' DeleteTest is called only when the Evthid changes from the previous line, so
+                ' consecutive rows with the same id are passed once; Val gives 0 for text that
+                ' is not a number.
+                If Val(acols(cTest)) <> cLast Then
+                    objTstEvt.DeleteTest(Val(acols(cTest)))
+                    cLast = Val(acols(cTest))
+                End If
                 Me.IncPBar((Me.ResTestPurged + (i + 1)) \ 2)
             Next
 
@@ -325,6 +333,7 @@ Public Class Aj_48
     End Function
     Private Function PurgeHistoryRecords() As Boolean
 
+        Dim objTstEvt As New Aj_373
         Dim rtfs As IO.StreamReader
 
         Try
@@ -350,7 +359,7 @@ Public Class Aj_48
             For i1 As Integer = i To Me.RecsOut - 1
                 szLine = rtfs.ReadLine
                 acols = Split(szLine, ",", cID + 2, CompareMethod.Text)
-                DeleteArchivedRow("wksourcehistory", Val(acols(cID)))
+                objTstEvt.Delete(Val(acols(cID)))
                 Me.IncPBar((Me.ResTestPurged + Me.RecsOut + (i1 + 1)) \ 2)
             Next
 
@@ -362,22 +371,6 @@ Public Class Aj_48
             Me.fs.Close()
         End Try
     End Function
-    ''' <summary>
-    ''' Deletes the archived row whose wksourceid is ID from szTable, so each exported row is
-    ''' removed once.
-    ''' </summary>
-    Private Sub DeleteArchivedRow(ByVal szTable As String, ByVal ID As Integer)
-        If Not RegTools.OpenDB(Me.conn) Then Exit Sub
-        Try
-            Me.sqlCommand.CommandText = "delete from " & szTable & " where wksourceid = ?"
-            Me.sqlCommand.Connection = Me.conn
-            Me.sqlCommand.Parameters.Clear()
-            Me.sqlCommand.Parameters.Add("wksourceid", OleDb.OleDbType.Integer).Value = ID
-            Me.sqlCommand.ExecuteNonQuery()
-        Finally
-            RegTools.CloseDB(Me.conn)
-        End Try
-    End Sub
     Private Function ExportRecord(ByVal dr As OleDb.OleDbDataReader) As Boolean
 
         Dim output As String = ""

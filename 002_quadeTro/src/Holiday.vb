@@ -78,8 +78,8 @@ Public Class Holiday
         lstHoliday.Sorted = False
         lstHoliday.Items.Clear()
         Do While reader.Read()
-            ' yyyy-MM-dd is the text form that DateSelected compares against when toggling a date.
-            sHoliday = Format(reader.Item("Holiday"), "yyyy-MM-dd")
+            ' MM/dd/yyyy is the text form that DateSelected compares against when toggling a date.
+            sHoliday = Format(reader.Item("Holiday"), "MM/dd/yyyy")
             lstHoliday.Items.Add(sHoliday)
             cntrHols += 1
             ' The counter rises before the ReDim, so dates fill slots 1 through n and slot 0 stays
@@ -109,7 +109,7 @@ Public Class Holiday
 
         ' Only e.Start is used, so a multi-day drag toggles just its first day: a listed date is
         ' removed, any other is added.
-        strHoliday = Format(e.Start, "yyyy-MM-dd")
+        strHoliday = Format(e.Start, "MM/dd/yyyy")
         For idxHoliday = 0 To lstHoliday.Items.Count - 1
             If strHoliday = lstHoliday.Items(idxHoliday).ToString Then
                 fndHoliday = True

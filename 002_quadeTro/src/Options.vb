@@ -842,7 +842,9 @@ Public Class Options
 
         Dim lRetCode As Long = NativeMethods.GetDesktopWindow()
         Dim szCommand As String = "Notepad.exe"
+        Dim szCommand2 As String = "c:\obneto\pubs-arch.asp"
         Dim szPath As Object
+        Dim vwStyle As Object
 
 
         'Get the command file; check if user specified a file (except for default dir path value)
@@ -861,6 +863,8 @@ Public Class Options
         End If
 
         'Try to open using the user specified .txt file
+        vwStyle = 0
+        vwStyle = "notepad" & Chr(0)
         RunShellExecute("open", szCommand, szPath, vbNullString, 1)
 
     End Sub
