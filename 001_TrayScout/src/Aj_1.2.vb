@@ -1,6 +1,6 @@
 Imports Microsoft.Win32
 Imports System.IO
-Public Class Aj_1
+Partial Public Class Aj_1
 
   Public Sub New()
     MyBase.New()
