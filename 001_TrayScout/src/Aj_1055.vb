@@ -246,10 +246,10 @@ Public Class Aj_1055
         Finally
             Try
                 s.Shutdown(Net.Sockets.SocketShutdown.Both)
-                s.Close()
             Catch ex As Exception
                 ' we can do nothing here for now
             End Try
+            s.Close()
         End Try
         If mStatus = "P" Then
             Return True
@@ -282,6 +282,8 @@ Public Class Aj_1055
                 End If
                 Return (False)
             End If
+        Else
+            Return (False)
         End If
 
         Return (True)
