@@ -142,6 +142,7 @@ Public Class Aj_1060
             Return True
         Catch ex As Exception
             ErrMsg = ex.Message
+            If Not s Is Nothing Then s.Close()
             Aj_95.Aj_392(aj_44.aj_227("aj_1086") & MailTo & aj_44.aj_227("aj_1069") & ex.Message, aj_44.aj_227("aj_1088"))
             Return False
         End Try
