@@ -319,7 +319,7 @@ Public Class Aj_1144
             If Trim(ToAddress) <> "" Then ' Send a test email
 
                 ' Change email from
-                If Not SendCommand("MAIL FROM: <" & FromAddress, s) Then
+                If Not SendCommand("MAIL FROM: <" & FromAddress & ">", s) Then
                     mStatus = "F"
                     GoTo skip
                 End If
@@ -334,7 +334,7 @@ Public Class Aj_1144
                     GoTo skip
                 End If
 
-                If Not SendCommand("RCPT TO: <" & ToAddress, s) Then
+                If Not SendCommand("RCPT TO: <" & ToAddress & ">", s) Then
                     mStatus = "F"
                     GoTo skip
                 End If
@@ -353,7 +353,7 @@ Public Class Aj_1144
                     GoTo skip
                 End If
 
-                If Not ValidResponse("HELO", s) Then
+                If Not ValidResponse("354", s) Then
                     mStatus = "F"
                     mLogMsgs.Add("Server failed to accept start of data command")
                     If Verbose Then
@@ -437,12 +437,11 @@ skip:
     End Function
 
     ''' <summary>
-    ''' "HELO " plus CRLF gets another CRLF added in SendCommand, so the server receives HELO
-    ''' followed by a blank line. A 250 reply is required.
+    ''' HELO with the local host name gets CRLF added in SendCommand. A 250 reply is required.
     ''' </summary>
     Private Function StdSMTP(ByVal s As Sockets.Socket) As Boolean
 
-        If Not SendCommand("HELO " & vbCrLf, s) Then
+        If Not SendCommand("HELO " & Dns.GetHostName(), s) Then
             mStatus = "F"
             mLogMsgs.Add("Server failed to accept standard SMTP command")
             If Verbose Then
@@ -452,6 +451,7 @@ skip:
         End If
 
         If Not ValidResponse("250", s) Then ' Error
+            mStatus = "F"
             mLogMsgs.Add("Server failed to acknowledge standard command")
             If Verbose Then
                 Lg("Server failed to acknowledge standard command")
@@ -464,35 +464,14 @@ skip:
     End Function
 
     ''' <summary>
-    ''' The expected codes, in order, are 250 after AUTH LOGIN, 334 after HELO, 334 after the user
+    ''' The expected codes, in order, are 250 after EHLO, 334 after AUTH LOGIN, 334 after the user
     ''' name and 235 after the password. The user name and password are trimmed and passed through
     ''' Aj_460. The password is sent with bHide, so it never appears in the logs.
     ''' </summary>
     Private Function AuthSMTP(ByVal s As Sockets.Socket) As Boolean
 
         Dim error_msg As String
-        If Not SendCommand("AUTH LOGIN ", s) Then
-            mStatus = "F"
-            error_msg = "server failed to accept authentication string"
-            mLogMsgs.Add(error_msg)
-            If Verbose Then
-                Lg(error_msg)
-            End If
-            Return False
-        End If
-
-        If Not ValidResponse("250", s) Then ' Error
-            error_msg = "Server failed to acknowledge standard command"
-            mLogMsgs.Add(error_msg)
-            If Verbose Then
-                Lg(error_msg)
-            End If
-            Return False
-        End If
-
-        ' Some SMTP servers are very picky about the end of line characters they send with the HELO
-        ' Without the 2nd line terminator some servers (like MessageSave) fail
-        If Not SendCommand("HELO " & vbCrLf, s) Then
+        If Not SendCommand("EHLO " & Dns.GetHostName(), s) Then
             mStatus = "F"
             error_msg = "server failed to accept LOGON command (HELO)"
             mLogMsgs.Add(error_msg)
@@ -502,7 +481,29 @@ skip:
             Return False
         End If
 
+        If Not ValidResponse("250", s) Then ' Error
+            mStatus = "F"
+            error_msg = "Server failed to acknowledge standard command"
+            mLogMsgs.Add(error_msg)
+            If Verbose Then
+                Lg(error_msg)
+            End If
+            Return False
+        End If
+
+        ' Request the LOGIN authentication mechanism after the greeting
+        If Not SendCommand("AUTH LOGIN", s) Then
+            mStatus = "F"
+            error_msg = "server failed to accept authentication string"
+            mLogMsgs.Add(error_msg)
+            If Verbose Then
+                Lg(error_msg)
+            End If
+            Return False
+        End If
+
         If Not ValidResponse("334", s) Then ' Error
+            mStatus = "F"
             error_msg = "Server failed to acknowledge standard command"
             mLogMsgs.Add(error_msg)
             If Verbose Then
@@ -523,6 +524,7 @@ skip:
         End If
 
         If Not ValidResponse("334", s) Then ' Error
+            mStatus = "F"
             error_msg = "server failed to respond with LOGON ID. Check logon id to be used in sending email."
             mLogMsgs.Add(error_msg)
             If Verbose Then
@@ -543,6 +545,7 @@ skip:
         End If
 
         If Not ValidResponse("235", s) Then
+            mStatus = "F"
             error_msg = "server failed to respond with LOGON ID. Check logon id to be used in sending email."
             mLogMsgs.Add(error_msg)
             If Verbose Then
@@ -580,6 +583,7 @@ skip:
                     ' If the position is 0, then the szCont string is not in the szTemp string.
                     ' We will continue reading from the buffer until the search return > 0
                     cBytes = s.Receive(Buffer, Buffer.Length, Sockets.SocketFlags.None)
+                    If cBytes = 0 Then Exit Do
                     szTemp = szTemp & Left$(System.Text.Encoding.ASCII.GetChars(Buffer), cBytes)
                 Loop
             End If
@@ -656,6 +660,7 @@ skip:
     ''' </summary>
     Private Function SendMain(ByVal szMsg As String, ByVal s As Sockets.Socket) As Boolean
 
+        szMsg = Replace(szMsg, vbLf & ".", vbLf & "..")
         szMsg = szMsg & vbCrLf & "."
         Return SendCommand(szMsg, s)
 
