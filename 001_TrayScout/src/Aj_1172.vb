@@ -83,8 +83,9 @@ Public Class Aj_1172
                     ' Load the test case since we may have already updated it
                     tWrk = New Aj_971()
                     ' A row is queued only when both Aj_61, given the row's id, and Aj_1025 return
-                    ' True. A non-numeric id throws and ends the loop, leaving the later rows for
-                    ' a later call.
+                    ' True. A row that throws is logged and skipped, and the later rows are still
+                    ' processed.
+                    Try
                     If tWrk.Aj_61(CInt(CLng(mdrHstEvents("aj_administration_id").ToString))) = True Then
 
                         If (tWrk.Aj_1025()) Then        ' *** Must close the connection here or will create a connection loop
@@ -103,6 +104,9 @@ Public Class Aj_1172
                             ' *************** END SHARED RESOURCE **************
                         End If
                     End If
+                    Catch excpRow As Exception
+                        Aj_840.Aj_854("Error processing task for test case " & tWrk.TestName & " due to error: " & excpRow.Message, PutMsgTypes.gblCriticalError, 0)
+                    End Try
                 Loop
                 mdrHstEvents.Close()
 
