@@ -41,12 +41,13 @@ Public Class Aj_50
         sqlcommand.Connection = conn
         Dim DBProfRdr As OleDbDataReader
         DBProfRdr = sqlcommand.ExecuteReader
+        Try
 
 
         'SQL Local DB
         If DBProfRdr.Read Then
             Me.Status = True
-            ID = CInt((DBProfRdr.Item(aj_44.aj_227("aj_64")).ToString))
+            Me.ID = CInt((DBProfRdr.Item(aj_44.aj_227("aj_64")).ToString))
             Me.Name = DBProfRdr.Item(aj_44.aj_227("aj_65")).ToString
             Me.Addr = DBProfRdr.Item(aj_44.aj_227("aj_67")).ToString
             Me.Login = DBProfRdr.Item(aj_44.aj_227("aj_68")).ToString
@@ -57,7 +58,7 @@ Public Class Aj_50
         Else
             ' With no row every field is reset, so nothing from an earlier lookup survives.
             Me.Status = False
-            ID = 0
+            Me.ID = 0
             Me.Name = aj_44.aj_227("aj_48")
             Me.Addr = aj_44.aj_227("aj_48")
             Me.Login = aj_44.aj_227("aj_48")
@@ -65,10 +66,13 @@ Public Class Aj_50
             Me.Port = 0
             Me.Script = aj_44.aj_227("aj_48")
         End If
-        DBProfRdr.Close()
+        Finally
+            DBProfRdr.Close()
 
-        ' clean up
-        Aj_95.Aj_358(conn)
+            ' clean up
+            Aj_95.Aj_358(conn)
+        End Try
+        Return Me.ID
     End Function
 
     ' get User id by name
