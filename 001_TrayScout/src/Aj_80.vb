@@ -24,6 +24,7 @@ Public Class Aj_80
         ' set up the parameters directly
         '---------------------------------------------------------
         Aj_95.Aj_330(conn)
+        Try
 
         ' Every statement starts with the aj_83 fragment; stStart then adds an aj_84 to aj_86 part
         ' holding the current time, before the status, time and aj_91 ending that all three
@@ -48,7 +49,9 @@ Public Class Aj_80
         sqlCommand.Connection = conn
         sqlCommand.ExecuteNonQuery()
 
-        Aj_95.Aj_358(conn)
+        Finally
+            Aj_95.Aj_358(conn)
+        End Try
     End Sub
 
     ''' <summary>
@@ -61,6 +64,7 @@ Public Class Aj_80
         ' set up the parameters directly
         '---------------------------------------------------------
         Aj_95.Aj_330(conn)
+        Try
 
         szSQL = aj_44.aj_227("aj_83")
 
@@ -74,7 +78,9 @@ Public Class Aj_80
         sqlCommand.Connection = conn
         sqlCommand.ExecuteNonQuery()
 
-        Aj_95.Aj_358(conn)
+        Finally
+            Aj_95.Aj_358(conn)
+        End Try
     End Sub
     '---------------------------------------
     Public Sub stStop()
@@ -83,6 +89,7 @@ Public Class Aj_80
         ' set up the parameters directly
         '---------------------------------------------------------
         Aj_95.Aj_330(conn)
+        Try
 
         szSQL = aj_44.aj_227("aj_83")
 
@@ -102,6 +109,8 @@ Public Class Aj_80
         sqlCommand.Connection = conn
         sqlCommand.ExecuteNonQuery()
 
-        Aj_95.Aj_358(conn)
+        Finally
+            Aj_95.Aj_358(conn)
+        End Try
     End Sub
 End Class
