@@ -66,6 +66,7 @@ Module Aj_95
     ' for crc32 calc
     Private bCRC32NeedsInitialization As Boolean = True
     Private Crc32Table(255) As Int32
+    Private mLogLock As New Object
     Structure Aj_160
         Dim ID As Int64
         Dim Status As Boolean
@@ -165,10 +166,10 @@ Module Aj_95
         Public Declare Function Aj_261 Lib "kernel32" Alias "SetSystemTime" (ByRef lpSystemTime As Aj_225) As Integer
         Public Declare Function Aj_262 Lib "kernel32" Alias "GetTickCount" () As Integer
 
-        Public Declare Function Aj_264 Lib "User32" Alias "IsIconic" (ByRef hWnd As IntPtr) As Boolean
-        Public Declare Function Aj_265 Lib "User32" Alias "SetForegroundWindow" (ByRef hWnd As IntPtr) As Boolean
-        Public Declare Function Aj_266 Lib "User32" Alias "GetLastActivePopup" (ByRef hWnd As IntPtr) As IntPtr
-        Public Declare Function Aj_268 Lib "User32" Alias "ShowWindowAsync" (ByRef hWnd As IntPtr, ByRef nCmdShow As Integer) As Boolean
+        Public Declare Function Aj_264 Lib "User32" Alias "IsIconic" (ByVal hWnd As IntPtr) As Boolean
+        Public Declare Function Aj_265 Lib "User32" Alias "SetForegroundWindow" (ByVal hWnd As IntPtr) As Boolean
+        Public Declare Function Aj_266 Lib "User32" Alias "GetLastActivePopup" (ByVal hWnd As IntPtr) As IntPtr
+        Public Declare Function Aj_268 Lib "User32" Alias "ShowWindowAsync" (ByVal hWnd As IntPtr, ByVal nCmdShow As Integer) As Boolean
     End Class
 
 #Region " Function Aj_271"
@@ -437,7 +438,7 @@ Module Aj_95
                 .Connection = C
                 Dim sz As String
                 sz = "Update MonLog "
-                sz = sz + " Set lastloaded = " + CStr(True) + "'"
+                sz = sz + " Set lastloaded = " + CStr(True)
                 sz = sz + " where action = " + CStr(False) + ""
                 sz = sz + " and UID = " + CStr(1)
                 .CommandText = sz
@@ -467,7 +468,7 @@ Module Aj_95
                 .Connection = C
                 Dim sz As String
                 sz = "Update MonLog "
-                sz = sz + " Set lastloaded = " + CStr(True) + "'"
+                sz = sz + " Set lastloaded = " + CStr(True)
                 sz = sz + " where action = " + CStr(False) + ""
                 sz = sz + " and UID = " + CStr(1)
                 .CommandText = sz
@@ -604,7 +605,7 @@ Module Aj_95
 
         sFileName = Aj_375(g.AppPath) & "TrayScout.log"
 
-        SyncLock sFileName
+        SyncLock mLogLock
             Try
                 fs = New System.IO.FileStream(sFileName, System.IO.FileMode.Append, System.IO.FileAccess.Write)
                 sw = New System.IO.StreamWriter(fs)
@@ -744,6 +745,7 @@ Module Aj_95
         Dim iPort As Int16
         Dim ihe As System.Net.IPHostEntry
         Dim oProxy As Aj_50
+        Dim s As System.Net.Sockets.Socket
         Dim e As System.Exception
 
         If g.TSProxy > 0 Then
@@ -760,7 +762,7 @@ Module Aj_95
 
             ipe = New System.Net.IPEndPoint(ihe.AddressList(0), iPort)
 
-            Dim s As New System.Net.Sockets.Socket(System.Net.Sockets.AddressFamily.InterNetwork, _
+            s = New System.Net.Sockets.Socket(System.Net.Sockets.AddressFamily.InterNetwork, _
                                                 System.Net.Sockets.SocketType.Stream, _
                                                 System.Net.Sockets.ProtocolType.Tcp)
             s.SetSocketOption(System.Net.Sockets.SocketOptionLevel.Socket, System.Net.Sockets.SocketOptionName.ReceiveTimeout, Aj_147)
@@ -787,6 +789,8 @@ Module Aj_95
         Catch e
             Call aj_392("Could not set time using " + szServer + ". " + e.Message)
             Return False
+        Finally
+            If Not s Is Nothing Then s.Close()
         End Try
     End Function
 
@@ -802,6 +806,7 @@ Module Aj_95
         Dim sz As String
         Dim sz2 As String
         Dim sza() As Byte
+        Dim s As System.Net.Sockets.Socket
 
         Try
             ihe = System.Net.Dns.Resolve(p.Addr)    'passes in name minus http://
@@ -816,7 +821,7 @@ Module Aj_95
             sz = sz + vbCrLf        'end with a cr
             ipe = New System.Net.IPEndPoint(ihe.AddressList(0), iPort)
 
-            Dim s As New System.Net.Sockets.Socket(System.Net.Sockets.AddressFamily.InterNetwork, _
+            s = New System.Net.Sockets.Socket(System.Net.Sockets.AddressFamily.InterNetwork, _
                                                 System.Net.Sockets.SocketType.Stream, _
                                                 System.Net.Sockets.ProtocolType.Tcp)
             s.SetSocketOption(System.Net.Sockets.SocketOptionLevel.Socket, System.Net.Sockets.SocketOptionName.ReceiveTimeout, Aj_147)
@@ -834,6 +839,13 @@ Module Aj_95
             nStartTime = Aj_251.Aj_262
             nCount = s.Receive(buf, 1536, System.Net.Sockets.SocketFlags.None)
             sz2 = Microsoft.VisualBasic.Left(New String(System.Text.Encoding.ASCII.GetChars(buf)), nCount)
+            Dim nHdr As Integer = InStr(sz2, vbCrLf & vbCrLf)
+            If nHdr > 0 AndAlso nCount > nHdr + 3 Then
+                nCount = nCount - (nHdr + 3)
+                Array.Copy(buf, nHdr + 3, buf, 0, nCount)
+            ElseIf nHdr > 0 Then
+                nCount = s.Receive(buf, 1536, System.Net.Sockets.SocketFlags.None)
+            End If
             iTime = Aj_251.Aj_262 - nStartTime
             nWait = iTime \ 2
 
@@ -849,6 +861,8 @@ Module Aj_95
         Catch e As System.Exception
             Call aj_392("Could not set time using " + szServer + ". " + e.Message)
             Return False
+        Finally
+            If Not s Is Nothing Then s.Close()
         End Try
     End Function
 
@@ -866,7 +880,7 @@ Module Aj_95
         End If
         SecondsSince1970 = (Val(b(0).ToString) * 256 * 256 * 256) + (Val(b(1).ToString) * 256 * 256) + (Val(b(2).ToString) * 256) + Val(b(3).ToString)
         SecondsSince1970 += CDbl(NetWorkDelay / 1000)   ' Rough estimate of propagation delay
-        SecondsSince1970 = SecondsSince1970 - 2840140800#       'Convert to epoch Jan 1, 1970 00:00
+        SecondsSince1970 = SecondsSince1970 - 2208988800#       'Convert to epoch Jan 1, 1970 00:00
         sd = DateAdd(DateInterval.Second, SecondsSince1970, CDate("1/1/1970"))
 
         ts1.wYear = sd.Year
@@ -1112,7 +1126,7 @@ Module Aj_95
     End Function
 
 #Region "Function Aj_481  -- RunShellExecute"
-    Public Function Aj_481(ByVal szPath As String, Optional ByVal sTopic As String = "Open", Optional ByVal sParams As Object = 0, Optional ByVal sDirectory As Object = 0)
+    Public Function Aj_481(ByVal szPath As String, Optional ByVal sTopic As String = "Open", Optional ByVal sParams As Object = Nothing, Optional ByVal sDirectory As Object = Nothing)
         Dim liHandle As Int64
         liHandle = Aj_251.Aj_252()      'Getdesktopwindow
         RunShellExecute(sTopic, szPath, sParams, sDirectory, 1)
