@@ -49,9 +49,10 @@ Public Class TestTask
     Public Function Aj_61(ByVal lngID As Integer) As Boolean
 
 
-        Dim sqlReader As System.Data.OleDb.OleDbDataReader
+        Dim sqlReader As System.Data.OleDb.OleDbDataReader = Nothing
 
         Aj_95.Aj_327(connResources)
+        Try
         ' lngID is an Integer and is appended as digits, so no quoting is needed.
         sqlCommandResources.CommandText = aj_44.aj_227("aj_956") & lngID
         sqlCommandResources.Connection = connResources
@@ -183,10 +184,12 @@ Public Class TestTask
             fld30 = aj_44.aj_227("aj_48")
             Server = aj_44.aj_227("aj_48")
         End If
-        ' The reader is closed before the connection is handed back, because an open reader keeps
-        ' the connection busy.
-        sqlReader.Close()
-        Aj_95.Aj_345(connResources)
+        Finally
+            ' The reader is closed before the connection is handed back, because an open reader keeps
+            ' the connection busy.
+            If sqlReader IsNot Nothing Then sqlReader.Close()
+            Aj_95.Aj_345(connResources)
+        End Try
     End Function
 
     ''' <summary>
@@ -196,6 +199,7 @@ Public Class TestTask
         Dim sSQL As String
         Dim r As Long
         Aj_95.Aj_327(connResources)
+        Try
         sqlCommandResources.Connection = connResources
 
         sSQL = aj_44.aj_227("aj_1006")
@@ -207,7 +211,10 @@ Public Class TestTask
         sqlCommandResources.CommandText = sSQL
 
         r = sqlCommandResources.ExecuteNonQuery()
-        Aj_95.Aj_345(connResources)
+        Finally
+            Aj_95.Aj_345(connResources)
+        End Try
+        Return r
     End Function
 
     ''' <summary>
@@ -219,6 +226,7 @@ Public Class TestTask
         Dim r As Long
 
         Aj_95.Aj_327(connResources)
+        Try
         sqlCommandResources.Connection = connResources
 
         sSQL = aj_44.aj_227("aj_1006")
@@ -238,7 +246,9 @@ Public Class TestTask
         sqlCommandResources.CommandText = sSQL
 
         r = sqlCommandResources.ExecuteNonQuery()
-        Aj_95.Aj_345(connResources)
+        Finally
+            Aj_95.Aj_345(connResources)
+        End Try
         ' r is the count of rows changed and converts to Boolean, e.g. 1 gives True and 0 gives
         ' False.
         Return r
