@@ -396,6 +396,7 @@ Public Class AppGlobals
         cn = New OleDbConnection()
         cm = New OleDbCommand()
         OpenDatabase(cn)
+        On Error GoTo LoadFailed
 
         ' (Re)load registration info
         rsStr = GetText("aj_655")
@@ -424,8 +425,8 @@ Public Class AppGlobals
             mSerial = rs.Item(GetText("aj_662")).ToString
             mDBVersionID = rs.Item(GetText("aj_663")).ToString()
 
-            rs.Close()
         End If
+        rs.Close()
 
         ' From here on, a missing column or a failed conversion skips only that assignment, and
         ' the field keeps its earlier value. On the first load that value is 0 or Nothing, so the
@@ -481,6 +482,12 @@ Public Class AppGlobals
 
         ' Restores normal error raising, so errors after this point propagate to the caller again.
         On Error GoTo 0
+        Exit Sub
+
+LoadFailed:
+        If rs IsNot Nothing Then rs.Close()
+        CloseDatabase(cn)
+        Throw Err.GetException()
 
     End Sub
 
