@@ -258,8 +258,9 @@ Public Class Pop3Object
             ' status already set stands.
             Try
                 s.Shutdown(SocketShutdown.Both)
-                s.Close()
             Catch ex As Exception
+            Finally
+                s.Close()
             End Try
         End Try
         ' Every path that reaches here has set mStatus during this run, so only "P" yields True.
@@ -316,7 +317,7 @@ Public Class Pop3Object
                 Lg("Error source:" & ex.Source.ToString)
                 Lg("Error Message:" & ex.Message.ToString)
             End If
-            mLogMsgs.Add("Error making send:" & szCmd)
+            mLogMsgs.Add("Error making send:" & Ck4Password(szCmd))
             Return False
         End Try
         Return True
