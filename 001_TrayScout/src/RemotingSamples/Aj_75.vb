@@ -11,7 +11,7 @@ Namespace RemotingSamples
     ''' <summary>
     ''' As a MarshalByRefObject it is reached by remoting callers through a proxy.
     ''' </summary>
-    Public Class Aj_75 : Inherits MarshalByRefObject
+    Partial Public Class Aj_75 : Inherits MarshalByRefObject
 
         Public Function Aj_76() As Boolean
         End Function
