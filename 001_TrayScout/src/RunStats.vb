@@ -23,6 +23,10 @@ Public Class RunStats
         t.Start()
 
     End Sub
+    Private Sub RunStat_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
+        t.Stop()
+        RemoveHandler t.Tick, AddressOf TimerEventProcessor
+    End Sub
     ''' <summary>
     ''' Shows shared counters from Aj_840 and Aj_95 as text; called on load, by the Refresh button
     ''' and on each timer tick.
