@@ -260,13 +260,14 @@ Partial Public Class ScoutTrayForm
 
     ''' <summary>
     ''' Any status other than Running, including Abend, takes the stopped branch with the yellow
-    ''' icon. Both branches make menu item 2 the default and clear item 3.
+    ''' icon. The running branch makes menu item 3 the default and clears item 2; the stopped
+    ''' branch makes item 2 the default and clears item 3.
     ''' </summary>
     Private Sub StatusChange(ByVal s As Object, ByVal e As StatusChangeEventArgs)
 
         If e.Status = ServiceStatus.Running Then
-            CType(NotifyIcon.ContextMenu, Menu).MenuItems(2).DefaultItem = True
-            CType(NotifyIcon.ContextMenu, Menu).MenuItems(3).DefaultItem = False
+            CType(NotifyIcon.ContextMenu, Menu).MenuItems(2).DefaultItem = False
+            CType(NotifyIcon.ContextMenu, Menu).MenuItems(3).DefaultItem = True
 
 
             Me.NotifyIcon.Icon = icoGreen
