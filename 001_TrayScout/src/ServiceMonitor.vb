@@ -37,8 +37,8 @@ Public Class ServiceMonitor
     End Sub
 
     Protected Overridable Sub OnStatusChange(ByVal s As Boolean)
-        Dim e As New System.EventArgs
-        RaiseEvent StatusChange(Me, CType(e, StatusChangeEventArgs))
+        Dim e As New StatusChangeEventArgs(IIf(s, ServiceStatus.Stopped, ServiceStatus.Running))
+        RaiseEvent StatusChange(Me, e)
     End Sub
 
 
