@@ -30,7 +30,12 @@ Public Class TestWorker
                     ' is what sends the worker to wait on TaskQueued below.
                     ct = MonitorService.TaskQueue.Dequeue()
                 End SyncLock
-                ProcessTask(ct)
+                Try
+                    ProcessTask(ct)
+                Catch ex As Exception When Not TypeOf ex Is ThreadInterruptedException
+                    Running = False
+                    Common.LogError(ex.Message, ResourceText.GetText("aj_886"))
+                End Try
             Catch f As ThreadInterruptedException
                 Exit Do 'stop was called
             Catch e As InvalidOperationException
@@ -176,7 +181,7 @@ Public Class TestWorker
             docStr = ResourceText.GetText("aj_877") & ResourceText.GetText("aj_878")
             docStr += ResourceText.GetText("aj_879") & CStr(nT.rID) & ResourceText.GetText("aj_88") & Common.SqlQuote(nT.Server.ToString) & ResourceText.GetText("aj_880") & Common.SqlQuote(nT.Protocol.ToString) & ResourceText.GetText("aj_880") & CStr(nT.Attempts) & ResourceText.GetText("aj_881") & SQLDateString & ResourceText.GetText("aj_85") & Common.SqlQuote(CStr(tstObj.Status)) & ResourceText.GetText("aj_88") & CStr(tstObj.ElapsedTime) & ResourceText.GetText("aj_88") & Common.SqlQuote(sMsg) & ResourceText.GetText("aj_88") & Common.SqlQuote(tstObj.rData) & ResourceText.GetText("aj_882")
             sqlCommandResources.CommandText = docStr
-            PutLogMsg = sqlCommandResources.ExecuteNonQuery()
+            sqlCommandResources.ExecuteNonQuery()
             docStr = ResourceText.GetText("aj_883") & CStr(nT.rID) & ResourceText.GetText("aj_884") & SQLDateString & ResourceText.GetText("aj_353")
             sqlCommandResources.CommandText = docStr
             ' The return value is the id of the new log row, not a row count. It stays 0 when
