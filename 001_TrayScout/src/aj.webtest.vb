@@ -69,7 +69,7 @@ Public Class Aj_713 : Implements Aj_533
     Public ProxyID As Integer
 
     ''' <summary>
-    ''' Set to True once Aj_50 reports a non-empty proxy address and not reset here; Normalize also
+    ''' Set on each GetPage call from whether Aj_50 reports a non-empty proxy address; Normalize also
     ''' reads it, so it must be set before the request is built.
     ''' </summary>
     Private UseProxy As Boolean = False
@@ -216,7 +216,7 @@ Public Class Aj_713 : Implements Aj_533
         ' time.
         p = New Aj_50
         p.Aj_61(ProxyID)
-        If p.Addr <> G_NULLSTRING Then UseProxy = True
+        UseProxy = (p.Addr <> G_NULLSTRING)
 
         If UseProxy Then
             If Verbose Then Lg("Resolving proxy server: " & p.Addr)
@@ -318,7 +318,7 @@ Public Class Aj_713 : Implements Aj_533
                 GetHTTPResponse(slocal)
                 ' This is a string comparison, so with MaxReturnCode "399" a status of "404" fails
                 ' because "4" sorts after "3".
-                If H.Status > MaxReturnCode Then
+                If H.Status = G_NULLSTRING OrElse H.Status > MaxReturnCode Then
                     mStatus = "F"
                     mLogMsgs.Add("Test Failed: Invalid status = " & H.Status)
                     If Verbose Then Lg("Test Failed: Invalid status.")
@@ -347,9 +347,9 @@ Public Class Aj_713 : Implements Aj_533
             ' result set above is kept.
             Try
                 slocal.Shutdown(SocketShutdown.Both)
-                slocal.Close()
             Catch IgnoreException As Exception
             End Try
+            slocal.Close()
         End Try
 
 ExitFunction:
@@ -552,7 +552,7 @@ ExitFunction:
         szMsg = ReplSpecialChars(szMsg)
 
         szExtra = G_NULLSTRING
-        If LogonID.Trim() <> G_NULLSTRING Then
+        If Trim(LogonID) <> G_NULLSTRING Then
             szExtra = G_CRLF & _
                     aj_44.aj_227("aj_759") & _
                     Aj_95.Aj_460(LogonID.Trim() & COL & Password.Trim())
@@ -675,9 +675,11 @@ ExitFunction:
                 If nPos = 0 Then
                     Return G_NULLSTRING
                 Else
-                    ' Starts just past the colon and takes as many characters as the position of
-                    ' the next CRLF in the rest of the text, then trims the spaces.
-                    Return Trim(Mid(szHead, nPos + Len(szHKey) + 1, InStr(Mid(szHead, nPos + Len(szHKey) + 1), G_CRLF)))
+                    ' Starts just past the colon and takes the rest of the text up to the next
+                    ' CRLF, or to the end when there is none, then trims the spaces.
+                    Dim szRest As String = Mid(szHead, nPos + Len(szHKey) + 1)
+                    If InStr(szRest, G_CRLF) > 0 Then szRest = Left(szRest, InStr(szRest, G_CRLF) - 1)
+                    Return Trim(szRest)
                 End If
         End Select
 
