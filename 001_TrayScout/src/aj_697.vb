@@ -199,7 +199,7 @@ Public Class Aj_697
         p = New Aj_50
         p.Aj_61(ProxyID)
 
-        If p.Addr <> aj_44.aj_227("aj_48") Then UseProxy = True
+        UseProxy = (p.Addr <> aj_44.aj_227("aj_48"))
 
         If UseProxy Then
             If Verbose Then Lg(aj_44.aj_227("aj_719") & p.Addr)
@@ -306,7 +306,7 @@ Public Class Aj_697
 
                 ' compare the status line to the max return code
                 ' any code equivalent or below max return code indicates success.
-                If H.Status > MaxReturnCode Then
+                If String.IsNullOrEmpty(H.Status) OrElse H.Status > MaxReturnCode Then
                     mStatus = "F"c
                     mLogMsgs.Add(aj_44.aj_227("aj_729") & H.Status)
                     If Verbose Then Lg(aj_44.aj_227("aj_730"))
@@ -342,8 +342,11 @@ Public Class Aj_697
             ' already recorded.
             Try
                 s.Shutdown(SocketShutdown.Both)
-                s.Close()
             Catch oEx2 As Exception
+            End Try
+            Try
+                s.Close()
+            Catch oEx3 As Exception
             End Try
         End Try
 
@@ -657,7 +660,7 @@ Public Class Aj_697
                 If iBreak = Nothing Then
                     ExtractHeaderData = aj_44.aj_227("aj_48")
                 Else
-                    ExtractHeaderData = Trim(Mid(szHead, iBreak + Len(uctemp) + 1, InStr(Mid(szHead, iBreak + Len(uctemp) + 1), vbCrLf)))
+                    ExtractHeaderData = Trim(Mid(szHead, iBreak + Len(uctemp) + 1, InStr(Mid(szHead, iBreak + Len(uctemp) + 1) & vbCrLf, vbCrLf) - 1))
                 End If
         End Select
 
