@@ -349,6 +349,8 @@ Public Class Aj_788
         If p.Addr <> "" Then
             '  use proxy
             UseProxy = True
+        Else
+            UseProxy = False
         End If
         '
         Dim hst As IPHostEntry
@@ -460,12 +462,12 @@ Public Class Aj_788
         Finally
             ' Shut down the socket... the current connection is complete.
             Try
-                ' Shutdown can throw when Connect never succeeded, so both calls are wrapped and
-                ' errors ignored; the socket only tests reachability and is always closed here.
+                ' Shutdown can throw when Connect never succeeded, so it is wrapped and its
+                ' error ignored; the socket only tests reachability and is always closed here.
                 sock.Shutdown(Net.Sockets.SocketShutdown.Both)
-                sock.Close()
             Catch e As Exception
             End Try
+            sock.Close()
         End Try
         '
         '  set to failed & test for connect
@@ -512,8 +514,8 @@ Public Class Aj_788
             Dim myProxy As System.Net.WebProxy
             Dim myCacheP As CredentialCache
 
-            ' The proxy is always addressed over plain http at p.Addr and p.Port, while its
-            ' credentials are keyed by the host without the port.
+            ' The proxy is always addressed over plain http at p.Addr and p.Port, and its
+            ' credentials are keyed by the same host and port.
             myProxy = New System.Net.WebProxy("http://" & p.Addr & ":" & p.Port)
 
             myCacheP = New CredentialCache
@@ -523,8 +525,8 @@ Public Class Aj_788
                 ' if user name & pass supplied
                 myCredP = New System.Net.NetworkCredential(p.Login.Trim, p.Password.Trim)
                 ' Add the CredentialCache.
-                myCacheP.Add(New Uri("http://" & p.Addr), "Basic", myCredP)
-                myCacheP.Add(New Uri("http://" & p.Addr), "Digest", myCredP)
+                myCacheP.Add(New Uri("http://" & p.Addr & ":" & p.Port), "Basic", myCredP)
+                myCacheP.Add(New Uri("http://" & p.Addr & ":" & p.Port), "Digest", myCredP)
                 myProxy.Credentials = myCacheP
             End If
             Wreq.Proxy = myProxy
@@ -612,8 +614,8 @@ Public Class Aj_788
 
                     Dim CertVal As Aj_793
                     For Each CertVal In CertErrs
-                        mLogMsgs.Add(CertVal.ErrMsg & vbTab & "Err # " & Format(CertVal.ErrNum, "0x########"))
-                        If Verbose Then Lg(CertVal.ErrMsg & vbTab & "Err # " & Format(CertVal.ErrNum, "0x########"))
+                        mLogMsgs.Add(CertVal.ErrMsg & vbTab & "Err # " & "0x" & Hex(CertVal.ErrNum))
+                        If Verbose Then Lg(CertVal.ErrMsg & vbTab & "Err # " & "0x" & Hex(CertVal.ErrNum))
                     Next
                     Dim Cert As X509Certificate
                     For Each Cert In Certs
@@ -640,6 +642,7 @@ Public Class Aj_788
                 Else
                     mLogMsgs.Add(exht.Message)
                     If Verbose Then Lg(exht.Message)
+                    If Not exht.Response Is Nothing Then exht.Response.Close()
                 End If
             Catch ex As Exception
                 mStatus = "F"c
@@ -704,7 +707,7 @@ Public Class Aj_788
         
         'define your special characters here:
         '   avoid using %,
-        sSC = "@ ,#!$&*()+=[]{}:;<>?~/|^""" 'space at least
+        sSC = "@ ,#!$&*()+=[]{}:;<>?~|^""" 'space at least
 
         For xx = 1 To Len(sSC)
             sToRepl = Mid(sSC, xx, 1)
