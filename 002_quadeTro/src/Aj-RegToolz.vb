@@ -100,10 +100,10 @@ Public Class NativeMethods
     Friend Declare Function ShellExecute Lib "shell32" Alias "ShellExecuteA" (ByVal hwnd As Integer, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Integer) As Integer
     Public Declare Function SetSystemTime Lib "kernel32" Alias "SetSystemTime" (ByRef lpSystemTime As SystemTimeInfo) As Integer
     Public Declare Function GetTickCount Lib "kernel32" Alias "GetTickCount" () As Integer
-    Declare Function IsIconic Lib "User32" Alias "IsIconic" (ByRef hWnd As IntPtr) As Boolean
-    Declare Function SetForegroundWindow Lib "User32" Alias "SetForegroundWindow" (ByRef hWnd As IntPtr) As Boolean
-    Declare Function GetLastActivePopup Lib "User32" Alias "GetLastActivePopup" (ByRef hWnd As IntPtr) As IntPtr
-    Declare Function ShowWindowAsync Lib "User32" Alias "ShowWindowAsync" (ByRef hWnd As IntPtr, ByRef nCmdShow As Integer) As Boolean
+    Declare Function IsIconic Lib "User32" Alias "IsIconic" (ByVal hWnd As IntPtr) As Boolean
+    Declare Function SetForegroundWindow Lib "User32" Alias "SetForegroundWindow" (ByVal hWnd As IntPtr) As Boolean
+    Declare Function GetLastActivePopup Lib "User32" Alias "GetLastActivePopup" (ByVal hWnd As IntPtr) As IntPtr
+    Declare Function ShowWindowAsync Lib "User32" Alias "ShowWindowAsync" (ByVal hWnd As IntPtr, ByVal nCmdShow As Integer) As Boolean
 End Class
 
 Public gblDBBusy As Boolean
@@ -606,12 +606,14 @@ Public Function SyncTime() As Boolean
     If g.TimeServer1.Trim <> aj_44.aj_227("aj_46") Then
         ' Server 2 is tried only when server 1 is blank or its sync failed.
         bRC = SetSysTime(g.TimeServer1)
-        If bRC Then Exit Function
+        If bRC Then Return True
     End If
     If g.TimeServer2.Trim = aj_44.aj_227("aj_46") Then Exit Function
     bRC = SetSysTime(g.TimeServer2)
+    SyncTime = bRC
 End Function
 Private Function SetSysTime(ByVal szServer As String) As Boolean
+    Dim tmpSock As System.Net.Sockets.Socket = Nothing
     Dim b(1536) As Byte
     Dim RoundTripInMS As Integer
     Dim FinishTime, StartTime As Integer
@@ -624,7 +626,6 @@ Private Function SetSysTime(ByVal szServer As String) As Boolean
     End If
     Try
         Dim IPaddress As System.Net.IPHostEntry
-        Dim tmpSock As System.Net.Sockets.Socket
         Dim RemoteEndPoint As System.Net.IPEndPoint
         Dim iReceived As Integer
         Dim szPort As Short
@@ -655,16 +656,17 @@ Private Function SetSysTime(ByVal szServer As String) As Boolean
         WriteLog(aj_44.aj_227("aj_969") & szServer, "INFO")
         SetSysTime = True
     Catch ex As Exception
+        If tmpSock IsNot Nothing Then tmpSock.Close()
         WriteLog(aj_44.aj_227("aj_970") & szServer & aj_44.aj_227("aj_934") & ex.Message, "INFO") : SetSysTime = False
     End Try
 End Function
 Private Function SetSysTimeThruProxy(ByVal szServer As String, ByVal p As Aj_378) As Boolean
+    Dim tmpSock As System.Net.Sockets.Socket = Nothing
     Dim b(1536) As Byte
     Dim RoundTripInMS As Integer
     Dim FinishTime, StartTime As Integer
     Try
         Dim IPaddress As System.Net.IPHostEntry
-        Dim tmpSock As System.Net.Sockets.Socket
         Dim RemoteEndPoint As System.Net.IPEndPoint
         Dim iReceived As Integer
         Dim sPort As Short
@@ -697,9 +699,9 @@ Private Function SetSysTimeThruProxy(ByVal szServer As String, ByVal p As Aj_378
         ' Timing starts after the request is sent, so the proxy's own delay is part of the
         ' measured round trip.
         StartTime = NativeMethods.GetTickCount
-        ' Only one Receive is made, so any proxy reply text in that read makes the count differ
-        ' from 4 and the sync fails.
+        ' The proxy's reply header is skipped, so only the bytes after it are decoded.
         iReceived = tmpSock.Receive(b, 1536, 0)
+        iReceived = SkipProxyReply(tmpSock, b, iReceived)
 
         Dim TimeServerInfo As String  'Dim to convert in String for Time Server Info
         TimeServerInfo = Microsoft.VisualBasic.Left((System.Text.Encoding.ASCII.GetChars(b)), iReceived)
@@ -713,8 +715,32 @@ Private Function SetSysTimeThruProxy(ByVal szServer As String, ByVal p As Aj_378
         WriteLog(aj_44.aj_227("aj_978") & szServer, "INFO")
         SetSysTimeThruProxy = True
     Catch ex As Exception
+        If tmpSock IsNot Nothing Then tmpSock.Close()
         WriteLog(aj_44.aj_227("aj_979") & szServer & aj_44.aj_227("aj_934") & ex.Message, "INFO") : SetSysTimeThruProxy = False
     End Try
+End Function
+Private Function SkipProxyReply(ByVal s As System.Net.Sockets.Socket, ByVal b() As Byte, ByVal count As Integer) As Integer
+    Dim i As Integer
+    Dim n As Integer
+    Dim hdrEnd As Integer = -1
+    Do
+        For i = 0 To count - 4
+            If b(i) = 13 AndAlso b(i + 1) = 10 AndAlso b(i + 2) = 13 AndAlso b(i + 3) = 10 Then hdrEnd = i + 4 : Exit For
+        Next
+        If hdrEnd >= 0 OrElse count >= b.Length Then Exit Do
+        n = s.Receive(b, count, b.Length - count, System.Net.Sockets.SocketFlags.None)
+        If n <= 0 Then Exit Do
+        count += n
+    Loop
+    If hdrEnd < 0 Then Return count
+    count -= hdrEnd
+    Array.Copy(b, hdrEnd, b, 0, count)
+    Do While count < 4 AndAlso count < b.Length
+        n = s.Receive(b, count, b.Length - count, System.Net.Sockets.SocketFlags.None)
+        If n <= 0 Then Exit Do
+        count += n
+    Loop
+    Return count
 End Function
 Private Function DecodeTime(ByVal b() As Byte, ByVal count As Integer, ByVal NetWorkDelay As Integer) As String
     ' A negative delay is clamped to zero so it can never move the clock backwards.
@@ -944,7 +970,7 @@ Public Function Crc32Final(ByVal lCrc As Long) As Long
     ' &HFFFFFFFF is Integer -1 here, so this inverts every bit of the Long.
     Crc32Final = lCrc Xor &HFFFFFFFF
 End Function
-Public Function ShellOpen(ByVal szPath As String, Optional ByVal sTopic As String = "Open", Optional ByVal sParams As Object = 0, Optional ByVal sDirectory As Object = 0)
+Public Function ShellOpen(ByVal szPath As String, Optional ByVal sTopic As String = "Open", Optional ByVal sParams As Object = Nothing, Optional ByVal sDirectory As Object = Nothing)
     Dim lhWndTop As Long
     lhWndTop = NativeMethods.GetDesktopWindow()
     Call RunShellExecute(sTopic, szPath, sParams, sDirectory, 1)
