@@ -108,7 +108,7 @@ Partial Public Class Aj_1025
         Me.Label16.Location = New System.Drawing.Point(26, 208)
         Me.Label16.Name = "Label16"
         Me.Label16.Size = New System.Drawing.Size(64, 16)
-        Me.Label16.TabIndex = 72
+        Me.Label16.TabIndex = 16
         Me.Label16.Text = "E-mail&2:"
         Me.Label16.TextAlign = System.Drawing.ContentAlignment.BottomLeft
         '
@@ -118,7 +118,7 @@ Partial Public Class Aj_1025
         Me.txtemail2.MaxLength = 255
         Me.txtemail2.Name = "txtemail2"
         Me.txtemail2.Size = New System.Drawing.Size(280, 20)
-        Me.txtemail2.TabIndex = 9
+        Me.txtemail2.TabIndex = 17
         Me.txtemail2.Text = ""
         '
         'txtPager3
@@ -126,7 +126,7 @@ Partial Public Class Aj_1025
         Me.txtPager3.Location = New System.Drawing.Point(498, 176)
         Me.txtPager3.MaxLength = 20
         Me.txtPager3.Name = "txtPager3"
-        Me.txtPager3.TabIndex = 15
+        Me.txtPager3.TabIndex = 29
         Me.txtPager3.Text = ""
         '
         'txtPager2
@@ -134,7 +134,7 @@ Partial Public Class Aj_1025
         Me.txtPager2.Location = New System.Drawing.Point(498, 144)
         Me.txtPager2.MaxLength = 20
         Me.txtPager2.Name = "txtPager2"
-        Me.txtPager2.TabIndex = 14
+        Me.txtPager2.TabIndex = 27
         Me.txtPager2.Text = ""
         '
         'Label15
@@ -142,7 +142,7 @@ Partial Public Class Aj_1025
         Me.Label15.Location = New System.Drawing.Point(410, 176)
         Me.Label15.Name = "Label15"
         Me.Label15.Size = New System.Drawing.Size(80, 16)
-        Me.Label15.TabIndex = 71
+        Me.Label15.TabIndex = 28
         Me.Label15.Text = "Pager &3:"
         Me.Label15.TextAlign = System.Drawing.ContentAlignment.BottomLeft
         '
@@ -151,7 +151,7 @@ Partial Public Class Aj_1025
         Me.Label14.Location = New System.Drawing.Point(410, 144)
         Me.Label14.Name = "Label14"
         Me.Label14.Size = New System.Drawing.Size(80, 16)
-        Me.Label14.TabIndex = 70
+        Me.Label14.TabIndex = 26
         Me.Label14.Text = "Pager &2:"
         Me.Label14.TextAlign = System.Drawing.ContentAlignment.BottomLeft
         '
@@ -160,7 +160,7 @@ Partial Public Class Aj_1025
         Me.Label13.Location = New System.Drawing.Point(410, 112)
         Me.Label13.Name = "Label13"
         Me.Label13.Size = New System.Drawing.Size(80, 16)
-        Me.Label13.TabIndex = 69
+        Me.Label13.TabIndex = 24
         Me.Label13.Text = "Pager&1:"
         Me.Label13.TextAlign = System.Drawing.ContentAlignment.BottomLeft
         '
@@ -169,7 +169,7 @@ Partial Public Class Aj_1025
         Me.Label12.Location = New System.Drawing.Point(410, 80)
         Me.Label12.Name = "Label12"
         Me.Label12.Size = New System.Drawing.Size(80, 16)
-        Me.Label12.TabIndex = 68
+        Me.Label12.TabIndex = 22
         Me.Label12.Text = "Cell Phone:"
         Me.Label12.TextAlign = System.Drawing.ContentAlignment.BottomLeft
         '
@@ -178,7 +178,7 @@ Partial Public Class Aj_1025
         Me.Label11.Location = New System.Drawing.Point(410, 48)
         Me.Label11.Name = "Label11"
         Me.Label11.Size = New System.Drawing.Size(80, 16)
-        Me.Label11.TabIndex = 67
+        Me.Label11.TabIndex = 20
         Me.Label11.Text = "Work Phone:"
         Me.Label11.TextAlign = System.Drawing.ContentAlignment.BottomLeft
         '
@@ -187,7 +187,7 @@ Partial Public Class Aj_1025
         Me.Label10.Location = New System.Drawing.Point(410, 16)
         Me.Label10.Name = "Label10"
         Me.Label10.Size = New System.Drawing.Size(80, 16)
-        Me.Label10.TabIndex = 66
+        Me.Label10.TabIndex = 18
         Me.Label10.Text = "Home Phone:"
         Me.Label10.TextAlign = System.Drawing.ContentAlignment.BottomLeft
         '
@@ -198,7 +198,7 @@ Partial Public Class Aj_1025
         Me.cmbPrefContact.MaxLength = 50
         Me.cmbPrefContact.Name = "cmbPrefContact"
         Me.cmbPrefContact.Size = New System.Drawing.Size(200, 21)
-        Me.cmbPrefContact.TabIndex = 16
+        Me.cmbPrefContact.TabIndex = 31
         '
         'txtcName
         '
@@ -206,7 +206,7 @@ Partial Public Class Aj_1025
         Me.txtcName.MaxLength = 50
         Me.txtcName.Name = "txtcName"
         Me.txtcName.Size = New System.Drawing.Size(278, 20)
-        Me.txtcName.TabIndex = 0
+        Me.txtcName.TabIndex = 1
         Me.txtcName.Text = ""
         '
         'txtemail1
@@ -215,7 +215,7 @@ Partial Public Class Aj_1025
         Me.txtemail1.MaxLength = 255
         Me.txtemail1.Name = "txtemail1"
         Me.txtemail1.Size = New System.Drawing.Size(280, 20)
-        Me.txtemail1.TabIndex = 7
+        Me.txtemail1.TabIndex = 15
         Me.txtemail1.Text = ""
         '
         'txtPager1
@@ -223,7 +223,7 @@ Partial Public Class Aj_1025
         Me.txtPager1.Location = New System.Drawing.Point(498, 112)
         Me.txtPager1.MaxLength = 20
         Me.txtPager1.Name = "txtPager1"
-        Me.txtPager1.TabIndex = 13
+        Me.txtPager1.TabIndex = 25
         Me.txtPager1.Text = ""
         '
         'txtMobile
@@ -231,7 +231,7 @@ Partial Public Class Aj_1025
         Me.txtMobile.Location = New System.Drawing.Point(498, 80)
         Me.txtMobile.MaxLength = 20
         Me.txtMobile.Name = "txtMobile"
-        Me.txtMobile.TabIndex = 12
+        Me.txtMobile.TabIndex = 23
         Me.txtMobile.Text = ""
         '
         'txtWPhone
@@ -239,7 +239,7 @@ Partial Public Class Aj_1025
         Me.txtWPhone.Location = New System.Drawing.Point(498, 48)
         Me.txtWPhone.MaxLength = 20
         Me.txtWPhone.Name = "txtWPhone"
-        Me.txtWPhone.TabIndex = 11
+        Me.txtWPhone.TabIndex = 21
         Me.txtWPhone.Text = ""
         '
         'txtHPhone
@@ -247,7 +247,7 @@ Partial Public Class Aj_1025
         Me.txtHPhone.Location = New System.Drawing.Point(498, 16)
         Me.txtHPhone.MaxLength = 20
         Me.txtHPhone.Name = "txtHPhone"
-        Me.txtHPhone.TabIndex = 10
+        Me.txtHPhone.TabIndex = 19
         Me.txtHPhone.Text = ""
         '
         'txtZip
@@ -256,7 +256,7 @@ Partial Public Class Aj_1025
         Me.txtZip.MaxLength = 10
         Me.txtZip.Name = "txtZip"
         Me.txtZip.Size = New System.Drawing.Size(64, 20)
-        Me.txtZip.TabIndex = 6
+        Me.txtZip.TabIndex = 13
         Me.txtZip.Text = ""
         '
         'txtState
@@ -265,7 +265,7 @@ Partial Public Class Aj_1025
         Me.txtState.MaxLength = 2
         Me.txtState.Name = "txtState"
         Me.txtState.Size = New System.Drawing.Size(32, 20)
-        Me.txtState.TabIndex = 5
+        Me.txtState.TabIndex = 11
         Me.txtState.Text = ""
         '
         'txtCity
@@ -273,7 +273,7 @@ Partial Public Class Aj_1025
         Me.txtCity.Location = New System.Drawing.Point(98, 144)
         Me.txtCity.MaxLength = 50
         Me.txtCity.Name = "txtCity"
-        Me.txtCity.TabIndex = 4
+        Me.txtCity.TabIndex = 9
         Me.txtCity.Text = ""
         '
         'txtAddr2
@@ -282,7 +282,7 @@ Partial Public Class Aj_1025
         Me.txtAddr2.MaxLength = 50
         Me.txtAddr2.Name = "txtAddr2"
         Me.txtAddr2.Size = New System.Drawing.Size(280, 20)
-        Me.txtAddr2.TabIndex = 3
+        Me.txtAddr2.TabIndex = 7
         Me.txtAddr2.Text = ""
         '
         'txtAddr1
@@ -291,7 +291,7 @@ Partial Public Class Aj_1025
         Me.txtAddr1.MaxLength = 50
         Me.txtAddr1.Name = "txtAddr1"
         Me.txtAddr1.Size = New System.Drawing.Size(280, 20)
-        Me.txtAddr1.TabIndex = 2
+        Me.txtAddr1.TabIndex = 5
         Me.txtAddr1.Text = ""
         '
         'txtOrg
@@ -300,7 +300,7 @@ Partial Public Class Aj_1025
         Me.txtOrg.MaxLength = 50
         Me.txtOrg.Name = "txtOrg"
         Me.txtOrg.Size = New System.Drawing.Size(280, 20)
-        Me.txtOrg.TabIndex = 1
+        Me.txtOrg.TabIndex = 3
         Me.txtOrg.Text = ""
         '
         'Label9
@@ -308,7 +308,7 @@ Partial Public Class Aj_1025
         Me.Label9.Location = New System.Drawing.Point(26, 144)
         Me.Label9.Name = "Label9"
         Me.Label9.Size = New System.Drawing.Size(64, 16)
-        Me.Label9.TabIndex = 52
+        Me.Label9.TabIndex = 8
         Me.Label9.Text = "&City:"
         Me.Label9.TextAlign = System.Drawing.ContentAlignment.BottomLeft
         '
@@ -317,7 +317,7 @@ Partial Public Class Aj_1025
         Me.Label8.Location = New System.Drawing.Point(218, 144)
         Me.Label8.Name = "Label8"
         Me.Label8.Size = New System.Drawing.Size(48, 16)
-        Me.Label8.TabIndex = 51
+        Me.Label8.TabIndex = 10
         Me.Label8.Text = "S&tate:"
         '
         'Label7
@@ -325,7 +325,7 @@ Partial Public Class Aj_1025
         Me.Label7.Location = New System.Drawing.Point(26, 176)
         Me.Label7.Name = "Label7"
         Me.Label7.Size = New System.Drawing.Size(64, 16)
-        Me.Label7.TabIndex = 49
+        Me.Label7.TabIndex = 14
         Me.Label7.Text = "E-mail &1:"
         Me.Label7.TextAlign = System.Drawing.ContentAlignment.BottomLeft
         '
@@ -334,7 +334,7 @@ Partial Public Class Aj_1025
         Me.Label6.Location = New System.Drawing.Point(26, 80)
         Me.Label6.Name = "Label6"
         Me.Label6.Size = New System.Drawing.Size(64, 16)
-        Me.Label6.TabIndex = 46
+        Me.Label6.TabIndex = 4
         Me.Label6.Text = "Addre&ss 1:"
         Me.Label6.TextAlign = System.Drawing.ContentAlignment.BottomLeft
         '
@@ -343,7 +343,7 @@ Partial Public Class Aj_1025
         Me.Label5.Location = New System.Drawing.Point(314, 144)
         Me.Label5.Name = "Label5"
         Me.Label5.Size = New System.Drawing.Size(40, 16)
-        Me.Label5.TabIndex = 44
+        Me.Label5.TabIndex = 12
         Me.Label5.Text = "&Zip:"
         '
         'Label4
@@ -351,7 +351,7 @@ Partial Public Class Aj_1025
         Me.Label4.Location = New System.Drawing.Point(26, 240)
         Me.Label4.Name = "Label4"
         Me.Label4.Size = New System.Drawing.Size(144, 16)
-        Me.Label4.TabIndex = 43
+        Me.Label4.TabIndex = 30
         Me.Label4.Text = "Preferred &Contact Method:"
         Me.Label4.TextAlign = System.Drawing.ContentAlignment.BottomLeft
         '
@@ -360,7 +360,7 @@ Partial Public Class Aj_1025
         Me.Label3.Location = New System.Drawing.Point(26, 112)
         Me.Label3.Name = "Label3"
         Me.Label3.Size = New System.Drawing.Size(64, 16)
-        Me.Label3.TabIndex = 40
+        Me.Label3.TabIndex = 6
         Me.Label3.Text = "&Address 2:"
         Me.Label3.TextAlign = System.Drawing.ContentAlignment.BottomLeft
         '
@@ -369,7 +369,7 @@ Partial Public Class Aj_1025
         Me.Label2.Location = New System.Drawing.Point(26, 48)
         Me.Label2.Name = "Label2"
         Me.Label2.Size = New System.Drawing.Size(80, 16)
-        Me.Label2.TabIndex = 39
+        Me.Label2.TabIndex = 2
         Me.Label2.Text = "&Organization:"
         Me.Label2.TextAlign = System.Drawing.ContentAlignment.BottomLeft
         '
@@ -378,7 +378,7 @@ Partial Public Class Aj_1025
         Me.Label1.Location = New System.Drawing.Point(26, 16)
         Me.Label1.Name = "Label1"
         Me.Label1.Size = New System.Drawing.Size(64, 16)
-        Me.Label1.TabIndex = 37
+        Me.Label1.TabIndex = 0
         Me.Label1.Text = "&Name:"
         Me.Label1.TextAlign = System.Drawing.ContentAlignment.BottomLeft
         '
