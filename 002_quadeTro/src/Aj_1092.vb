@@ -526,9 +526,9 @@ Public Class Aj_1092
         End If
 
         If CurDB.dbDateNeeded = True Then
-            ' Explicit dates are checked only when no preset is selected: the start may not be
+            ' Explicit dates are checked only when no preset is checked: the start may not be
             ' after now, and the end may not be before the start.
-            If ((Me.clstDateRange.SelectedItems.Count = 0)) Then
+            If ((Me.clstDateRange.CheckedItems.Count = 0)) Then
 
                 ' Cannot have Start Dates after today's date.
                 If Me.dtStartDate.Value > Now Then
@@ -706,7 +706,7 @@ Public Class Aj_1092
         If bComma Then
             For i = 0 To dr.FieldCount - 1
 
-                mySB = mySB & strQuote & (dr(i).ToString) & strQuote & aj_44.aj_227("aj_128")
+                mySB = mySB & strQuote & (dr(i).ToString.Replace(strQuote, strQuote & strQuote)) & strQuote & aj_44.aj_227("aj_128")
 
             Next i
             ' Drops the trailing separator, which assumes aj_128 is one character. ValidateInput
@@ -897,6 +897,7 @@ Public Class Aj_1092
             ' this line.
             szNewMsg = szNewMsg & aj_44.aj_227("aj_1275")
 
+            myStr = gszEMPTYSTRING
             If chkIncludeAll.Checked Then
                 szNewMsg = szNewMsg & aj_44.aj_227("aj_1276") & vbCrLf
             Else
@@ -919,9 +920,9 @@ Public Class Aj_1092
 
         End If
         If CurDB.dbDateNeeded = True Then
-            ' The explicit dates are saved when no preset is selected; otherwise only the preset
+            ' The explicit dates are saved when no preset is checked; otherwise only the preset
             ' name is saved.
-            If Me.clstDateRange.SelectedItems.Count = 0 Then
+            If Me.clstDateRange.CheckedItems.Count = 0 Then
 
                 ' Written in the current culture's date format; LoadOptions reads it back with
                 ' CDate, which also uses the current culture.
@@ -929,7 +930,7 @@ Public Class Aj_1092
                 szNewMsg = szNewMsg & aj_44.aj_227("aj_1279") & dtEndDate.Value.Date.ToString & vbCrLf
 
             Else
-                szNewMsg = szNewMsg & aj_44.aj_227("aj_1280") & Me.clstDateRange.SelectedItems(0) & vbCrLf
+                szNewMsg = szNewMsg & aj_44.aj_227("aj_1280") & Me.clstDateRange.CheckedItems(0) & vbCrLf
             End If
 
         End If
@@ -961,7 +962,7 @@ Public Class Aj_1092
         Dim ky As String
         Dim value As String
         Try
-            fs = New StreamReader(szOptFile)
+            fs = New StreamReader(szOptFile, System.Text.Encoding.Default)
 
         Catch errObj
             ' A file that cannot be opened still becomes the current options file, so the next
@@ -1144,7 +1145,7 @@ Public Class Aj_1092
                                     Exit For
                                 End If
                             Next
-                            If i < cmbDbName.Items.Count AndAlso kyValue <> cmbDbName.Items(i) Then GoTo Badident
+                            If i >= cmbDbName.Items.Count Then GoTo Badident
 
                         Case aj_44.aj_227("aj_1289"), aj_44.aj_227("aj_1290"), aj_44.aj_227("aj_1292") 'do nothing
 
