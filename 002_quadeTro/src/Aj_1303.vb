@@ -231,8 +231,9 @@ Public Class Aj_1303
             ' GoTo Done also passes through this Finally.
             Try
                 soc.Shutdown(SocketShutdown.Both)
-                soc.Close()
             Catch eex As System.Exception
+            Finally
+                soc.Close()
 
             End Try
         End Try
@@ -261,6 +262,7 @@ Done:
         Dim e As IPEndPoint
         Dim h As IPHostEntry
         Dim Wait As Int32
+        Dim ProxyPort As Int32
         Dim i As Int32
         Dim soc As Socket
         Dim tStart As Double
@@ -290,14 +292,14 @@ Done:
         ' LoadScript has already run, so %PORT in the script holds the value Port had before this
         ' line, not the proxy port.
         If p.Port = 0 Then
-            Port = 21
+            ProxyPort = 21
             If mVerbose = True Then Lg("Using default FTP port 21")
         Else
-            Port = p.Port
-            If mVerbose = True Then Lg("Using specified port of " & Port)
+            ProxyPort = p.Port
+            If mVerbose = True Then Lg("Using specified port of " & ProxyPort)
         End If
 
-        e = New IPEndPoint(h.AddressList(0), Port)
+        e = New IPEndPoint(h.AddressList(0), ProxyPort)
         soc = New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
         soc.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.ReceiveTimeout, Wait)
         soc.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.SendTimeout, Wait)
@@ -306,7 +308,7 @@ Done:
             tStart = Microsoft.VisualBasic.DateAndTime.Timer
             soc.Connect(e)
 
-            For i = 0 To saScript.Length
+            For i = 0 To saScript.Length - 1
                 Dim sCmd As String = GetCmd(saScript(i))
                 Select Case sCmd
                     Case Aj_1439.Comment
@@ -346,8 +348,9 @@ Done:
         Finally
             Try
                 soc.Shutdown(SocketShutdown.Both)
-                soc.Close()
             Catch eex As System.Exception
+            Finally
+                soc.Close()
 
             End Try
         End Try
@@ -482,6 +485,7 @@ Done:
                 Dim sLookFor = Chr(13) & Chr(10) & Mid(strResponse, 1, 3) & " "
                 Do While InStr(strResponse, sLookFor) = 0
                     bytes = s.Receive(sMsg, 4096, 0)
+                    If bytes = 0 Then Exit Do
                     strResponse = strResponse & Left(New String(System.Text.Encoding.ASCII.GetChars(sMsg)), bytes)
                 Loop
             End If
