@@ -130,7 +130,7 @@ Dim t1,t2 as Double
     mP = Port  'Make a local copy of Port
     proxy = New Aj_378
     proxy.Aj_309(ProxyID)
-    If proxy.Addr <> aj_44.aj_227("aj_46") then UseProxy = True
+    UseProxy = (proxy.Addr <> aj_44.aj_227("aj_46"))
 
     If UseProxy Then
         If Verbose Then Lg(aj_44.aj_227("aj_1502") & proxy.Addr)
@@ -213,7 +213,7 @@ Dim t1,t2 as Double
         End If
 
         GetHTTPResponse(mySck)
-        If H.Status > MaxReturnCode Then
+        If Not IsNumeric(H.Status) OrElse H.Status > MaxReturnCode Then
             mStatus = "F"c
             mLogMsgs.Add(aj_44.aj_227("aj_1512") & H.Status)
             If verbose Then Lg(aj_44.aj_227("aj_1513"))
@@ -239,7 +239,7 @@ Dim t1,t2 as Double
         End If
     Finally
         Try
-            mySck.Shutdown(System.Net.Sockets.SocketShutdown.Both)
+            If connected Then mySck.Shutdown(System.Net.Sockets.SocketShutdown.Both)
             mySck.Close()
         Catch E as exception
         End Try
