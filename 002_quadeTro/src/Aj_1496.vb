@@ -157,6 +157,8 @@ Public Class Aj_1496
         p.Aj_309(ProxyID)
         If p.Addr <> aj_227("aj_46") Then
             UseProxy = True
+        Else
+            UseProxy = False
         End If
 
         Dim myIPHE As IPHostEntry
@@ -257,7 +259,7 @@ Public Class Aj_1496
             'Read the response
             GetHTTPResponse(s)
             'Check the HTTP return code
-            If H.Status > MaxReturnCode Then
+            If Len(H.Status) = 0 OrElse H.Status > MaxReturnCode Then
                 mStatus = "F"c
                 mLogMsgs.Add(aj_227("aj_1528") & H.Status)
                 If Verbose Then Lg(aj_227("aj_1529"))
@@ -289,9 +291,9 @@ Public Class Aj_1496
             'Close the conneciton gracefully
             Try
                 s.Shutdown(SocketShutdown.Both)
-                s.Close()
             Catch exs As Exception
             End Try
+            s.Close()
         End Try
 
         If mStatus = "P"c Then Aj_1335 = True Else Aj_1335 = False
@@ -502,7 +504,7 @@ Public Class Aj_1496
         i = InStr(UCase(szHead), upperHKey & aj_227("aj_943"))
         If i = 0 Then Return aj_227("aj_46")
 
-        Return Trim(Mid(szHead, i + Len(upperHKey) + 1, InStr(Mid(szHead, i + Len(upperHKey) + 1), vbCrLf)))
+        Return Trim(Split(Mid(szHead, i + Len(upperHKey) + 1), vbCrLf)(0))
     End Function
 
     Private Function ParseStatusLine(ByVal szHead As String, ByVal index As Integer)
