@@ -37,7 +37,7 @@ Public Class Aj_1552
     Private Shared CertErrs As New Collection
     Private UseProxy As Boolean = False
     Private Function Normalize(ByVal szMsg As String) As String
-        Const Port443 As Integer = 443, HTTP As String = "http://"
+        Const Port443 As Integer = 443, HTTP As String = "https://"
         Dim nBuf As String = HTTP
         nBuf = nBuf & Server
         If Port <> 0 And Port <> Port443 Then nBuf = nBuf & ":" & Port.ToString
@@ -243,9 +243,10 @@ Public Class Aj_1552
             ' replace the connect result.
             Try
                 NewSocket.Shutdown(SocketShutdown.Both)
-                NewSocket.Close()
             Catch ex As Exception
                 ' Whatever Happens while closing don't do much about it
+            Finally
+                NewSocket.Close()
             End Try
         End Try
         ' The HTTP request is only made once the TCP connection has succeeded.
@@ -294,7 +295,11 @@ Public Class Aj_1552
         SyncLock GetType(TrustAllCertsPolicy)
             Try
                 If Verbose Then Lg("Requesting URI: " & Wreq.RequestUri.ToString())
-                Wres = CType(Wreq.GetResponse, HttpWebResponse)
+                Try
+                    Wres = CType(Wreq.GetResponse, HttpWebResponse)
+                Catch wex As WebException When wex.Status = WebExceptionStatus.ProtocolError AndAlso Not wex.Response Is Nothing
+                    Wres = CType(wex.Response, HttpWebResponse)
+                End Try
                 ' The response is rebuilt as a raw header block starting with a status line, e.g.
                 ' "HTTP/1.1 200 OK", so ParseHTTPHeader can read it.
                 szHeader = "HTTP/" & Wres.ProtocolVersion.ToString.Trim & " " & Wres.StatusCode & " " & Wres.StatusDescription
@@ -360,7 +365,7 @@ Public Class Aj_1552
                 If Verbose Then Lg(ex.Message)
             Finally
                 Try
-                    ' Wres is Nothing when GetResponse threw; the resulting error is ignored.
+                    ' Wres is Nothing when no response was received; the resulting error is ignored.
                     Wres.Close()
                 Catch ex As Exception
                     ' Nothing too signifigant here
@@ -494,8 +499,8 @@ Public Class Aj_1552
         CertUNTRUSTEDCA = &H800B0112
     End Enum
     ''' <summary>
-    ''' Records certificate problems for later reporting; the result it returns comes only from
-    ''' DefaultValidate.
+    ''' Accepts a certificate with no problem; otherwise records the problem for later reporting and
+    ''' returns DefaultValidate.
     ''' </summary>
     Public Class TrustAllCertsPolicy
         Implements ICertificatePolicy
@@ -503,6 +508,7 @@ Public Class Aj_1552
         Public Shared DefaultValidate As Boolean = False
         Public Function CheckValidationResult(ByVal srvPoint As ServicePoint, ByVal cert As X509Certificate, ByVal request As WebRequest, ByVal problem As Integer) As Boolean Implements System.Net.ICertificatePolicy.CheckValidationResult
             Dim success As Boolean = False
+            If problem = 0 Then Return True
             Dim exist As Boolean
             Dim ce As CertErr
             exist = False
