@@ -269,6 +269,7 @@ Public fRpt As New Collection
 '    Start the main timer
         MainTimer = New Timers.Timer
         AddHandler MainTimer.Elapsed, AddressOf OnMainTimer
+        MainTimer.SynchronizingObject = Me
         MainTimer.Interval = 5000
         MainTimer.AutoReset = True
         MainTimer.Start()
@@ -566,7 +567,7 @@ Public fRpt As New Collection
      Case "R"
       mnuFile_NewResource_Click(sender, e)
      Case "A"
-      mnuFile_NewResource_Click(sender, e)
+      mnuFile_NewResCheck_Click(sender, e)
     End Select
     e.Handled = True
   End Select
@@ -614,7 +615,7 @@ Public fRpt As New Collection
      Case "R"
       mnuFile_NewResource_Click(sender, e)
      Case "A"
-      mnuFile_NewResource_Click(sender, e)
+      mnuFile_NewResCheck_Click(sender, e)
     End Select
     e.Handled = True
   End Select
@@ -669,7 +670,7 @@ Public fRpt As New Collection
   End Select
  End Sub
  ''' <summary>
- ''' Elapsed is raised on a thread-pool thread because no SynchronizingObject is set on MainTimer.
+ ''' Elapsed is raised on the UI thread because the form is set as MainTimer's SynchronizingObject.
  ''' Runs every 5 seconds while the form is open.
  ''' </summary>
  Private Sub OnMainTimer(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs)
@@ -801,6 +802,8 @@ Public fRpt As New Collection
    ' monitor state at once, instead of waiting out the 90 second interval.
    If addNew And panel3.Icon IsNot icoGreen Then NextStatCheckDate = Now()
   Catch ex As Exception
+   If reader IsNot Nothing Then reader.Close()
+   gblClosetheConnection(conn)
    gblPutMsg(constDebugTXTNoLog & ex.Message, PutMsgTypes.gblError, 0)
   End Try
  End Sub
@@ -1148,7 +1151,7 @@ End Sub
   End Try
   Try
    Dim bServiceStart As Boolean            ' test if service is running
-   bServiceStart = UBound(Process.GetProcessesByName("quadeTroSvc.exe")) > 0
+   bServiceStart = Process.GetProcessesByName("quadeTroSvc").Length > 0
    If bServiceStart = False Then
    ' there is an intermittent problem with the quadetrosvc.exe
    ' failing to start, so try starting it manually
@@ -1203,6 +1206,12 @@ End Sub
     Else
      key = CChar(reader.Item("amMode"))
     End If
+   Else
+    p.Icon = icoMaroon
+    p.ToolTipText = ConstStartingUp
+    NextStatCheckDate = DateAdd(DateInterval.Second, 90, DateTime.Now)
+    gblClosetheConnection(conn)
+    Exit Sub
    End If
    ' THBought maybe the connection should be closed at this point
   Catch ex As Exception
@@ -1557,7 +1566,7 @@ End Sub
     Private Sub mnuHelp_Search_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelp_Search.Click
         Dim strPath As Object
         strPath = gblGetAppDirectory(g.AppPath) & constHelpPath
-        Help.ShowHelp(Me, CStr(strPath), HelpNavigator.TableOfContents)
+        Help.ShowHelp(Me, CStr(strPath), HelpNavigator.Find, "")
 
     End Sub
 
