@@ -58,6 +58,12 @@ Public Class QuadetroMainTests
         w.LoadLog()
         Assert.Equal(3, l.Items.Count)
         Assert.Equal(4L, CLng(l.Items(0).Tag))
+
+        ' Rows whose dates run against their LogIDs: the tick after them adds none of them again.
+        Exec(db, "INSERT INTO Log (LogID, ResID, dtAdded, cType, CheckName, CheckResult) VALUES (5, 7, '2024-01-01 10:20:00', 'P', 'smtp check', 'ok'), (6, 7, '2024-01-01 10:15:00', 'P', 'smtp check', 'ok')")
+        w.LoadLog()
+        w.LoadLog()
+        Assert.Equal(5, l.Items.Count)
     End Sub
 
     <Fact>

@@ -53,7 +53,7 @@ Public Class Aj_1620
     Private LogLoading As Boolean = False
     ''' <summary>
     ''' Threshold for the log poll: LoadLog fetches only rows whose LogID is greater than this, then
-    ''' sets it to the LogID of the last row read. A value of -1 forces a full reload.
+    ''' sets it to the highest LogID read. A value of -1 forces a full reload.
     ''' </summary>
     Private CurrLogID As Long
     ''' <summary>
@@ -93,8 +93,8 @@ Public Class Aj_1620
     ''' </summary>
     Private NextStatCheckDate As Date
     ''' <summary>
-    ''' Elapsed fires every 5000 ms on a thread-pool thread, since no SynchronizingObject is set.
-    ''' For that reason the SyncLock blocks in LoadLog, BuildDisplay and the column-click handlers
+    ''' Elapsed fires every 5000 ms and is raised on the form's thread through SynchronizingObject.
+    ''' The SyncLock blocks in LoadLog, BuildDisplay and the column-click handlers
     ''' lock on the list Name strings.
     ''' </summary>
     Private MainTimer As System.Timers.Timer
@@ -374,6 +374,7 @@ Public Class Aj_1620
         ' reload the log or change the status panel while those prompts are open.
         MainTimer = New System.Timers.Timer
         AddHandler MainTimer.Elapsed, AddressOf OnMainTimer
+        MainTimer.SynchronizingObject = Me
         MainTimer.Interval = 5000
         ' Indicates that MainTimer executes until stopped
         MainTimer.AutoReset = True
@@ -426,6 +427,7 @@ Public Class Aj_1620
     ''' Same Tag parsing as the tree handler, applied to the first selected list item.
     ''' </summary>
     Private Sub ListView1_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles listView1.DoubleClick
+        If Me.listView1.SelectedItems.Count = 0 Then Exit Sub
         Dim iSelectedID As Integer
         Dim cSelectedType As String
         Dim nItem As System.Windows.Forms.ListViewItem = Me.listView1.SelectedItems(0)
@@ -889,7 +891,7 @@ Public Class Aj_1620
     Public Sub LoadLog(Optional ByVal bLogRefresh As Boolean = False)
         Dim iConnection As New OleDbConnection
         Dim iCommand As New OleDbCommand
-        Dim iDataReader As OleDbDataReader
+        Dim iDataReader As OleDbDataReader = Nothing
         Dim nItem As ListViewItem
         Dim bFoundNew As Boolean = False
 
@@ -916,8 +918,8 @@ Public Class Aj_1620
                         End If
                     End If
                     ' The inner join leaves out Log rows whose ResID has no Resource row. The
-                    ' threshold is a Long concatenated into the SQL text. Because the order is by
-                    ' dtAdded, CurrLogID ends as the LogID of the row with the latest dtAdded.
+                    ' threshold is a Long concatenated into the SQL text. Although the order is by
+                    ' dtAdded, CurrLogID ends as the highest LogID read.
                     iCommand.CommandText = "SELECT Log.LogID, Log.ResID, Log.dtAdded, Resource.Name, Log.cType, Log.CheckName, Log.CheckResult FROM [Log] INNER JOIN Resource ON Log.ResID=Resource.ResID WHERE (Log.LogID>" & CurrLogID & ")ORDER BY Log.dtAdded"
                     iDataReader = iCommand.ExecuteReader
                     ' Redraw is suspended only for full reloads; incremental ticks insert without
@@ -949,7 +951,7 @@ Public Class Aj_1620
                         ' The Tag keeps the LogID for the detail and delete handlers, which read
                         ' it back from the selected row.
                         nItem.Tag = iDataReader.Item("LogID")
-                        CurrLogID = CLng(iDataReader.Item("LogID"))
+                        If CLng(iDataReader.Item("LogID")) > CurrLogID Then CurrLogID = CLng(iDataReader.Item("LogID"))
                         ' While the main list shows the "A" category, the test named by each new
                         ' row's CheckName is refreshed by rct under the same lock that BuildDisplay and the column-click
                         ' sort hold on listView1; full refreshes skip this.
@@ -975,6 +977,11 @@ Public Class Aj_1620
                 NextStatCheckDate = Now
             End If
         Catch ex As Exception
+            If iDataReader IsNot Nothing AndAlso Not iDataReader.IsClosed Then
+                If bLogRefresh Then Me.lLog.EndUpdate()
+                iDataReader.Close()
+            End If
+            RegTools.CloseDB(iConnection)
             Aj_1921.Aj_1953("Error reading from log." & vbCrLf & ex.Message, PutMsgTypes.gblError, 0)
         End Try
     End Sub
@@ -982,13 +989,13 @@ Public Class Aj_1620
     ''' <summary>
     ''' Removes the row with the earliest parsable date in its first column. A row whose date text
     ''' does not parse becomes the candidate, and the running minimum is set to 1 January of the
-    ''' current year, so an even older parsable date can still replace it. Index 0, which is also
-    ''' the value when no date earlier than now was found, removes nothing.
+    ''' current year, so an even older parsable date can still replace it. When no date earlier
+    ''' than now was found, nothing is removed.
     ''' </summary>
     Private Sub DropOldestLogEntry()
         Dim nTester As ListViewItem
         Dim dTester As Date = Now
-        Dim iTester As Short
+        Dim iTester As Short = -1
         Dim xTester As String
 
         For Each nTester In lLog.Items
@@ -1003,7 +1010,7 @@ Public Class Aj_1620
                 iTester = CShort(nTester.Index)
             End If
         Next
-        If iTester > 0 Then
+        If iTester >= 0 Then
             lLog.Items.RemoveAt(iTester)
         End If
     End Sub
@@ -1205,8 +1212,8 @@ Public Class Aj_1620
     End Sub
 
     ''' <summary>
-    ''' Same toggle for the log list, under the log list's lock, since LoadLog can insert rows from
-    ''' the timer thread.
+    ''' Same toggle for the log list, under the log list's lock, since LoadLog can insert rows
+    ''' on each timer tick.
     ''' </summary>
     Private Sub listViewLog_ColumnClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ColumnClickEventArgs) Handles ListViewLog.ColumnClick
         SyncLock lLog.Name
@@ -1352,6 +1359,8 @@ Public Class Aj_1620
             Else
                 Aj_1921.Aj_1953("Unable to start Monitoring Service.", PutMsgTypes.gblInfo, 0)
             End If
+        Catch ex As Exception
+            Aj_1921.Aj_1953("Unable to start Monitoring Service.", PutMsgTypes.gblInfo, 0)
         Finally
             Windows.Forms.Cursor.Current = Cursors.Default
         End Try
