@@ -280,7 +280,7 @@ OkFound:
             ' Restore errors are swallowed, so the original exception message is still reported.
             ' The restore line is added only if both steps complete.
             Try
-                Kill(Aj_714.g.dbLocation)
+                If System.IO.File.Exists(Aj_714.g.dbLocation) Then Kill(Aj_714.g.dbLocation)
                 Rename(Aj_714.g.dbLocation & aj_44.aj_227("aj_1957"), Aj_714.g.dbLocation)
                 sMsg &= vbCrLf & aj_44.aj_227("aj_1968")
             Catch asex As Exception
