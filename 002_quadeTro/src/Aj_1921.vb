@@ -276,7 +276,9 @@ Friend Module Aj_1921
             ' ignored and the message does not claim a restore.
             If Backedup = True Then
                 Try
-                    Kill(g.dbLocation)
+                    If Dir(g.dbLocation) <> "" Then
+                        Kill(g.dbLocation)
+                    End If
                     Rename(g.dbLocation + ".bak", g.dbLocation)
                     szMsg = szMsg & vbCrLf & "Original Data Base Was restored"
                 Catch exb As Exception
