@@ -218,7 +218,7 @@ Public Class Aj_2193
                 '
                 'decode the response
                 i = decodebuf(DataBuffer, iData, iHdr)
-                If iHdr.i_id = (224 + ThreadSeq) Then Exit While
+                If iHdr.i_id = (224 + ThreadSeq) AndAlso DataBuffer(20) = 0 Then Exit While
             End While
             '
             RcvTime = Microsoft.VisualBasic.DateAndTime.Timer
