@@ -223,9 +223,9 @@ Public Class Aj_2209
         Finally
             Try
                 SocketHandle.Shutdown(SocketShutdown.Both)
-                SocketHandle.Close()
             Catch ex As Exception
             End Try
+            SocketHandle.Close()
         End Try
 Exiting:
         '
@@ -250,6 +250,8 @@ Exiting:
                 If Verbose Then Lg("aj_1369" & szResp & "aj_1370" & Left(CheckString, Len(szResp)))
                 Return False
             End If
+        Else
+            Return False
         End If
         '
         Return True
