@@ -589,9 +589,9 @@ Recv:
            Finally
                'socket shutdown
                Try
-                   ' Errors while closing, such as Shutdown on a socket that never connected, are
+                   ' Shutdown runs only on a connected socket, and errors while closing are
                    ' swallowed so they cannot replace the result already recorded.
-                   s_socket.Shutdown(SocketShutdown.Both)
+                   If s_socket.Connected Then s_socket.Shutdown(SocketShutdown.Both)
                    s_socket.Close()
                Catch ee As Exception
                End Try
@@ -618,8 +618,8 @@ ShutDown:
            'receive data
            v = s.Receive(recv_data, 1536, 0)
 
-           ' Receive returns zero when the server has closed the connection; that case skips the
-           ' comparison and counts as valid, while a timeout throws to Aj_1335's Catch instead.
+           ' Receive returns zero when the server has closed the connection; that case counts as
+           ' invalid, while a timeout throws to Aj_1335's Catch instead.
            If v > 0 Then
                ' ASCII gives one character per byte, so keeping the first v characters drops the
                ' unused zero bytes of the buffer, e.g. a 16-byte greeting yields 16 characters.
@@ -632,6 +632,10 @@ ShutDown:
                    If mVerbose Then Lg("Invalid Response: Expected >" & szResp & "<, receive >" & Left(rcvData, Len(szResp)))
                    Return False
                End If
+           Else
+               mLogMsgs.Add("Invalid Response: Expected >" & szResp & "<, receive >")
+               If mVerbose Then Lg("Invalid Response: Expected >" & szResp & "<, receive >")
+               Return False
            End If
            Return True
        End Function
