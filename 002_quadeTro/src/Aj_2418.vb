@@ -384,7 +384,7 @@ Partial Public Class Aj_2418
             Catch ex As Exception
                 PutMsg("Error building report " + LVI.Text + ": " + vbCrLf + ex.Message, PutMsgTypes.gblError, 0)
             Finally
-                oRs.Close()
+                If oRs IsNot Nothing Then oRs.Close()
                 CloseGlobalConnection(gconn)
             End Try
         End If
@@ -446,8 +446,8 @@ Partial Public Class Aj_2418
                 oRs = oCmd.ExecuteReader(CommandBehavior.SingleRow)
                 If oRs.Read Then
                     szRptName = oRs("fdName").ToString
-                    szRptTitle = PrepTextEx(oRs("Title").ToString)
-                    szRptDesc = PrepTextEx(oRs("Description").ToString)
+                    szRptTitle = oRs("Title").ToString
+                    szRptDesc = oRs("Description").ToString
                     szSQL = "INSERT INTO [Reports] ( [fdName], [Title], [fdDispName], [Description], [fdTitleLen], [fdOutputPath], [fdPostCreate], [fdOpen], [fdBetweenDates],"
                     szSQL += " [fdSpArgs], [fdIsCrystal], [fdCreateFolder], [fdLastOrCustom], [fdFromDate], [fdToDate], [fdSort])"
                     szSQL += " values ("
@@ -455,11 +455,12 @@ Partial Public Class Aj_2418
                     ' and szValues at insert time. That makes the name the first value, matching
                     ' [fdName] as the first column. fdPostCreate is always False for the copy. The
                     ' dates use # delimiters as Jet-style date literals.
-                    szValues = ", " & szRptTitle & ", " & PrepTextEx(oRs("fdDispName").ToString) & ", " & szRptDesc & ", " & Val(oRs("fdTitleLen").ToString) & ", " & PrepTextEx(oRs("fdOutputPath").ToString) & ", " & False & ", " & oRs("fdOpen") & ", " & oRs("fdBetweenDates") & "," & PrepTextEx(oRs("fdSpArgs").ToString) & ", " & oRs("fdIsCrystal") & ", " & oRs("fdCreateFolder") & ", " & PrepTextEx(oRs("fdLastOrCustom").ToString) & ", #" & PrepDateEx(oRs("fdFromDate").ToString) & "#, #" & PrepDateEx(oRs("fdToDate").ToString) & "#, " & PrepTextEx(oRs("fdSort").ToString) & ")"
+                    szValues = ", " & PrepTextEx(szRptTitle) & ", " & PrepTextEx(oRs("fdDispName").ToString) & ", " & PrepTextEx(szRptDesc) & ", " & Val(oRs("fdTitleLen").ToString) & ", " & PrepTextEx(oRs("fdOutputPath").ToString) & ", " & False & ", " & oRs("fdOpen") & ", " & oRs("fdBetweenDates") & "," & PrepTextEx(oRs("fdSpArgs").ToString) & ", " & oRs("fdIsCrystal") & ", " & oRs("fdCreateFolder") & ", " & PrepTextEx(oRs("fdLastOrCustom").ToString) & ", #" & PrepDateEx(oRs("fdFromDate").ToString) & "#, #" & PrepDateEx(oRs("fdToDate").ToString) & "#, " & PrepTextEx(oRs("fdSort").ToString) & ")"
                     oRs.Close()
                 End If
             Catch ex As Exception
                 PutMsg("Could not read report details: " & ex.Message, PutMsgTypes.gblError, 0)
+                CloseGlobalConnection(gconn)
                 Return False
             End Try
 
@@ -470,6 +471,7 @@ Partial Public Class Aj_2418
                 Else
                     szListViewName = "Copy (" & iCount & ") of " & szRptName
                 End If
+                szListViewName = Mid(szListViewName, 1, 50)
                 ' check to see if it exists
                 Try
                     oCmd.CommandText = "SELECT * FROM [Reports] WHERE [fdName] = " & PrepTextEx(szListViewName)
@@ -482,6 +484,7 @@ Partial Public Class Aj_2418
                     End If
                 Catch ex As Exception
                     PutMsg("Could not clone report: " & ex.Message, PutMsgTypes.gblError, 0)
+                    CloseGlobalConnection(gconn)
                     Return False
                 Finally
                     oRs.Close()
@@ -495,6 +498,7 @@ Partial Public Class Aj_2418
                 iRecs = oCmd.ExecuteNonQuery
             Catch ex As Exception
                 PutMsg("Could not insert new report: " & ex.Message, PutMsgTypes.gblError, 0)
+                CloseGlobalConnection(gconn)
                 Return False
             End Try
 
@@ -545,7 +549,7 @@ Partial Public Class Aj_2418
 
         If FillGlobalConnection(gconn) Then
             Try
-                For i = 0 To Me.lvReports.SelectedItems.Count - 1
+                For i = Me.lvReports.SelectedItems.Count - 1 To 0 Step -1
                     LVI = Me.lvReports.SelectedItems(i)
                     oCmd.CommandText = "DELETE FROM [Reports] WHERE [fdID] = " & LVI.Tag
                     oCmd.Connection = gconn
