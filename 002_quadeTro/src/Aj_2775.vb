@@ -94,6 +94,7 @@ Partial Public Class Aj_2775
                     ' save data and exit
                     If Not lclUpdate() Then
                        e.Cancel = True
+                       Exit Sub
                     End If
             End Select
         End If
