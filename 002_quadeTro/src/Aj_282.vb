@@ -121,6 +121,7 @@ Public Class Aj_282
         If dr.Read Then
 
             Status = True
+            res = True
             ID = CInt(dr(Aj_44.aj_227("aj_308")).ToString)
             Me.cName = dr(Aj_44.aj_227("aj_307")).ToString
             Me.Org = dr(Aj_44.aj_227("aj_311")).ToString
@@ -483,6 +484,9 @@ Public Class Aj_282
                 End If
             Next
 
+        Else
+            'Close the connection
+            Call RegTools.CloseDB(connContacts)
         End If
 
         Return True
