@@ -173,6 +173,7 @@ Module Aj_2941
             Case aj_227("aj_1201")
                 szDateWhere = aj_227("aj_46")
                 szdateWhere2 = aj_227("aj_46")
+                Return True
             Case aj_227("aj_1202")
                 szDateWhere = Date.Today.Date.ToShortDateString()
                 szdateWhere2 = Date.Today.Date.ToShortDateString()
