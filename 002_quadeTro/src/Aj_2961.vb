@@ -180,8 +180,10 @@ Module Aj_2961
                     On Error Resume Next
                     dtSecondDate = CDate(Date.Today.Month - 1 & "aj_2982" & Date.Today.Year.ToString).ToShortDateString
                     If Err.Number Then
+                        Err.Clear()
                         dtSecondDate = CDate(Date.Today.Month - 1 & "aj_2983" & Date.Today.Year.ToString).ToShortDateString
                         If Err.Number Then
+                            Err.Clear()
                             dtSecondDate = CDate(Date.Today.Month - 1 & "aj_2984" & Date.Today.Year.ToString).ToShortDateString
                             If Err.Number Then
                                 On Error GoTo 0
@@ -203,6 +205,10 @@ Module Aj_2961
                 'we dont set dates here
                 Return True
         End Select
+
+        If dtFirstDate = "aj_46" Then
+            Return True
+        End If
 
         sDate = dtFirstDate
         eDate = dtSecondDate
