@@ -220,10 +220,12 @@ Public Class Aj_3066
             ' AUTH LOGIN are used.
             If (LogonID.Trim = "") Then     ' standard SMTP - no authentication needed
                 If Not StdSMTP(MySock) Then
+                    mStatus = "F"c
                     Return (False)
                 End If
             Else                            ' service needs authentication
                 If Not AuthSMTP(MySock) Then
+                    mStatus = "F"c
                     Return (False)
                 End If
             End If
@@ -446,6 +448,7 @@ ExitFunc:
 
                 While InStr(sRecvStr, sSubStr) = 0
                     iRecvStrSize = s.Receive(bytz, bytz.Length, 0)
+                    If iRecvStrSize = 0 Then Exit While
                     sRecvStr = sRecvStr + Left(System.Text.Encoding.ASCII.GetChars(bytz), iRecvStrSize)
                 End While
 
