@@ -248,11 +248,13 @@ Public Class Aj_3086
             If LogonID.Trim() = aj_44.aj_227("aj_46") Then
                 If Not StdSMTP(sckTestSocket) Then
                     'just return the status to indicate failure.
+                    mStatus = "F"
                     Return False
                 End If
             Else
                 If Not AuthSMTP(sckTestSocket) Then
                     'just return the status to indicate failure.
+                    mStatus = "F"
                     Return False
                 End If
             End If
@@ -486,6 +488,7 @@ ExitTheTest:
                 szRcvEndCond = vbCrLf & Mid(strBuff, 1, 3) & aj_44.aj_227("aj_137")
                 While InStr(strBuff, szRcvEndCond) = 0
                     iRcvd = s.Receive(inbuf, inbuf.Length, 0)
+                    If iRcvd = 0 Then Exit While
                     strBuff = strBuff & Left(New String(Encoding.ASCII.GetChars(inbuf)), iRcvd)
                 End While
             End If
