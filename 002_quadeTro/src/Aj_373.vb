@@ -66,6 +66,8 @@ Public Class Aj_373
             End Try
 
 
+        Else
+            Call RegTools.CloseDB(conn)
         End If
     End Function
 
