@@ -306,6 +306,7 @@ Partial Public Class Options
         Dim szProxyName As String = cmbProxyName.SelectedItem.ToString
         p = Nothing
         p = New ProxyServer
+        bNewProxy = False
 
         Dim iProxy As Integer = p.GetID(szProxyName)
         ' GetID returns 0 when no stored proxy has this name. The fields are then emptied and
@@ -450,6 +451,17 @@ Partial Public Class Options
             If bNewProxy And iProxy > 0 Then
                 FlagMsg(1, cmbProxyName, "There is a Proxy with this name already." & ControlChars.CrLf & "Invalid Proxy Name")
                 Exit Function
+            End If
+
+            ' An existing proxy keeps the ID stored under its previous name. The new name may
+            ' not belong to a different stored proxy.
+            If Not bNewProxy Then
+                Dim iOldProxy As Integer = p.GetID(szOldProxy)
+                If iProxy > 0 And iProxy <> iOldProxy Then
+                    FlagMsg(1, cmbProxyName, "There is a Proxy with this name already." & ControlChars.CrLf & "Invalid Proxy Name")
+                    Exit Function
+                End If
+                iProxy = iOldProxy
             End If
 
             p.Save(iProxy)
