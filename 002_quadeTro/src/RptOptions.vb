@@ -369,7 +369,7 @@ Public Class RptOptions
             End If
         End If
         If CurRpt.rptDateNeeded Then
-            If clstDateRange.SelectedItems.Count = 0 Then
+            If clstDateRange.CheckedItems.Count = 0 Then
                 If dtStartDate.Value > Now() Then
                     AppGlobals.PutMsg("Start Date cannot be a future date", DbUtils.PutMsgTypes.gblError, 0)
                     TabControl1.SelectedIndex = 2
@@ -471,7 +471,11 @@ Public Class RptOptions
         Dim szSvrString As String
         Dim szDateRange As String
         szSvrString = BuildServerList()
-        szDateRange = clstDateRange.SelectedItem
+        If clstDateRange.CheckedItems.Count > 0 AndAlso clstDateRange.CheckedItems(0).ToString() <> "Date Range" Then
+            szDateRange = clstDateRange.CheckedItems(0).ToString()
+        Else
+            szDateRange = Nothing
+        End If
         Try
             DbUtils.OpenConnection(conn)
             sqlcommand.Connection = conn
@@ -543,6 +547,7 @@ Public Class RptOptions
             AppGlobals.obnetoMainref.StatusBar1.Panels(0).Text = "Options Saved"
             Return True
         Catch exCmp As Exception
+            DbUtils.CloseConnection(conn)
             AppGlobals.PutMsg("Error Saving Report. " & vbCrLf & exCmp.Message, _
                     DbUtils.PutMsgTypes.gblWarning, 0)
             Return False
