@@ -208,7 +208,7 @@ Public Class RptWriter
 
         ' Only the folder part of the output path is created.
         If mRptCreatePath Then
-            ValidatePath(modGlobal.PathOnly(mRptPath))
+            If Not ValidatePath(modGlobal.PathOnly(mRptPath)) Then Return False
         End If
 
         'Array.Sort must be call to order the Key words in ascending order
@@ -381,6 +381,8 @@ Public Class RptWriter
         While dr.Read()
             CopyReportData(dr, wrkReport)
         End While
+        dr.Close()
+        modGlobal.CloseDB(DBConn)
 
         OutName = GetOutName()
         Try
@@ -468,6 +470,9 @@ Public Class RptWriter
         Catch exp As Exception
             mRptMessage = StringTable.GetString("aj_2823") & OutName & vbCrLf & exp.Message
             mStatus = FILEERROR
+            dr.Close()
+            modGlobal.CloseDB(DBConn)
+            If SR IsNot Nothing Then SR.Close()
             Return False
         End Try
         pos1 = 0
@@ -481,6 +486,9 @@ Public Class RptWriter
             Catch exp As Exception
                 mRptMessage = StringTable.GetString("aj_2832") & OutName & vbCrLf & exp.Message
                 mStatus = FILEERROR
+                dr.Close()
+                modGlobal.CloseDB(DBConn)
+                SR.Close()
                 Return False
             End Try
         End While
@@ -606,7 +614,7 @@ Public Class RptWriter
     End Function
     Function IsKeyWord(ByVal szKy As String) As Boolean
 
-        Return Array.BinarySearch(KyWord, szKy) <> 0
+        Return Array.BinarySearch(KyWord, szKy) >= 0
 
     End Function
     ''' <summary>
