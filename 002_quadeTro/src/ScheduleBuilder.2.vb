@@ -64,6 +64,7 @@ Public Class ScheduleBuilder
     Private connSched As OleDbConnection = New OleDbConnection
     Private sqlCommandSched As OleDbCommand = New OleDbCommand
     Dim bDataChanged As Boolean 'toggled to True if there is a datachange and the form needs to be saved when closing
+    Dim bSwitchingSched As Boolean 'True while the dropdown text is set back to the loaded schedule name
 
 #End Region
 
@@ -123,15 +124,15 @@ Public Class ScheduleBuilder
 
 
             Select Case dayLoop
-                Case 1 : tmpLabel.Text = "9 AM"
-                Case 2 : tmpLabel.Text = "11 AM"
-                Case 3 : tmpLabel.Text = "1 PM"
-                Case 4 : tmpLabel.Text = "3 PM"
-                Case 5 : tmpLabel.Text = "5 PM"
-                Case 6 : tmpLabel.Text = "7 PM"
-                Case 7 : tmpLabel.Text = "9 PM"
-                Case 8 : tmpLabel.Text = "11 PM"
-                Case 9 : tmpLabel.Text = "9 AM"
+                Case 1 : tmpLabel.Text = "12 AM"
+                Case 2 : tmpLabel.Text = "3 AM"
+                Case 3 : tmpLabel.Text = "6 AM"
+                Case 4 : tmpLabel.Text = "9 AM"
+                Case 5 : tmpLabel.Text = "12 PM"
+                Case 6 : tmpLabel.Text = "3 PM"
+                Case 7 : tmpLabel.Text = "6 PM"
+                Case 8 : tmpLabel.Text = "9 PM"
+                Case 9 : tmpLabel.Text = "12 AM"
 
             End Select
             hrLabels(dayLoop) = tmpLabel
@@ -201,6 +202,9 @@ Public Class ScheduleBuilder
             g.DrawLine(Pen, x1, y1, x2 + 2, y1)
 
         Next dayLoop
+
+        Pen.Dispose()
+        g.Dispose()
 
     End Sub
 
@@ -272,7 +276,14 @@ Public Class ScheduleBuilder
     Private Sub cmbSchedName_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbSchedName.SelectedIndexChanged
         'if the user changes the schedule - we need to check for unsaved updates to the prior schedule - allow user to cancel if necessary to save
 
-        If CancelClose() Then Exit Sub 'Check if user wants to cancel out of this new schedule in dropdown
+        If bSwitchingSched Then Exit Sub
+        Dim newName As String = cmbSchedName.Text
+        bSwitchingSched = True
+        cmbSchedName.Text = lastcmbName
+        Dim bCancel As Boolean = CancelClose()
+        If Not bCancel Then cmbSchedName.Text = newName
+        bSwitchingSched = False
+        If bCancel Then Exit Sub 'Check if user wants to cancel out of this new schedule in dropdown
 
         ' When CancelClose returns True, nothing is reloaded, so the grid and fields still hold
         ' the earlier schedule.
@@ -669,6 +680,7 @@ Public Class ScheduleBuilder
 
         ' The schedule row is deleted before the references are reset. If the UPDATE below fails,
         ' the row is already gone.
+        On Error GoTo DeleteFailed
         strSQL = "DELETE FROM tblTable_Schedules"
         strSQL = strSQL & " WHERE ID = " & rID
         sqlCommandSched.CommandText = strSQL
@@ -699,6 +711,11 @@ Public Class ScheduleBuilder
         Next
 
         SetupNewSched()
+        Exit Sub
+
+DeleteFailed:
+        obnetoClose(connSched)
+        Throw Err.GetException()
 
     End Sub
 
