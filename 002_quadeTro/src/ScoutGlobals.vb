@@ -329,6 +329,7 @@ Public Class ScoutGlobals
         ' the settings load.
         On Error Resume Next
         ' With a single argument, OpenSubKey opens the key read-only.
+        mdbLocation = StringTable.GetString("aj_46")
         scoutKey = scoutKey.OpenSubKey("Software\\obneto Software\\quadeTro\\")
         ' GetValue returns the string-table default when the JobsDB value is absent.
         mdbLocation = scoutKey.GetValue("JobsDB", StringTable.GetString("aj_46"))
@@ -363,8 +364,8 @@ Public Class ScoutGlobals
             mC_Info.RegUpdate = rdr("RegUpdate")
             mSerial = rdr("serial").ToString     ' keep a freeze of the registered serial number.
             mDBVersionID = rdr("dbVersion").ToString
-            rdr.Close()
         End If
+        rdr.Close()
         On Error Resume Next    ' Lets keep compatibility... be able to load data even if table scoutSystem is missing.
         SQL = "Select * from scoutSystem where ID = 1;"
         command.CommandText = SQL
