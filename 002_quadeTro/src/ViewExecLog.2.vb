@@ -49,6 +49,7 @@ Public Class ViewExecLog
         If rc.Status = False Then
             MsgBox("Resource ID " & rID & " was not found in the NetMon Database.", MsgBoxStyle.OkOnly, "quadeTro Network Monitor")
             Me.Close()
+            Exit Sub
         End If
 
         Me.txtResource.Text = rc.Server
@@ -73,7 +74,11 @@ Public Class ViewExecLog
         Call BuildColumns()
         Call LoadColumns()
 
-        Me.lblCount.Text = "No Entries"
+        If ListView1.Items.Count = 0 Then
+            Me.lblCount.Text = "No Entries"
+        Else
+            Me.lblCount.Text = CStr(ListView1.Items.Count) & " Entries"
+        End If
 
         Me.Cursor = Cursors.Default
         Cursor.Current = Cursors.Default
@@ -124,7 +129,7 @@ Public Class ViewExecLog
                 lvItem.SubItems.Add("No")
                 lvItem.ForeColor = Color.Red
             End If
-            lvItem.SubItems.Add(Format$(dr("EmailSent"), "mmm dd, yyyy"))
+            lvItem.SubItems.Add(Format$(dr("EmailSent"), "MMM dd, yyyy"))
 
 
             oButton = New Button
@@ -163,6 +168,7 @@ Public Class ViewExecLog
 
         FormViewTest = New ViewTest(CInt(Val(lvItem.Tag.ToString)))
         FormViewTest.ShowDialog(Me)
+        FormViewTest.Dispose()
     End Sub
 
     ''' <summary>
