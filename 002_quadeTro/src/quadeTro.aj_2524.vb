@@ -149,6 +149,9 @@ Public Class Aj_2524
     AddHandler txtFTPPassword.TextChanged, AddressOf TxtChanged
     AddHandler txtFTPPassword.TextChanged, AddressOf TxtChanged
     AddHandler txtFTPPort.TextChanged, AddressOf TxtChanged
+    AddHandler txtPOP3LogonID.TextChanged, AddressOf TxtChanged
+    AddHandler txtPOP3Password.TextChanged, AddressOf TxtChanged
+    AddHandler txtPOP3Port.TextChanged, AddressOf TxtChanged
     AddHandler txtHTTPLogonID.TextChanged, AddressOf TxtChanged
     AddHandler txtHTTPMaxReturn.TextChanged, AddressOf TxtChanged
     AddHandler txtHTTPPage.TextChanged, AddressOf TxtChanged
@@ -731,7 +734,7 @@ Public Class Aj_2524
                 Return (EditPOP3Tab(curtab))
             Case aj_44.aj_227("aj_2678") 'FTP
                 Return (EditFTPTab(curtab))
-            Case aj_44.aj_227("aj_2681") 'HTTP
+            Case aj_44.aj_227("aj_2681"), aj_44.aj_227("aj_2682") 'HTTP, HTTPS
                 Return (EditHTTPTab(curtab))
             Case Else
                 bret_val = True
@@ -1087,6 +1090,10 @@ Public Class Aj_2524
         cmbSchedule.SelectedIndex = OrigCnt
       End If
     End If
+    dr.Close()
+
+    'Close connection to the database
+    Aj_714.Aj_901(cn)
   End Sub
 
   Private Function GetScheduleName(ByVal rID As Integer) As String
