@@ -112,7 +112,7 @@ Public Class TrayScout
                     Aj_95.Aj_251.Aj_268(a, 9)
                 End If
                 Aj_95.Aj_251.Aj_265(a)
-            Else : Aj_95.Aj_481(Aj_95.Aj_375(Aj_95.g.AppPath) & "quadeTro.exe", "Open", 0, 0)
+            Else : Aj_95.Aj_481(Aj_95.Aj_375(Aj_95.g.AppPath) & "quadeTro.exe", "Open", Nothing, Nothing)
             End If
 
         Catch ex As Exception
