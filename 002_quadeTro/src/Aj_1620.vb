@@ -1326,7 +1326,7 @@ Public Class Aj_1620
     Private Sub mnuHelp_Support_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuHelp_Support.Click
         Dim rc As Long = NativeMethods.GetDesktopWindow()
         Dim strURL As String = "aj_1873"
-        RegTools.RunShellExecute("open", strURL, 0, 0, 1)
+        RegTools.RunShellExecute("open", strURL, Nothing, Nothing, 1)
     End Sub
 
     ''' <summary>
@@ -1794,7 +1794,7 @@ Public Class Aj_1620
     Private Sub MnuHelp_BugReport_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MnuHelp_BugReport.Click
         Dim rc As Long = NativeMethods.GetDesktopWindow()
         Dim strURL As String = "aj_1908"
-        RegTools.RunShellExecute("open", strURL, 0, 0, 1)
+        RegTools.RunShellExecute("open", strURL, Nothing, Nothing, 1)
     End Sub
 
     ''' <summary>
