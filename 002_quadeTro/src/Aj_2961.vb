@@ -223,7 +223,7 @@ Module Aj_2961
 
         lngPID = RegTools.NativeMethods.GetDesktopWindow()
 
-        RegTools.RunShellExecute("aj_1775", szPath, 0, 0, 1)
+        RegTools.RunShellExecute("aj_1775", szPath, Nothing, Nothing, 1)
 
     End Function
 
