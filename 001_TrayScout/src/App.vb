@@ -475,6 +475,7 @@ t:
     ''' end-of-data marker.
     ''' </summary>
     Private Function SendMsg(ByVal szMsg As String, ByVal s As Socket) As Boolean
+        szMsg = Replace(szMsg, vbLf & ".", vbLf & "..")
         szMsg = szMsg & vbCrLf & "."
         Return SendCommand(szMsg, s)
     End Function
@@ -592,6 +593,7 @@ Public Class TrayMonitor
             dr = sqlCommandResources.ExecuteReader()
 
             Do While dr.Read()
+                Try
                 'Open the task, check to verify status.  If status = runnable add to queue to be run.
                 oTmpTask = New TestTask
                 ' Only calls for which Aj_61 returns true are queued. Aj_1005 runs before the task
@@ -608,6 +610,9 @@ Public Class TrayMonitor
                     'Signal queue should be checked
                     Aj_840.TaskQueued.Set()
                 End If
+                Catch exc As Exception
+                    Aj_95.Aj_392("Error queueing tasks: " & exc.Message, "ERROR")
+                End Try
             Loop
             'close the data harness
             dr.Close()
