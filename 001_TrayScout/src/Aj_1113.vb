@@ -103,6 +103,7 @@ Public Class Aj_1113
         Dim NByteMsg As Integer
         Dim sServerTime As IPEndPoint
         Dim hServerEntry As IPHostEntry
+        Dim s As System.Net.Sockets.Socket
         ' Filled from g.emTimeOut, which is in seconds, so 30 becomes 30000 ms. The value is used
         ' for both sends and receives.
         Dim iMilliSecTimeOut As Integer
@@ -123,7 +124,7 @@ Public Class Aj_1113
             hServerEntry = Dns.Resolve(g.emServer)
             sServerTime = New IPEndPoint(hServerEntry.AddressList(0), g.emPort)
 
-            Dim s As New System.Net.Sockets.Socket(Sockets.AddressFamily.InterNetwork, Sockets.SocketType.Stream, Sockets.ProtocolType.Tcp)
+            s = New System.Net.Sockets.Socket(Sockets.AddressFamily.InterNetwork, Sockets.SocketType.Stream, Sockets.ProtocolType.Tcp)
             s.SetSocketOption(Sockets.SocketOptionLevel.Socket, Sockets.SocketOptionName.ReceiveTimeout, iMilliSecTimeOut)
             s.SetSocketOption(Sockets.SocketOptionLevel.Socket, Sockets.SocketOptionName.SendTimeout, iMilliSecTimeOut)
 
@@ -194,6 +195,7 @@ Public Class Aj_1113
             Return True
         Catch ex As Exception
             ErrMsg = ex.Message
+            If Not s Is Nothing Then s.Close()
             Call Aj_392("Email could not be sent to " & MailTo & ": " & ex.Message, "CTestCaseEmail.Mail")
             Return False
         End Try
