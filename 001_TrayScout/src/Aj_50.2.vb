@@ -27,10 +27,11 @@ Public Class Aj_50
     Dim rowcount As Long
 
     Dim sqlreader As OleDbDataReader = sqlcommand.ExecuteReader
+    Try
 
     If sqlreader.Read() Then
       Status = True
-      ID = CType(sqlreader(aj_44.aj_227("aj_64")).ToString(), Integer)
+      Me.ID = CType(sqlreader(aj_44.aj_227("aj_64")).ToString(), Integer)
       Name = sqlreader(aj_44.aj_227("aj_65")).ToString()
       Addr = sqlreader(aj_44.aj_227("aj_67")).ToString()
       Login = sqlreader(aj_44.aj_227("aj_68")).ToString()
@@ -40,7 +41,7 @@ Public Class Aj_50
       Script = sqlreader(aj_44.aj_227("aj_71")).ToString()
     Else
       Status = False
-      ID = CType(0, Long)
+      Me.ID = CType(0, Long)
       Name = aj_44.aj_227("aj_48")
       Addr = aj_44.aj_227("aj_48")
       Login = aj_44.aj_227("aj_48")
@@ -49,9 +50,11 @@ Public Class Aj_50
       Script = aj_44.aj_227("aj_48")
     End If
 
+    Finally
     sqlreader.Close()
     Call Aj_95.Aj_345(conn)
-    Return rowcount
+    End Try
+    Return Me.ID
   End Function
 
   Public Function Aj_73(ByVal rName As String) As Long
