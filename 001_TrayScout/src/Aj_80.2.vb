@@ -6,6 +6,7 @@ Public Class Aj_80
 
   Public Sub stStart()
     Call Aj_95.Aj_327(conn)
+    Try
 
     szSQL = aj_44.aj_227("aj_83")
     ' Now is turned into text with the current culture's date format, so the stored text follows
@@ -21,7 +22,9 @@ Public Class Aj_80
     sqlCommand.Connection = conn
     sqlCommand.ExecuteNonQuery()
 
+    Finally
     Call Aj_95.Aj_345(conn)
+    End Try
   End Sub
 
   ''' <summary>
@@ -30,6 +33,7 @@ Public Class Aj_80
   ''' </summary>
   Public Sub stUpdate(ByVal stat As Char)
     Call Aj_95.Aj_327(conn)
+    Try
 
     szSQL = aj_44.aj_227("aj_83")
     szSQL &= aj_44.aj_227("aj_87") & "?" & aj_44.aj_227("aj_88")
@@ -43,11 +47,14 @@ Public Class Aj_80
     sqlCommand.ExecuteNonQuery()
     sqlCommand.Parameters.Clear()
 
+    Finally
     Call Aj_95.Aj_345(conn)
+    End Try
   End Sub
 
   Public Sub stStop()
     Call Aj_95.Aj_327(conn)
+    Try
 
     szSQL = aj_44.aj_227("aj_83")
     szSQL &= aj_44.aj_227("aj_93") & CType(Now, Date) & aj_44.aj_227("aj_85")
@@ -60,7 +67,9 @@ Public Class Aj_80
     sqlCommand.Connection = conn
     sqlCommand.ExecuteNonQuery()
 
+    Finally
     Call Aj_95.Aj_345(conn)
+    End Try
   End Sub
 
 End Class
