@@ -52,7 +52,7 @@ Public Class TestWorker
     ''' <summary>
     ''' Runs until StopService is set, checking the flag only after a task finishes or a wait
     ''' ends. An interrupt, either while a task runs or while waiting, ends the loop. Any other
-    ''' exception escapes this method.
+    ''' exception from a task is logged and the loop goes on.
     ''' </summary>
     Public Sub TaskWait()
         Dim nT As TestTask
@@ -67,7 +67,13 @@ Public Class TestWorker
                 SyncLock (Aj_840.TaskQueue.SyncRoot)
                     nT = CType(Aj_840.TaskQueue.Dequeue(), TestTask)
                 End SyncLock
+                Try
                 ProcessTask(nT)
+                Catch exTask As Exception When Not TypeOf exTask Is System.Threading.ThreadInterruptedException
+                    Running = False
+                    Aj_840.CurTasks -= 1
+                    Aj_95.Aj_392("Error processing task: " & exTask.Message, "ERROR")
+                End Try
             Catch ex
                 Exit Do
             Catch exInvalidOperation
@@ -225,7 +231,7 @@ Public Class TestWorker
     ''' <summary>
     ''' Joins the test's messages, one line each after CleanText, and inserts one Log row.
     ''' It then finds the new row again by the server (ResID) and the same dtCur text and returns its LogID.
-    ''' It returns 0 if the insert never succeeds.
+    ''' It returns 0 if the insert or the lookup never succeeds.
     ''' </summary>
     Private Function PutLogMsg(ByVal nT As TestTask, ByVal tstObj As Aj_517) As Integer
         Dim tEnum As IEnumerator = tstObj.LogMsgs.GetEnumerator
@@ -249,7 +255,7 @@ Public Class TestWorker
         ' failed lookup therefore repeats only the lookup and never inserts a second row.
         For i As Integer = 1 To 4
             Try
-                returnVal = CType(sqlCommandResources.ExecuteNonQuery(), Integer)
+                sqlCommandResources.ExecuteNonQuery()
                 sqlCommandResources.CommandText = "Select LogID from Log Where ResID = " & nT.ServerID & " and dtAdded = '" & dtCur & "'"
                 returnVal = CType(sqlCommandResources.ExecuteScalar(), Integer)
                 Exit For
