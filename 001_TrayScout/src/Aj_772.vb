@@ -194,6 +194,8 @@ Public Class Aj_772
         ' A proxy is used when Aj_61 loads a non-empty address for ProxyID.
         If Not oProxy.Addr = "" Then
             UseProxy = True
+        Else
+            UseProxy = False
         End If
 
         '--- prepare IP addresses
@@ -287,9 +289,9 @@ Public Class Aj_772
                 ' The socket only proves reachability. It is closed whether or not Connect
                 ' succeeded, and errors from shutting down an unconnected socket are ignored.
                 HTTPSocket.Shutdown(Sockets.SocketShutdown.Both)
-                HTTPSocket.Close()
             Catch ex As Exception
             End Try
+            HTTPSocket.Close()
         End Try
         ' A failed connect ends the run before any HTTP request is sent.
         If mStatus = "F" Then Exit Function
@@ -326,8 +328,8 @@ Public Class Aj_772
                 Dim netCred2 As Net.NetworkCredential
                 If Not (oProxy.Login.Trim = "") Then
                     netCred2 = New Net.NetworkCredential(oProxy.Login.Trim, oProxy.Password.Trim)
-                    aC2.Add(New System.Uri("http://" & oProxy.Addr), "Basic", netCred2)
-                    aC2.Add(New System.Uri("http://" & oProxy.Addr), "Digest", netCred2)
+                    aC2.Add(New System.Uri("http://" & oProxy.Addr & ":" & CStr(oProxy.Port)), "Basic", netCred2)
+                    aC2.Add(New System.Uri("http://" & oProxy.Addr & ":" & CStr(oProxy.Port)), "Digest", netCred2)
                     iProxySettings.Credentials = aC2
                 End If
                 .Proxy = iProxySettings
@@ -389,8 +391,8 @@ Public Class Aj_772
                     Do Until k.MoveNext = False
                         Dim ce As Aj_777
                         ce = k.Current
-                        mLogMsgs.Add(ce.ErrMsg & ", Error #: " & Format(ce.ErrNum, "&H00000000"))
-                        If Me.Verbose Then Me.Lg(ce.ErrMsg & ", Error #: " & Format(ce.ErrNum, "&H00000000"))
+                        mLogMsgs.Add(ce.ErrMsg & ", Error #: " & "&H" & Hex(ce.ErrNum))
+                        If Me.Verbose Then Me.Lg(ce.ErrMsg & ", Error #: " & "&H" & Hex(ce.ErrNum))
                     Loop
                     Dim k2 As System.Collections.IEnumerator = Certs.GetEnumerator
                     Do Until k2.MoveNext = False
@@ -416,6 +418,7 @@ Public Class Aj_772
                 Else
                     mLogMsgs.Add(wex.Message)
                     If Me.Verbose Then Me.Lg(wex.Message)
+                    If Not wex.Response Is Nothing Then wex.Response.Close()
                 End If
             Catch ex As Exception
                 mStatus = "F"
