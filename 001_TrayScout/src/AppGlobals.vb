@@ -367,8 +367,9 @@ Public Class AppGlobals
 		Dim SQLCommand As OleDbCommand = New OleDbCommand
 		Dim SQLDReader As OleDbDataReader
 		Dim objdbConn As New OleDbConnection
-		' One connection serves both queries and is closed only at the end of the method.
+		' One connection serves both queries and is closed at the end, or when the first query fails.
 		Call Aj_95.Aj_327(objdbConn)
+		On Error GoTo LoadFailed
 		Dim StrQry As String
 
 		'Load constants from tblConstants:
@@ -379,7 +380,7 @@ Public Class AppGlobals
 		SQLDReader = SQLCommand.ExecuteReader(CommandBehavior.SingleRow)
 		'the query is built so on the first row we have the company id seldata
 		If SQLDReader.Read = True Then
-			' No error handler is active in this block. A missing column, or a DBNull passed
+			' An error here closes the reader and connection. A missing column, or a DBNull passed
 			' to CBool, raises an exception to the caller before the second query runs.
 			mC_Info.RefuseUpdate = CBool(SQLDReader.Item(aj_44.aj_227("aj_672")))
 			mC_Info.Name = SQLDReader.Item(aj_44.aj_227("aj_65")).ToString
@@ -399,8 +400,8 @@ Public Class AppGlobals
 			mC_Info.RegUpdate = CBool(SQLDReader.Item(aj_44.aj_227("aj_677")))
 			mSerial = SQLDReader.Item(aj_44.aj_227("aj_678")).ToString
 			mDBVersionID = SQLDReader.Item(aj_44.aj_227("aj_679")).ToString
-			SQLDReader.Close()
 		End If
+		SQLDReader.Close()
 
 		' From here on, a failing statement is skipped and execution continues, so each field
 		' below is set independently of the others.
@@ -466,6 +467,12 @@ Public Class AppGlobals
 		Call Aj_95.Aj_345(objdbConn)
 		' Restores normal error handling so that failures after this point propagate again.
 		On Error GoTo 0
+		Exit Sub
+
+LoadFailed:
+		If SQLDReader IsNot Nothing Then SQLDReader.Close()
+		Call Aj_95.Aj_345(objdbConn)
+		Throw Err.GetException()
 	End Sub
 
 	'--------------------------------------------------------------------------------
