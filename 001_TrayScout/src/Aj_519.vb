@@ -443,8 +443,8 @@ Public Class Aj_519
 
     ''' <summary>
     ''' Reads one reply. If the fourth character is aj_278, it keeps receiving until a line of CRLF
-    ''' plus the same three-character code plus aj_361 arrives. Receive blocks up to the socket's
-    ''' receive timeout and then throws to the caller.
+    ''' plus the same three-character code plus aj_361 arrives, or 0 bytes come. Receive blocks
+    ''' up to the socket's receive timeout and then throws to the caller.
     ''' </summary>
     Private Function ValidResponse(ByVal szResp As String, ByVal s As Socket, Optional ByVal nocheck As Boolean = False) As Boolean
         Dim c() As Byte = New Byte(4096) {}
@@ -460,6 +460,7 @@ Public Class Aj_519
                 strX = ControlChars.CrLf & Mid(strTmp, 1, 3) & aj_44.aj_227("aj_361")
                 Do While InStr(strTmp, strX) = 0
                     countX = s.Receive(c, 4096, SocketFlags.None)
+                    If countX = 0 Then Exit Do
                     strTmp = strTmp & Left(New String(ASCII.GetChars(c)), countX)
                 Loop
             End If
