@@ -273,8 +273,8 @@ Public Class Pop3Object
     ''' <summary>
     ''' Reads once, up to 1536 bytes, and compares only the first Len(szResp) characters: "+OK
     ''' ready" matches "+OK", while "-ERR bad" logs "Expected +OK Actual -ER" and returns False.
-    ''' When Receive returns 0 bytes the comparison is skipped and True is returned; a receive
-    ''' timeout throws into Run's Catch, giving "F".
+    ''' When Receive returns 0 bytes False is returned; a receive timeout throws into Run's Catch,
+    ''' giving "F".
     ''' </summary>
     Private Function ValidResponse(ByVal szResp As String, ByVal s As Socket) As Boolean
         Dim iPtr As Integer
@@ -291,6 +291,8 @@ Public Class Pop3Object
                 If Verbose Then Lg("Expected " & szResp & " Actual " & Left(rData, Len(szResp)))
                 Return False
             End If
+        Else
+            Return False
         End If
         Return True
     End Function
