@@ -216,10 +216,10 @@ Public Class Aj_519
             ' Errors raised while closing are swallowed so they cannot change the recorded status.
             Try
                 s.Shutdown(SocketShutdown.Both)
-                s.Close()
             Catch ex As Exception
 
             End Try
+            s.Close()
         End Try
         If mStatus = "P"c Then Return True Else Return False
     End Function
@@ -326,10 +326,10 @@ Public Class Aj_519
         Finally
             Try
                 s.Shutdown(SocketShutdown.Both)
-                s.Close()
             Catch ex As Exception
 
             End Try
+            s.Close()
         End Try
         If mStatus = "P"c Then Return True Else Return False
     End Function
