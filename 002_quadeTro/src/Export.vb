@@ -599,9 +599,9 @@ Public Class Export
         'Make Sure that something has been selected for the date
         '
         If CurDB.dbDateNeeded Then
-            ' The date checks run only when no preset is selected. They reject a start date later
+            ' The date checks run only when no preset is checked. They reject a start date later
             ' than Now, and an end date earlier than the start date.
-            If clstDateRange.SelectedItems.Count = 0 Then
+            If clstDateRange.CheckedItems.Count = 0 Then
                 ' 
                 If dtStartDate.Value > Now Then
                     Call Aj_1921.Aj_1953(aj_44.aj_227("aj_1255"), RegTools.PutMsgTypes.gblError, vbOKOnly)
@@ -817,7 +817,7 @@ Public Class Export
         Dim i As Integer
         If bComma Then
             For i = 0 To dr.FieldCount - 1
-                szRet = szRet & """" & dr(i).ToString & """" & aj_44.aj_227("aj_128")
+                szRet = szRet & """" & dr(i).ToString.Replace("""", """""") & """" & aj_44.aj_227("aj_128")
             Next
             ' Drops only the final character, the trailing separator. For values a and b, with the
             ' separator written as S, "a"S"b"S becomes "a"S"b".
@@ -1040,13 +1040,13 @@ Public Class Export
         ' 
         ' Save times
         If CurDB.dbDateNeeded Then
-            ' With no preset selected, the two picker dates are saved; otherwise only the preset's
+            ' With no preset checked, the two picker dates are saved; otherwise only the preset's
             ' name is saved.
-            If clstDateRange.SelectedItems.Count = 0 Then
+            If clstDateRange.CheckedItems.Count = 0 Then
                 optString = optString & aj_44.aj_227("aj_1294") & dtStartDate.Value.Date.ToString & vbCrLf
                 optString = optString & aj_44.aj_227("aj_1295") & dtEndDate.Value.Date.ToString & vbCrLf
             Else
-                optString = optString & aj_44.aj_227("aj_1296") & clstDateRange.SelectedItems(0) & vbCrLf
+                optString = optString & aj_44.aj_227("aj_1296") & clstDateRange.CheckedItems(0) & vbCrLf
             End If
         End If
         ' The checksum covers every character before this line. LoadOptions splits on the aj_1297
@@ -1083,7 +1083,7 @@ Public Class Export
         Try
             ' On an open failure, the title and szCurrentOptionsFile still switch to this path, so
             ' the next save dialog offers it.
-            srdOpts = New StreamReader(szOptFile)
+            srdOpts = New StreamReader(szOptFile, System.Text.Encoding.Default)
         Catch ex As Exception
             Me.Text = aj_44.aj_227("aj_1304") & szOptFile
             szCurrentOptionsFile = szOptFile
