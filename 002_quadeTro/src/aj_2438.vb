@@ -450,7 +450,7 @@ Public Class Aj_2438
                     ' Any exception during the build is reported here with the item's text.
                     Call Aj_1921.Aj_1953("Report " & itmX.Text & " failed: " & vbCrLf & ex.Message, RegTools.PutMsgTypes.gblError, 0)
                 Finally
-                    rs.Close()
+                    If Not IsNothing(rs) Then rs.Close()
                     Call RegTools.CloseDB(cn)
                 End Try
             End If
@@ -534,6 +534,7 @@ Public Class Aj_2438
                 End If
             Catch ex As Exception
                 Call Aj_1921.Aj_1953("Database error: " & ex.Message, RegTools.PutMsgTypes.gblError, 0)
+                Call RegTools.CloseDB(cn)
                 Return False
             End Try
 
@@ -546,6 +547,7 @@ Public Class Aj_2438
                 Else
                     szNewName = "Copy of (" & iCtr & ") of " & szName
                 End If
+                szNewName = Mid(szNewName, 1, 50)
                 Try
                     cmd.CommandText = "SELECT * FROM REPORTS where rName = ?"
                     ' Parameters are cleared because cmd is reused on every pass.
@@ -560,6 +562,7 @@ Public Class Aj_2438
                     End If
                 Catch ex As Exception
                     Call Aj_1921.Aj_1953("Database error: " & ex.Message, RegTools.PutMsgTypes.gblError, 0)
+                    Call RegTools.CloseDB(cn)
                     Return False
                 Finally
                     rs.Close()
@@ -568,8 +571,8 @@ Public Class Aj_2438
             Try
                 cmd.CommandText = szSQL1 & "?" & szSQL2
                 cmd.Parameters.Clear()
-                ' Only the stored name is cut to 50 characters. The list item added below uses
-                ' szNewName in full.
+                ' The name was cut to 50 characters above, so the stored name, the check and the
+                ' list item added below agree.
                 cmd.Parameters.Add(New OleDb.OleDbParameter("rName", Mid(szNewName, 1, 50)))
                 For Each v In vals
                     ' Positional binding, so each "?" name is irrelevant and the order of vals
@@ -579,6 +582,7 @@ Public Class Aj_2438
                 iRet = cmd.ExecuteNonQuery
             Catch ex As Exception
                 Call Aj_1921.Aj_1953("Database error: " & ex.Message, RegTools.PutMsgTypes.gblError, 0)
+                Call RegTools.CloseDB(cn)
                 Return False
 
             End Try
@@ -637,7 +641,7 @@ Public Class Aj_2438
             If RegTools.OpenDB(cn) Then
                 Try
                     Dim i As Integer
-                    For i = 0 To lvReports.SelectedItems.Count - 1
+                    For i = lvReports.SelectedItems.Count - 1 To 0 Step -1
                         itmX = lvReports.SelectedItems(i)
                         cmd.CommandText = "DELETE FROM Reports WHERE rID = ?"
                         cmd.Parameters.Clear()
