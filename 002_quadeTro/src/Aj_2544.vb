@@ -211,6 +211,9 @@ Public Class Aj_2544
         AddHandler txtFTPPassword.TextChanged, AddressOf TxtChanged
         AddHandler txtFTPPassword.TextChanged, AddressOf TxtChanged
         AddHandler txtFTPPort.TextChanged, AddressOf TxtChanged
+        AddHandler txtPOP3LogonID.TextChanged, AddressOf TxtChanged
+        AddHandler txtPOP3Password.TextChanged, AddressOf TxtChanged
+        AddHandler txtPOP3Port.TextChanged, AddressOf TxtChanged
         AddHandler txtHTTPLogonID.TextChanged, AddressOf TxtChanged
         AddHandler txtHTTPMaxReturn.TextChanged, AddressOf TxtChanged
         AddHandler txtHTTPPage.TextChanged, AddressOf TxtChanged
