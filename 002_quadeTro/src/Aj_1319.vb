@@ -275,12 +275,13 @@ Public Class Aj_1319
             mLogMsgs.Add(Excep.Message.ToString)
             If Verbose Then Lg(aj_44.aj_227("aj_1359") & Excep.ToString)
         Finally
-            ' Errors from shutting down or closing an unconnected or already failed socket are
-            ' swallowed so they cannot escape Finally and replace the recorded status.
+            ' Errors from shutting down an unconnected or already failed socket are swallowed so
+            ' they cannot escape Finally and replace the recorded status; Close runs regardless.
             Try
                 sock.Shutdown(System.Net.Sockets.SocketShutdown.Both)  ' Had problems with port numbers not being reused under rapid-fire client testing, don't seem to have them now
-                sock.Close()
             Catch ex As Exception
+            Finally
+                sock.Close()
             End Try
         End Try
         If mStatus = "P" Then
@@ -301,11 +302,11 @@ Public Class Aj_1319
         Dim t1 As Double
         Dim i As Integer
         Dim iTimeOut As Integer
+        Dim ProxyPort As Integer
         Dim Cmd As String
         Dim script() As String
 
-        ' The script is loaded and its variables substituted before Port is changed below, so the
-        ' port variable takes the caller's Port value, not the Aj_378's.
+        ' The script's port variable takes the caller's Port value, not the Aj_378's.
         script = LoadScript(p)
         If script Is Nothing Then
             If Verbose Then Lg(aj_44.aj_227("aj_1360"))
@@ -339,16 +340,15 @@ Public Class Aj_1319
             If Verbose Then Lg(aj_44.aj_227("aj_1345") & CStr(iTimeOut) & aj_44.aj_227("aj_1344"))
         End If
 
-        ' Unlike the direct path, this always overwrites the public Port field, either with the
-        ' Aj_378's port or with 21.
+        ' The Aj_378's port, or 21, goes to ProxyPort; the public Port field is left alone.
         If p.Port = 0 Then
-            Port = 21
+            ProxyPort = 21
             If Verbose Then Lg(aj_44.aj_227("aj_1346"))
         Else
-            Port = p.Port
-            If Verbose Then Lg(aj_44.aj_227("aj_1347") & CStr(Port))
+            ProxyPort = p.Port
+            If Verbose Then Lg(aj_44.aj_227("aj_1347") & CStr(ProxyPort))
         End If
-        localEndPoint = New System.Net.IPEndPoint(hostinfo.AddressList(0), Port)
+        localEndPoint = New System.Net.IPEndPoint(hostinfo.AddressList(0), ProxyPort)
 
         sock = New System.Net.Sockets.Socket(System.Net.Sockets.AddressFamily.InterNetwork, System.Net.Sockets.SocketType.Stream, System.Net.Sockets.ProtocolType.Tcp)
         sock.SetSocketOption(System.Net.Sockets.SocketOptionLevel.Socket, System.Net.Sockets.SocketOptionName.ReceiveTimeout, iTimeOut)
@@ -398,8 +398,9 @@ Public Class Aj_1319
         Finally
             Try
                 sock.Shutdown(System.Net.Sockets.SocketShutdown.Both)  ' Had problems with port numbers not being reused under rapid-fire client testing, don't seem to have them now
-                sock.Close()
             Catch ex As Exception
+            Finally
+                sock.Close()
             End Try
         End Try
         If mStatus = "P" Then
@@ -552,6 +553,7 @@ Public Class Aj_1319
                 finalDelim = vbCrLf & Mid(netBuffer, 1, 3) & aj_44.aj_227("aj_137")
                 Do While InStr(netBuffer, finalDelim) = 0
                     charsReceived = s.Receive(inbuff, 4096, 0)
+                    If charsReceived = 0 Then Exit Do
                     netBuffer = netBuffer & Left$(System.Text.Encoding.ASCII.GetChars(inbuff), charsReceived)
                 Loop
             End If
