@@ -302,12 +302,13 @@ Public Class Aj_1568
                 End If
             End If
         Finally
-            ' Errors from closing a socket that never connected are swallowed so they cannot
-            ' replace the original failure.
+            ' Errors from shutting down a socket that never connected are swallowed so they cannot
+            ' replace the original failure; Close runs regardless.
             Try
                 Sock.Shutdown(SocketShutdown.Both)
-                Sock.Close()
             Catch ei As Exception
+            Finally
+                Sock.Close()
             End Try
         End Try
 
@@ -377,7 +378,11 @@ Public Class Aj_1568
                 If Verbose = True Then
                     Lg("Getting Response From " & Wreq.RequestUri.ToString)
                 End If
-                Wresp = Wreq.GetResponse
+                Try
+                    Wresp = Wreq.GetResponse
+                Catch wex As Net.WebException When wex.Status = WebExceptionStatus.ProtocolError AndAlso Not wex.Response Is Nothing
+                    Wresp = wex.Response
+                End Try
                 ' Rebuilds a status line in the form ParseStatusLine expects. For example,
                 ' protocol version 1.1 and code 200 give HTTP/1.1 200 OK.
                 Me.szHeader = "HTTP/" & Wresp.ProtocolVersion.ToString.Trim & " " & CInt(Wresp.StatusCode) & " " & Wresp.StatusDescription
@@ -475,7 +480,7 @@ Public Class Aj_1568
                     End While
                     Certs.Clear()
                 Else
-                    ' Other web errors, such as timeouts or protocol errors, are reported by their
+                    ' Other web errors, such as timeouts, are reported by their
                     ' message alone.
                     mLogMsgs.Add(we.Message)
                     If Verbose = True Then
@@ -494,7 +499,7 @@ Public Class Aj_1568
                 Exit Function
             Finally
                 Try
-                    ' Wresp is Nothing when GetResponse threw, so any error from Close is
+                    ' Wresp is Nothing when no response was received, so any error from Close is
                     ' swallowed here.
                     Wresp.Close()
                 Catch efinal As Exception
