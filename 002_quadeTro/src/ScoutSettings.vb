@@ -375,8 +375,9 @@ Public Class ScoutSettings
         'get the data for the open table 
         On Error Resume Next
         ' With Resume Next active, a missing key makes OpenSubKey return Nothing, the GetValue and
-        ' Close calls then fail and are skipped, and mdbLocation keeps whatever it held before;
+        ' Close calls then fail and are skipped, and mdbLocation keeps the empty default set first;
         ' when the key exists but has no Location value, GetValue returns the given empty default.
+        mdbLocation = ""
         regkey = regkey.OpenSubKey("Software\\obneto Software\\quadeTro\\")
         mdbLocation = regkey.GetValue("Location", "")
         regkey.Close()
