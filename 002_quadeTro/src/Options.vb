@@ -489,6 +489,7 @@ Public Class Options
 
         p = Nothing
         p = New Aj_378
+        bNewProxy = False
 
         'Get proxy index
         Dim Index As Integer = p.Aj_325(szProxy)
