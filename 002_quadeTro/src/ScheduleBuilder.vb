@@ -86,6 +86,7 @@ Partial Public Class ScheduleBuilder
     Private szDesc As String
     Private bHoliday As Boolean
     Private lastcmbName As String
+    Private bSwitchingSched As Boolean 'True while the dropdown text is set back to the loaded schedule name
     ''' <summary>
     ''' One connection and command shared by every query here; each method opens the connection
     ''' through OpenDB and closes it through CloseDB before returning.
@@ -214,6 +215,8 @@ Partial Public Class ScheduleBuilder
                 mygrfx.DrawLine(myPen, minX1, 120 + .Height, minX1 + 2, 120 + .Height)
             Next x1
         End With
+        myPen.Dispose()
+        mygrfx.Dispose()
     End Sub
 
     Private Sub ScheduleBuilder_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
@@ -275,9 +278,16 @@ Partial Public Class ScheduleBuilder
 
     Private Sub cmbSchedName_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbSchedName.SelectedIndexChanged
         Dim rdr As OleDbDataReader
-        ' Pending changes are offered for saving first; if the user cancels, the grid and fields
-        ' are left as they were.
-        If CancelClose() Then
+        ' Pending changes are offered for saving first, under the loaded name; if the user cancels,
+        ' the name, grid and fields are left as they were.
+        If bSwitchingSched Then Exit Sub
+        Dim newName As String = cmbSchedName.Text
+        bSwitchingSched = True
+        cmbSchedName.Text = lastcmbName
+        Dim bCancel As Boolean = CancelClose()
+        If Not bCancel Then cmbSchedName.Text = newName
+        bSwitchingSched = False
+        If bCancel Then
             Exit Sub
         End If
         OpenDB(connSched)
@@ -609,6 +619,7 @@ Partial Public Class ScheduleBuilder
             CloseDB(connSched)
             Exit Sub
         End If
+        On Error GoTo DeleteFailed
         Dim strSQL As String = " delete from schedules"
         strSQL = strSQL & " where SchedulesPK=" & rID
         With sqlCommandSched
@@ -642,6 +653,11 @@ Partial Public Class ScheduleBuilder
             End If
         Next
         SetupNewSched()
+        Exit Sub
+
+DeleteFailed:
+        CloseDB(connSched)
+        Throw Err.GetException()
     End Sub
 
 #Region " Support subroutines "
