@@ -40,6 +40,7 @@ Public Class ViewExecLog
         If rc.Status = False Then
             MsgBox("Resource ID " & rID & " does not exist in ComCerto1 Database", , "quadeTro Network Monitor")
             Me.Close()
+            Exit Sub
         End If
         With rc
             txtResource.Text = .Server
@@ -66,7 +67,11 @@ Public Class ViewExecLog
         ' with these five columns by position.
         BuildColumns()
         LoadColumns()
-        lblCount.Text = "Working..."
+        If ListView1.Items.Count = 0 Then
+            lblCount.Text = "No Entries"
+        Else
+            lblCount.Text = CStr(ListView1.Items.Count) & " Entries"
+        End If
 
         Me.Cursor = Cursors.Default
         System.Windows.Forms.Cursor.Current = Cursors.Default
@@ -145,6 +150,7 @@ Public Class ViewExecLog
         ' gives 0.
         frm = New ViewExecDtl(CInt(Val(li.Tag.ToString)))
         frm.ShowDialog(Me)
+        frm.Dispose()
 
     End Sub
 
