@@ -498,7 +498,7 @@ Public Class Aj_2871 'Export Options
         ' Check date-related criteria if applicable.
         '
         If CurRpt.rptDateNeeded = True Then
-            If clstDateRange.SelectedItems.Count = 0 Then
+            If clstDateRange.CheckedItems.Count = 0 Then
                 If dtStartDate.Value > Now() Then
                     Call Aj_1921.Aj_1953("aj_1255", RegTools.PutMsgTypes.gblError, 0)
                     TabControl1.SelectedIndex = 2
@@ -606,7 +606,7 @@ Public Class Aj_2871 'Export Options
 
         Dim szServers As String = BuildServerList()
 
-        szDateRange = clstDateRange.SelectedItem
+        If clstDateRange.CheckedItems.Count > 0 Then szDateRange = clstDateRange.CheckedItems(0)
 
         Try
             Call RegTools.OpenDB(conn)
@@ -686,6 +686,7 @@ Public Class Aj_2871 'Export Options
             Return True
 
         Catch ex As Exception
+            Call RegTools.CloseDB(conn)
             Call Aj_1921.Aj_1953("aj_2954" & vbNewLine & ex.Message, RegTools.PutMsgTypes.gblWarning, 0)
             Return False
         End Try
