@@ -302,10 +302,9 @@ Public Class ReportBuilder
         KyWord(15) = "DATETIME"
         KyWord(16) = "YEAR"
 
-        ' ValidatePath only records a FILEERROR status and message. LoadTemplate clears both
-        ' immediately afterwards.
+        ' ValidatePath records a FILEERROR status and message, and the build stops there.
         If mRptCreatePath Then
-            Call ValidatePath(RegTools.GetFolderName(mRptPath))
+            If Not ValidatePath(RegTools.GetFolderName(mRptPath)) Then Return False
         End If
 
         '* make sure wordlist is in order
@@ -522,6 +521,8 @@ Public Class ReportBuilder
             CopyReportData(dr, wrkReport)
 
         End While
+        dr.Close()
+        RegTools.CloseDB(cn_Temp)
 
         '* FileName out
         Dim FileOut As String = GetFileName()
@@ -620,6 +621,9 @@ Public Class ReportBuilder
         Catch ex As Exception
             mRptMessage = "Error Writting the Report File : " & FileOut & vbNewLine & ex.Message
             mStatus = FILEERROR
+            dr.Close()
+            RegTools.CloseDB(cn_Temp)
+            If sw IsNot Nothing Then sw.Close()
             Return False
 
         End Try
@@ -648,6 +652,9 @@ Public Class ReportBuilder
                 mStatus = FILEERROR
                 ' Returning here leaves the file holding only the header and the segments written
                 ' so far.
+                dr.Close()
+                RegTools.CloseDB(cn_Temp)
+                sw.Close()
                 Return False
 
             End Try
