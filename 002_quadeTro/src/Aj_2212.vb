@@ -260,8 +260,9 @@ Recv:
 
                ' The raw buffer starts with the IP header, so with its usual 20 bytes the ICMP
                ' identifier sits at offsets 24 and 25, where decodebuf reads it.
-               If ICMPHead.i_id <> 224 + ThreadSeq Then
-                   '   Ignore responses not intended for this test thread.
+               If ICMPHead.i_id <> 224 + ThreadSeq OrElse recv_data(20) <> 0 Then
+                   '   Ignore responses not intended for this test thread, and any ICMP message
+                   '   other than an echo reply (type 0, the byte after the 20-byte IP header).
                    GoTo Recv
                Else                ' Calculate the amount of time required for the system to respond.
                    ' Elapsed milliseconds are the difference of the two readings times 1000, e.g.
