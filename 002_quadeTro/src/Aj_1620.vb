@@ -1788,7 +1788,7 @@ Public Class Aj_1620
 
     Private Sub mnuHelp_Search_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles mnuHelp_Search.Click
         Dim strHelpFile = RegTools.AddSlash(g.AppPath) & "HelpTextFiles/help_pages/setup_the_system/odbc_config.htm"
-        Help.ShowHelp(Me, strHelpFile, HelpNavigator.TableOfContents)
+        Help.ShowHelp(Me, strHelpFile, HelpNavigator.Find, "")
     End Sub
 
     Private Sub MnuHelp_BugReport_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MnuHelp_BugReport.Click
