@@ -182,11 +182,12 @@ Public Class Aj_1041
     Private Sub Contacts_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         If bDataChanged Then
             ' Yes saves and keeps the form open if saving fails, No closes without saving, and
-            ' Cancel keeps the form open and skips Epilogue.
+            ' Cancel keeps the form open; a form kept open skips Epilogue.
             Select Case Aj_1921.Aj_1953("Do you want to save your changes?", RegTools.PutMsgTypes.gblCancelOk, 3)
                 Case vbYes
                     If Not lclUpdate() Then
                         e.Cancel = True
+                        Exit Sub
                     End If
                 Case vbNo
                     '--- do nothing
@@ -195,8 +196,7 @@ Public Class Aj_1041
                     Exit Sub
             End Select
         End If
-        ' Reached on every path except the Cancel answer, including a Yes whose save failed and
-        ' set e.Cancel.
+        ' Reached only when the form closes.
         Call Aj_1921.Epilogue(Me)
     End Sub
 
