@@ -1649,6 +1649,7 @@ goback:
                 Case MsgBoxResult.Yes
                     If Not lclUpdate() Then
                         e.Cancel = True
+                        Exit Sub
                     End If
                 Case MsgBoxResult.No
                 Case MsgBoxResult.Cancel
