@@ -7,7 +7,7 @@ Imports Xunit
 Imports quadeTro
 
 ''' <summary>
-''' Issues 6 and 10: quadeTro's main window (log list, monitor status light, log delete) and the
+''' quadeTro's main window (log list, monitor status light, log delete) and the
 ''' registration dialog with its order paths (e-mail, card, printed form) and progress window.
 ''' The start itself stops before these (the settings read needs the hidden path separators), so
 ''' each test sets up RegTools.g over a fresh database and starts at the window's own code.

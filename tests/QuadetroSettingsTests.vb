@@ -5,7 +5,7 @@ Imports Xunit
 Imports quadeTro
 
 ''' <summary>
-''' Issue 8: the settings dialog (time servers, proxy rules), the schedule builder and the holiday
+''' The settings dialog (time servers, proxy rules), the schedule builder and the holiday
 ''' calendar, and the schedule/holiday rows that TrayScout's monitoring cycle reads.
 ''' </summary>
 Public Class QuadetroSettingsTests

@@ -8,7 +8,7 @@ Imports System.Windows.Forms
 Imports Xunit
 Imports quadeTro
 
-' quadeTro's tests, contacts and servers (issue 7): Test now from the test editor (Aj_2544) with
+' quadeTro's tests, contacts and servers: Test now from the test editor (Aj_2544) with
 ' the probes it builds, the editor's notify list, and its schedule picker against the database. The
 ' other jobs of the issue stop at SQL read from the empty string table.
 Public Class QuadetroTestsTests
