@@ -132,12 +132,12 @@ Module Aj_95
     End Structure
 
     'for parse routine
-    Public Const Aj_220 As Int16 = 13
-    Public Const Aj_222 As Int16 = 37
-    Public Const Aj_224 As Int16 = 123
+    Public Const DaytimePort As Int16 = 13
+    Public Const TimePort As Int16 = 37
+    Public Const NtpPort As Int16 = 123
 
     'for time server
-    Structure Aj_225
+    Structure SystemTimeInfo
         Dim wYear As Int16
         Dim wMonth As Int16
         Dim wDayOfWeek As Int16
@@ -156,20 +156,20 @@ Module Aj_95
     Public Const Aj_244 As Integer = 4
     Public Const Aj_246 As Integer = 9
     Public Const Aj_248 As Integer = 10
-    Public Const Aj_250 As Int64 = 31
+    Public Const SE_ERR_NOASSOC As Int64 = 31
 
-    Class Aj_251
-        Friend Declare Function Aj_252 Lib "user32" Alias "GetDesktopWindow" () As Integer
-        Friend Declare Function Aj_259 Lib "shell32" Alias "ShellExecuteA" (ByVal hwnd As Integer, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Integer) As Integer
+    Class NativeMethods
+        Friend Declare Function GetDesktopWindow Lib "user32" Alias "GetDesktopWindow" () As Integer
+        Friend Declare Function ShellExecute Lib "shell32" Alias "ShellExecuteA" (ByVal hwnd As Integer, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Integer) As Integer
         ' on some Windows NT systems, this must have the SE_SYSTEMTIME_NAME 
         ' privilege enabled for it to succeed. 
-        Public Declare Function Aj_261 Lib "kernel32" Alias "SetSystemTime" (ByRef lpSystemTime As Aj_225) As Integer
-        Public Declare Function Aj_262 Lib "kernel32" Alias "GetTickCount" () As Integer
+        Public Declare Function SetSystemTime Lib "kernel32" Alias "SetSystemTime" (ByRef lpSystemTime As SystemTimeInfo) As Integer
+        Public Declare Function GetTickCount Lib "kernel32" Alias "GetTickCount" () As Integer
 
-        Public Declare Function Aj_264 Lib "User32" Alias "IsIconic" (ByVal hWnd As IntPtr) As Boolean
-        Public Declare Function Aj_265 Lib "User32" Alias "SetForegroundWindow" (ByVal hWnd As IntPtr) As Boolean
-        Public Declare Function Aj_266 Lib "User32" Alias "GetLastActivePopup" (ByVal hWnd As IntPtr) As IntPtr
-        Public Declare Function Aj_268 Lib "User32" Alias "ShowWindowAsync" (ByVal hWnd As IntPtr, ByVal nCmdShow As Integer) As Boolean
+        Public Declare Function IsIconic Lib "User32" Alias "IsIconic" (ByVal hWnd As IntPtr) As Boolean
+        Public Declare Function SetForegroundWindow Lib "User32" Alias "SetForegroundWindow" (ByVal hWnd As IntPtr) As Boolean
+        Public Declare Function GetLastActivePopup Lib "User32" Alias "GetLastActivePopup" (ByVal hWnd As IntPtr) As IntPtr
+        Public Declare Function ShowWindowAsync Lib "User32" Alias "ShowWindowAsync" (ByVal hWnd As IntPtr, ByVal nCmdShow As Integer) As Boolean
     End Class
 
 #Region " Function Aj_271"
@@ -758,7 +758,7 @@ Module Aj_95
 
         Try
             ihe = System.Net.Dns.Resolve(szServer)
-            iPort = CType(37, Int16)      ' Port 37
+            iPort = TimePort
 
             ipe = New System.Net.IPEndPoint(ihe.AddressList(0), iPort)
 
@@ -770,11 +770,11 @@ Module Aj_95
             s.Connect(ipe)
 
             Dim nStartTime As Integer
-            nStartTime = Aj_251.Aj_262
+            nStartTime = NativeMethods.GetTickCount
 
             nCount = s.Receive(buf, 1536, System.Net.Sockets.SocketFlags.None)
             sz2 = Microsoft.VisualBasic.Left(New String(System.Text.Encoding.ASCII.GetChars(buf)), nCount)
-            iTime = Aj_251.Aj_262 - nStartTime
+            iTime = NativeMethods.GetTickCount - nStartTime
             nWait = iTime \ 2
 
             s.Shutdown(System.Net.Sockets.SocketShutdown.Both)
@@ -812,7 +812,7 @@ Module Aj_95
             ihe = System.Net.Dns.Resolve(p.Addr)    'passes in name minus http://
             iPort = p.Port
 
-            sz = "CONNECT " + szServer + ":" + 37.ToString + " HTTP/1.1" + vbCrLf
+            sz = "CONNECT " + szServer + ":" + TimePort.ToString + " HTTP/1.1" + vbCrLf
             If p.Login.Trim() <> "" Then
                 sz = sz + "Authorization: BASIC " + Aj_448(p.Login.Trim() + ":" + p.Password.Trim()) + vbCrLf
                 sz = sz + "Proxy-Connection: Keep-Alive" + vbCrLf + "Host: " + szServer + vbCrLf
@@ -836,7 +836,7 @@ Module Aj_95
             s.Send(sza, taez, System.Net.Sockets.SocketFlags.None)
 
             Dim nStartTime As Integer
-            nStartTime = Aj_251.Aj_262
+            nStartTime = NativeMethods.GetTickCount
             nCount = s.Receive(buf, 1536, System.Net.Sockets.SocketFlags.None)
             sz2 = Microsoft.VisualBasic.Left(New String(System.Text.Encoding.ASCII.GetChars(buf)), nCount)
             Dim nHdr As Integer = InStr(sz2, vbCrLf & vbCrLf)
@@ -846,7 +846,7 @@ Module Aj_95
             ElseIf nHdr > 0 Then
                 nCount = s.Receive(buf, 1536, System.Net.Sockets.SocketFlags.None)
             End If
-            iTime = Aj_251.Aj_262 - nStartTime
+            iTime = NativeMethods.GetTickCount - nStartTime
             nWait = iTime \ 2
 
             s.Shutdown(System.Net.Sockets.SocketShutdown.Both)
@@ -869,7 +869,7 @@ Module Aj_95
     Private Function DecodeTime(ByVal b() As Byte, ByVal count As Integer, ByVal NetWorkDelay As Integer) As String
         'Set time on system
         Dim SecondsSince1970 As Double
-        Dim ts1 As Aj_225
+        Dim ts1 As SystemTimeInfo
         Dim sd As Date
 
         If NetWorkDelay < 0 Then
@@ -889,7 +889,7 @@ Module Aj_95
         ts1.wHour = sd.Hour
         ts1.wMinute = sd.Minute
         ts1.wSecond = sd.Second
-        Aj_251.Aj_261(ts1)
+        NativeMethods.SetSystemTime(ts1)
 
         Return sd.ToString + " (Approx)"
     End Function
@@ -1128,7 +1128,7 @@ Module Aj_95
 #Region "Function Aj_481  -- RunShellExecute"
     Public Function Aj_481(ByVal szPath As String, Optional ByVal sTopic As String = "Open", Optional ByVal sParams As Object = Nothing, Optional ByVal sDirectory As Object = Nothing)
         Dim liHandle As Int64
-        liHandle = Aj_251.Aj_252()      'Getdesktopwindow
+        liHandle = NativeMethods.GetDesktopWindow()
         RunShellExecute(sTopic, szPath, sParams, sDirectory, 1)
     End Function
 
@@ -1138,9 +1138,9 @@ Module Aj_95
         Dim liHandle As Integer
         Dim liReturn As Integer
 
-        liHandle = Aj_251.Aj_252 ' GetDesktopWindow()
-        liReturn = Aj_251.Aj_259(liHandle, sTopic, sFile, sParams, sDirectory, nShowCmd)
-        If (liReturn = Aj_250) Then
+        liHandle = NativeMethods.GetDesktopWindow
+        liReturn = NativeMethods.ShellExecute(liHandle, sTopic, sFile, sParams, sDirectory, nShowCmd)
+        If (liReturn = SE_ERR_NOASSOC) Then
             'Probably failed because the file name is a url.  Open it in browser
             Shell("explorer.exe " & sFile, vbNormalFocus)
         End If

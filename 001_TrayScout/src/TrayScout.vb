@@ -108,10 +108,10 @@ Public Class TrayScout
             ' quadeTro.exe is launched only when none is running.
             If p.Length > 0 Then
                 a = p(0).MainWindowHandle
-                If Aj_95.Aj_251.Aj_264(a) Then
-                    Aj_95.Aj_251.Aj_268(a, 9)
+                If Aj_95.NativeMethods.IsIconic(a) Then
+                    Aj_95.NativeMethods.ShowWindowAsync(a, 9)
                 End If
-                Aj_95.Aj_251.Aj_265(a)
+                Aj_95.NativeMethods.SetForegroundWindow(a)
             Else : Aj_95.Aj_481(Aj_95.Aj_375(Aj_95.g.AppPath) & "quadeTro.exe", "Open", Nothing, Nothing)
             End If
 
