@@ -1,17 +1,17 @@
 -- The tables and columns that the programs' given SQL and readers name (SQLite, for the Jet stand-in in stubs/).
 -- Yes/No columns are BOOLEAN and dates DATETIME, so that they read back as Boolean and Date; DOUBLE reads back as Double.
 
--- 001_TrayScout: TestWorker.vb (it writes the console's Log table, and reads Schedules and tblHoliday)
+-- TrayScout: TestWorker.vb (it writes the console's Log table, and reads Schedules and tblHoliday)
 CREATE TABLE ContactMedia (TestID INTEGER, ContactID INTEGER, M1 BOOLEAN, Me BOOLEAN, HP BOOLEAN, WP BOOLEAN,
   CP BOOLEAN, P1 BOOLEAN, P2 BOOLEAN, P3 BOOLEAN);
 CREATE TABLE TestNotification (TestID INTEGER, LogID INTEGER, ContactID INTEGER, ContactMedia INTEGER, Addressee TEXT,
   TestDT DATETIME, NotifyDT DATETIME, Status BOOLEAN, ErrorMessage TEXT);
--- 001_TrayScout: App.vb (TrayMonitor), Aj_95.vb
+-- TrayScout: App.vb (TrayMonitor), Aj_95.vb
 CREATE TABLE ajm_svcall (JOBID INTEGER PRIMARY KEY AUTOINCREMENT, JOBSTAT TEXT, CALLID INTEGER, TYPECD TEXT, VARCHAR TEXT,
   SNDCNT INTEGER, EVALDATE DATETIME, LASTRUN DATETIME, NEXTDATE DATETIME);
 CREATE TABLE MonLog (UID INTEGER PRIMARY KEY, lastloaded BOOLEAN, action BOOLEAN, runjobs TEXT);
 
--- 002_quadeTro: ScoutSettings.vb
+-- quadeTro: ScoutSettings.vb
 CREATE TABLE registration (RefuseUpdate BOOLEAN, scoutRegContact TEXT, scoutRegEMail TEXT, scoutRegCompanyName TEXT,
   scoutRegAddr1 TEXT, scoutRegAddr2 TEXT, scoutRegCity TEXT, scoutRegSt TEXT, scoutRegZip TEXT, scoutRegCPUID TEXT,
   RegUpdate BOOLEAN, scoutRegSerial TEXT, scoutDBVersionID TEXT);
@@ -19,7 +19,7 @@ CREATE TABLE Config (scoutWebSite TEXT, scoutDefTimeOut INTEGER, scoutLogLength 
   scoutDateDispUTC BOOLEAN, emServer TEXT, emAddr TEXT, emUseCDO BOOLEAN, emUseLogon BOOLEAN, emAccount TEXT,
   emPassword TEXT, emUseSPA BOOLEAN, emPort INTEGER, emSecure BOOLEAN, emTimeOut INTEGER, scoutTimeServer1 TEXT,
   scoutTimeServer2 TEXT, scoutTimeSyncFreq INTEGER, scoutTSProxy INTEGER, scoutFTPAnonPW TEXT);
--- 002_quadeTro: Aj_1620.vb (main window)
+-- quadeTro: Aj_1620.vb (main window)
 CREATE TABLE Resource (ResID INTEGER PRIMARY KEY AUTOINCREMENT, Name TEXT);
 CREATE TABLE Log (LogID INTEGER PRIMARY KEY AUTOINCREMENT, ResID INTEGER, dtAdded DATETIME, cType TEXT, CheckName TEXT,
   CheckResult TEXT, ElapsedTime DOUBLE, Data TEXT);
@@ -33,7 +33,7 @@ CREATE TABLE Templates (rTitle TEXT, rFilePath TEXT, rTable TEXT, tServer BOOLEA
 -- Schedules: ScheduleBuilder.vb, Aj_2544.vb, TrayScout TestWorker.vb and Aj_95.vb
 CREATE TABLE Schedules (SchedulesPK INTEGER PRIMARY KEY AUTOINCREMENT, SchedName TEXT, Description TEXT,
   ReadOnly BOOLEAN, Holiday BOOLEAN, IdxMap TEXT);
--- 002_quadeTro: Holiday.vb, Aj_48.vb
+-- quadeTro: Holiday.vb, Aj_48.vb
 CREATE TABLE tblHoliday (ID INTEGER PRIMARY KEY AUTOINCREMENT, Holiday DATETIME);
 CREATE TABLE wksource (wksourceid INTEGER PRIMARY KEY AUTOINCREMENT, Evthid INTEGER, wksrctypeid TEXT, wksordate DATETIME);
 CREATE TABLE wksourcehistory (wksourceid INTEGER PRIMARY KEY AUTOINCREMENT, wksrctypeid TEXT, wksordate DATETIME);
