@@ -273,7 +273,7 @@ Public Class Aj_1055
         If rBytes > 0 Then
             szRecv = Left(New String(System.Text.Encoding.ASCII.GetChars(rData)), rBytes)
             If Verbose Then
-                Lg(aj_44.aj_227("aj_585") & Aj_95.Aj_408(szRecv))
+                Lg(aj_44.aj_227("aj_585") & Aj_95.ReplaceCrLf(szRecv))
             End If
             If szResp <> Left(szRecv, Len(szResp)) Then
                 mLogMsgs.Add(aj_44.aj_227("aj_586") & szResp & aj_44.aj_227("aj_587") & Left(szRecv, Len(szResp)))
@@ -304,7 +304,7 @@ Public Class Aj_1055
         ReDim rData(iByteCnt)
         rData = System.Text.Encoding.ASCII.GetBytes(szCmd)
         If Verbose Then
-            Lg(aj_44.aj_227("aj_589") & Aj_95.Aj_408(Ck4Password(szCmd)))
+            Lg(aj_44.aj_227("aj_589") & Aj_95.ReplaceCrLf(Ck4Password(szCmd)))
         End If
         Try
             s.Send(rData, iByteCnt, 0)

@@ -33,7 +33,7 @@ Public Class Aj_1060
             Return True
         Catch ex As Exception
             ErrMsg = ex.Message
-            Aj_95.Aj_392(aj_44.aj_227("aj_1068") & MailTo & aj_44.aj_227("aj_1069") & ex.Message, aj_44.aj_227("aj_1070"))
+            Aj_95.WriteLog(aj_44.aj_227("aj_1068") & MailTo & aj_44.aj_227("aj_1069") & ex.Message, aj_44.aj_227("aj_1070"))
             Return False
         End Try
 
@@ -51,7 +51,7 @@ Public Class Aj_1060
 
         If Aj_95.g.emUseLogon Then
             szMsgHdr = aj_44.aj_227("aj_1073") & vbCrLf & aj_44.aj_227("aj_1074") & vbCrLf _
-                      & Aj_95.Aj_448(Aj_95.g.emAccount.Trim) & vbCrLf & Aj_95.Aj_448(Aj_95.g.emPassword.Trim) & vbCrLf
+                      & Aj_95.Base64Encode(Aj_95.g.emAccount.Trim) & vbCrLf & Aj_95.Base64Encode(Aj_95.g.emPassword.Trim) & vbCrLf
         Else
             szMsgHdr = aj_44.aj_227("aj_1075") & vbCrLf
         End If
@@ -68,7 +68,7 @@ Public Class Aj_1060
 
         If Aj_95.g.emServer.Trim = aj_44.aj_227("aj_48") Then
             ErrMsg = aj_44.aj_227("aj_1085")
-            Aj_95.Aj_392(aj_44.aj_227("aj_1086") & MailTo & aj_44.aj_227("aj_1087"), aj_44.aj_227("aj_1088"))
+            Aj_95.WriteLog(aj_44.aj_227("aj_1086") & MailTo & aj_44.aj_227("aj_1087"), aj_44.aj_227("aj_1088"))
             Return False
         End If
 
@@ -143,7 +143,7 @@ Public Class Aj_1060
         Catch ex As Exception
             ErrMsg = ex.Message
             If Not s Is Nothing Then s.Close()
-            Aj_95.Aj_392(aj_44.aj_227("aj_1086") & MailTo & aj_44.aj_227("aj_1069") & ex.Message, aj_44.aj_227("aj_1088"))
+            Aj_95.WriteLog(aj_44.aj_227("aj_1086") & MailTo & aj_44.aj_227("aj_1069") & ex.Message, aj_44.aj_227("aj_1088"))
             Return False
         End Try
 

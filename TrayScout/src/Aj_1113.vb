@@ -62,8 +62,8 @@ Public Class Aj_1113
         Catch ex As Exception
             ErrMsg = ex.Message
             ' Any failure from SmtpMail.Send, such as an unreachable server or a rejected address,
-            ' ends here with False, and the text goes both to ErrMsg and to Aj_392.
-            Call Aj_392("Email could not be sent to " & MailTo & ": " & ex.Message, "CTestCaseEmail.Mail")
+            ' ends here with False, and the text goes both to ErrMsg and to WriteLog.
+            Call WriteLog("Email could not be sent to " & MailTo & ": " & ex.Message, "CTestCaseEmail.Mail")
             Return False
         End Try
     End Function
@@ -78,9 +78,9 @@ Public Class Aj_1113
         ' server's replies are not checked command by command.
         If g.emUseLogon Then
             ' With logon enabled the order is AUTH LOGIN, then HELO followed by a blank line, then
-            ' the trimmed account and password, each Base64-encoded by Aj_448 and on a line of its
+            ' the trimmed account and password, each Base64-encoded by Base64Encode and on a line of its
             ' own.
-            szCommand = "AUTH LOGIN" & vbCrLf & "HELO " & vbCrLf & vbCrLf & Aj_448(g.emAccount.Trim()) & vbCrLf & Aj_448(g.emPassword.Trim()) & vbCrLf
+            szCommand = "AUTH LOGIN" & vbCrLf & "HELO " & vbCrLf & vbCrLf & Base64Encode(g.emAccount.Trim()) & vbCrLf & Base64Encode(g.emPassword.Trim()) & vbCrLf
         Else
             szCommand = "HELO " & vbCrLf
         End If
@@ -115,7 +115,7 @@ Public Class Aj_1113
 
         If g.emServer.Trim() = "" Then
             ErrMsg = "Server name not provided. Email not sent."
-            Call Aj_392("Email could not be sent to " & MailTo & " because SMTP server was not specified", "CTestCaseEmail.Mail")
+            Call WriteLog("Email could not be sent to " & MailTo & " because SMTP server was not specified", "CTestCaseEmail.Mail")
             Return False
         End If
 
@@ -196,7 +196,7 @@ Public Class Aj_1113
         Catch ex As Exception
             ErrMsg = ex.Message
             If Not s Is Nothing Then s.Close()
-            Call Aj_392("Email could not be sent to " & MailTo & ": " & ex.Message, "CTestCaseEmail.Mail")
+            Call WriteLog("Email could not be sent to " & MailTo & ": " & ex.Message, "CTestCaseEmail.Mail")
             Return False
         End Try
 

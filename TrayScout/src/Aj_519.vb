@@ -465,7 +465,7 @@ Public Class Aj_519
                 Loop
             End If
         End If
-        If Verbose Then Lg(aj_44.aj_227("aj_585") & Aj_95.Aj_408(strTmp))
+        If Verbose Then Lg(aj_44.aj_227("aj_585") & Aj_95.ReplaceCrLf(strTmp))
         If nocheck Then 'Just exact match on response
             If Not szResp = Microsoft.VisualBasic.Left(strTmp, Microsoft.VisualBasic.Len(szResp)) Then 'Got a bad response, log it
                 mLogMsgs.Add(aj_44.aj_227("aj_586") & szResp & aj_44.aj_227("aj_587") & Microsoft.VisualBasic.Left(strTmp, Microsoft.VisualBasic.Len(szResp)))
@@ -495,7 +495,7 @@ Public Class Aj_519
         nBytes = ASCII.GetByteCount(szCmd)
         ReDim strTmp(nBytes)
         strTmp = ASCII.GetBytes(szCmd)
-        If Verbose Then Lg(aj_44.aj_227("aj_589") & Aj_95.Aj_408(Ck4Password(szCmd)))
+        If Verbose Then Lg(aj_44.aj_227("aj_589") & Aj_95.ReplaceCrLf(Ck4Password(szCmd)))
         Try
             s.Send(strTmp, nBytes, SocketFlags.None)
         Catch ex As Exception

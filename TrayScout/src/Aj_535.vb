@@ -711,7 +711,7 @@ Public Class Aj_535
         '      avoids giving false failures.
         If nRtn > 3 AndAlso Mid(szTemp, 4, 1) = ck4HKey("aj_281") Then
             ' For a multi-line reply, the end marker is CR LF followed by the first reply's
-            ' three-character code and the aj_345 text. Reads continue until that marker shows up,
+            ' three-character code and the CloseDB text. Reads continue until that marker shows up,
             ' and each read is bounded by the socket's receive timeout.
             Dim szEnd As Object = Chr(13) + Chr(10) & Mid(szTemp, 1, 3) & ck4HKey("aj_345")
             While InStr(szTemp, szEnd) = 0

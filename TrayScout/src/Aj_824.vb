@@ -19,12 +19,12 @@ Module Aj_824
     ''' </summary>
     Public Function Aj_836(ByVal szMsg As String, ByVal ilevel As Aj_95.PutMsgTypes, Optional ByVal bkeys As Integer = 0) As Integer
         Select Case ilevel
-            Case Aj_95.PutMsgTypes.gblInfo : Aj_95.Aj_392(szMsg, Aj_95.g.msgboxTitle)
-            Case Aj_95.PutMsgTypes.gblWarning : Aj_95.Aj_392(szMsg, Aj_95.g.msgboxWarning)
-            Case Aj_95.PutMsgTypes.gblError : Aj_95.Aj_392(szMsg, Aj_95.g.msgboxError)
+            Case Aj_95.PutMsgTypes.gblInfo : Aj_95.WriteLog(szMsg, Aj_95.g.msgboxTitle)
+            Case Aj_95.PutMsgTypes.gblWarning : Aj_95.WriteLog(szMsg, Aj_95.g.msgboxWarning)
+            Case Aj_95.PutMsgTypes.gblError : Aj_95.WriteLog(szMsg, Aj_95.g.msgboxError)
             Case Aj_95.PutMsgTypes.gblCriticalError
-            Case Aj_95.PutMsgTypes.gblCancelOk : Aj_95.Aj_392(szMsg, Aj_95.g.msgboxTitle)
-            Case Aj_95.PutMsgTypes.gblYesNo : Aj_95.Aj_392(szMsg, Aj_95.g.msgboxTitle)
+            Case Aj_95.PutMsgTypes.gblCancelOk : Aj_95.WriteLog(szMsg, Aj_95.g.msgboxTitle)
+            Case Aj_95.PutMsgTypes.gblYesNo : Aj_95.WriteLog(szMsg, Aj_95.g.msgboxTitle)
         End Select
         Return 1
     End Function
@@ -40,7 +40,7 @@ Module Aj_824
         Dim cmd As New OleDb.OleDbCommand
         Dim i As Long
 
-        If Aj_95.Aj_327(con) = True Then
+        If Aj_95.OpenDB(con) = True Then
             Try
                 cmd.Connection = con
                 Dim ttn As String
@@ -48,10 +48,10 @@ Module Aj_824
                 cmd.CommandText = ttn
                 i = cmd.ExecuteNonQuery()
             Catch ex As Exception
-                Aj_95.Aj_392("A non-critical error occured while creating table containing servers, error: " & ex.Message, Aj_95.g.msgboxWarning)
+                Aj_95.WriteLog("A non-critical error occured while creating table containing servers, error: " & ex.Message, Aj_95.g.msgboxWarning)
                 Return False
             Finally
-                Aj_95.Aj_345(con)
+                Aj_95.CloseDB(con)
             End Try
             Return True
         Else

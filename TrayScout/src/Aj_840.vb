@@ -23,7 +23,7 @@ Module Aj_840
     Public CurTasks As Integer
 
     ''' <summary>
-    ''' Sends the message to Aj_95.Aj_392 under a category chosen by severity. Cancel and yes/no
+    ''' Sends the message to Aj_95.WriteLog under a category chosen by severity. Cancel and yes/no
     ''' levels are logged as ordinary service entries, a level not listed is not logged, and the
     ''' result is always 1.
     ''' </summary>
@@ -32,17 +32,17 @@ Module Aj_840
         '  Severity/Level
         Select Case ilevel
             Case Aj_95.PutMsgTypes.gblInfo
-                Aj_95.Aj_392(szMsg, "Service Log")
+                Aj_95.WriteLog(szMsg, "Service Log")
             Case Aj_95.PutMsgTypes.gblWarning
-                Aj_95.Aj_392(szMsg, "Warning")
+                Aj_95.WriteLog(szMsg, "Warning")
             Case Aj_95.PutMsgTypes.gblError
-                Aj_95.Aj_392(szMsg, "Error")
+                Aj_95.WriteLog(szMsg, "Error")
             Case Aj_95.PutMsgTypes.gblCriticalError
-                Aj_95.Aj_392(szMsg, "Critical Error")
+                Aj_95.WriteLog(szMsg, "Critical Error")
             Case Aj_95.PutMsgTypes.gblCancelOk
-                Aj_95.Aj_392(szMsg, "Service Log")
+                Aj_95.WriteLog(szMsg, "Service Log")
             Case Aj_95.PutMsgTypes.gblYesNo
-                Aj_95.Aj_392(szMsg, "Service Log")
+                Aj_95.WriteLog(szMsg, "Service Log")
         End Select
         Aj_854 = 1
 
@@ -50,7 +50,7 @@ Module Aj_840
 
     ''' <summary>
     ''' Returns True when the delete ran and False when the connection could not be opened or the
-    ''' command threw; once Aj_95.Aj_327 opens the connection, Aj_95.Aj_345 releases it on every
+    ''' command threw; once Aj_95.OpenDB opens the connection, Aj_95.CloseDB releases it on every
     ''' path.
     ''' </summary>
     Public Function Aj_858() As Object
@@ -59,7 +59,7 @@ Module Aj_840
         Dim ret1 As Long
         Dim cmd1 As New OleDb.OleDbCommand
         '
-        If Aj_95.Aj_327(Conn) Then
+        If Aj_95.OpenDB(Conn) Then
             '
             Try
                 cmd1.Connection = Conn
@@ -75,13 +75,13 @@ Module Aj_840
             Catch ex As Exception
                 '
                 '  Log Event Data
-                Aj_95.Aj_392("Error in GrabOTCSummary, " & ex.Message, "Gen Error")
+                Aj_95.WriteLog("Error in GrabOTCSummary, " & ex.Message, "Gen Error")
                 ' Exit Function inside Catch still runs the Finally block, so the connection is
                 ' released before False is returned.
                 Aj_858 = False
                 Exit Function
             Finally
-                Aj_95.Aj_345(Conn)
+                Aj_95.CloseDB(Conn)
             End Try
             '
             Return True

@@ -303,8 +303,8 @@ Module Aj_95
 
 #End Region
 
-#Region " Function Aj_327 -- ConnectToObnetoDB"
-    Public Function Aj_327(ByVal C As OleDb.OleDbConnection) As Boolean
+#Region " Function OpenDB -- ConnectToObnetoDB"
+    Public Function OpenDB(ByVal C As OleDb.OleDbConnection) As Boolean
         Dim szLoc As String
         Dim szConnect As String
         Dim e As System.Exception
@@ -348,14 +348,14 @@ Module Aj_95
             szMsg += "Application will shutdown."
             Call Aj_840.Aj_854(szMsg, PutMsgTypes.gblInfo, 0)
         Else
-            aj_392("Unable to open database.", "INFO")
+            WriteLog("Unable to open database.", "INFO")
         End If
         End
     End Function
 #End Region
 
-#Region " Function Aj_345 -- CloseConn OleDbConnection "
-    Public Function Aj_345(ByVal c As OleDb.OleDbConnection) As Integer
+#Region " Function CloseDB -- CloseConn OleDbConnection "
+    Public Function CloseDB(ByVal c As OleDb.OleDbConnection) As Integer
         Dim e As System.Exception
 
         Try
@@ -368,17 +368,17 @@ Module Aj_95
 
 #End Region
 
-#Region " Function Aj_347 -- QuoteString "
-    Public Function Aj_347(ByVal s As String) As String
+#Region " Function QuoteText -- QuoteString "
+    Public Function QuoteText(ByVal s As String) As String
         'this function adds quotation marks around the string.  If the string already has
         ' single quotes then double quotes are used.
         Dim szQuote As String = "'"
         If InStr(s, "'") > 0 Then
             szQuote = """"
         End If
-        Aj_347 = szQuote & Trim(s) & szQuote
-        If Aj_347 = szQuote & szQuote Then
-            Aj_347 = "''"
+        QuoteText = szQuote & Trim(s) & szQuote
+        If QuoteText = szQuote & szQuote Then
+            QuoteText = "''"
         End If
     End Function
 #End Region
@@ -430,7 +430,7 @@ Module Aj_95
         Dim liRows As Long
         Dim cmd As New OleDb.OleDbCommand
 
-        If Not Aj_327(C) Then
+        If Not OpenDB(C) Then
             Return False
         End If
         Try
@@ -445,10 +445,10 @@ Module Aj_95
                 liRows = .ExecuteNonQuery
             End With
         Catch e As System.Exception
-            Call aj_392("Error updating date for db commit. " + e.Message, "ERROR")
+            Call WriteLog("Error updating date for db commit. " + e.Message, "ERROR")
             Return False
         Finally
-            Call Aj_345(C)
+            Call CloseDB(C)
         End Try
         Return True
     End Function
@@ -460,7 +460,7 @@ Module Aj_95
         Dim liRows As Long
         Dim cmd As New OleDb.OleDbCommand
 
-        If Not Aj_327(C) Then
+        If Not OpenDB(C) Then
             Return False
         End If
         Try
@@ -475,18 +475,18 @@ Module Aj_95
                 liRows = .ExecuteNonQuery
             End With
         Catch e As System.Exception
-            Call aj_392("Error updating date for db commit. " + e.Message, "INFO")
+            Call WriteLog("Error updating date for db commit. " + e.Message, "INFO")
             Return False
         Finally
-            Call Aj_345(C)
+            Call CloseDB(C)
         End Try
         Return True
     End Function
 #End Region
 
-#Region " Aj_371, Aj_373 & Aj_375, Aj_377, Aj_378, Aj_386 -GetFName, GetPath, & AddBS, and Aj_377, MakePath, CheckPath"
+#Region " GetFileName, GetFolderName, AddSlash, RemoveSlash, MakePath and PathExists"
 
-    Public Function Aj_371(ByVal szFile As String) As String
+    Public Function GetFileName(ByVal szFile As String) As String
         Dim nPos As Integer
         nPos = Math.Max(szFile.LastIndexOf("\"), szFile.LastIndexOf("/"))
         If nPos <= 0 Then
@@ -495,7 +495,7 @@ Module Aj_95
         Return szFile.Substring(nPos + 1)
     End Function
 
-    Public Function Aj_373(ByVal szFile As String) As String
+    Public Function GetFolderName(ByVal szFile As String) As String
         Dim nPos As Integer
         nPos = Math.Max(szFile.LastIndexOf("\"), szFile.LastIndexOf("/"))
         If nPos <= 0 Then
@@ -504,7 +504,7 @@ Module Aj_95
         Return szFile.Substring(0, nPos)
     End Function
 
-    Public Function Aj_375(ByVal szPath As String) As String
+    Public Function AddSlash(ByVal szPath As String) As String
         If szPath = "" Then
             Return "/"
         End If
@@ -514,7 +514,7 @@ Module Aj_95
         Return szPath
     End Function
 
-    Public Function Aj_377(ByVal szPath As String) As String
+    Public Function RemoveSlash(ByVal szPath As String) As String
         If szPath = "" Then
             Return ""
         End If
@@ -524,13 +524,13 @@ Module Aj_95
         Return szPath
     End Function
 
-    Public Function Aj_378(ByVal szPath As String) As Boolean
+    Public Function MakePath(ByVal szPath As String) As Boolean
         Dim iPos As Integer = 1
-        If Aj_386(szPath) Then
+        If PathExists(szPath) Then
             Return True
         End If
 
-        szPath = Aj_375(szPath)
+        szPath = AddSlash(szPath)
         If Mid(szPath, 2, 1) = ":" Then
             iPos = 3
         ElseIf InStr("\\", (Left(szPath, 2))) Then
@@ -541,25 +541,25 @@ Module Aj_95
         End If
         iPos = szPath.IndexOfAny("\/".ToCharArray, iPos + 1)
         While iPos > 0
-            If Not Aj_386(Left(szPath, iPos)) Then
+            If Not PathExists(Left(szPath, iPos)) Then
                 Try
                     MkDir(Left(szPath, iPos))
                 Catch e As System.Exception
-                    Call aj_392("Error creating directory - " + Left(szPath, iPos) + ". " + e.Message, "ERROR")
+                    Call WriteLog("Error creating directory - " + Left(szPath, iPos) + ". " + e.Message, "ERROR")
                     Return False
                 End Try
             End If
             iPos = szPath.IndexOfAny("\/".ToCharArray, iPos + 1)
         End While
-        If Aj_386(szPath) Then
+        If PathExists(szPath) Then
             Return True
         End If
         Return False
     End Function
 
-    Public Function Aj_386(ByVal szPath As String) As Boolean
+    Public Function PathExists(ByVal szPath As String) As Boolean
         Try
-            Aj_386 = ("" <> Dir(Aj_377(szPath), FileAttribute.ReadOnly Or FileAttribute.Hidden Or FileAttribute.System Or FileAttribute.Volume Or FileAttribute.Directory Or FileAttribute.Archive))
+            PathExists = ("" <> Dir(RemoveSlash(szPath), FileAttribute.ReadOnly Or FileAttribute.Hidden Or FileAttribute.System Or FileAttribute.Volume Or FileAttribute.Directory Or FileAttribute.Archive))
         Catch e As System.Exception
             Return False
         End Try
@@ -574,7 +574,7 @@ Module Aj_95
         Dim cmd As New OleDb.OleDbCommand
 
         Try
-            Call Aj_327(C)
+            Call OpenDB(C)
             cmd.CommandText = "Select runjobs as QT from MonLog where UID = 1"
             cmd.Connection = C
             RS = cmd.ExecuteReader()
@@ -591,19 +591,19 @@ Module Aj_95
         Catch e As System.Exception
             Return ""
         Finally
-            Call Aj_345(C)
+            Call CloseDB(C)
         End Try
     End Function
 #End Region
 
-#Region " Function Aj_392 -- WrEr Log File Sub"
-    Public Function Aj_392(ByVal szMsg As String, Optional ByVal szID As String = "INFO")
+#Region " Function WriteLog -- WrEr Log File Sub"
+    Public Function WriteLog(ByVal szMsg As String, Optional ByVal szID As String = "INFO")
         Dim fs As System.IO.FileStream
         Dim sFileName As String
         Dim sw As System.IO.StreamWriter
 
 
-        sFileName = Aj_375(g.AppPath) & "TrayScout.log"
+        sFileName = AddSlash(g.AppPath) & "TrayScout.log"
 
         SyncLock mLogLock
             Try
@@ -626,7 +626,7 @@ Module Aj_95
         Dim RS As OleDb.OleDbDataReader
 
         Try
-            Call Aj_327(C)
+            Call OpenDB(C)
             cmd.CommandText = "Select * from Schedules where SchedulesPK = " + CStr(SchedID)
             cmd.Connection = C
             RS = cmd.ExecuteReader()
@@ -639,7 +639,7 @@ Module Aj_95
         Catch
             Return "Not Found"
         Finally
-            Call Aj_345(C)
+            Call CloseDB(C)
         End Try
     End Function
 #End Region
@@ -670,8 +670,8 @@ Module Aj_95
 
     End Function
 
-#Region " ReplaceLf Function Aj_408(ByVal szMsg As String) As String"
-    Public Function Aj_408(ByVal szMsg As String) As String
+#Region " ReplaceLf Function ReplaceCrLf(ByVal szMsg As String) As String"
+    Public Function ReplaceCrLf(ByVal szMsg As String) As String
         Dim szTemp As String
         Dim nPos As Integer
         szTemp = szMsg
@@ -724,8 +724,8 @@ Module Aj_95
 
 #Region " General Time Functions"
 
-#Region " Function Aj_415  -- Do time syncs if necessary"
-    Public Function Aj_415() As Boolean
+#Region " Function SyncTime  -- Do time syncs if necessary"
+    Public Function SyncTime() As Boolean
         'Do time syncs if necessary
         If g.TimeServer1.Trim = "" OrElse Not SetSysTime(g.TimeServer1) Then
             If g.TimeServer2.Trim <> "" AndAlso Not SetSysTime(g.TimeServer2) Then
@@ -784,10 +784,10 @@ Module Aj_95
             If sz = "" Then
                 Err.Raise(-2147221502, , "Invalid Time Response From Time Server." + vbCrLf + sz2)
             End If
-            Call aj_392("Selected timeserver: " + szServer)
+            Call WriteLog("Selected timeserver: " + szServer)
             Return True
         Catch e
-            Call aj_392("Could not set time using " + szServer + ". " + e.Message)
+            Call WriteLog("Could not set time using " + szServer + ". " + e.Message)
             Return False
         Finally
             If Not s Is Nothing Then s.Close()
@@ -814,7 +814,7 @@ Module Aj_95
 
             sz = "CONNECT " + szServer + ":" + TimePort.ToString + " HTTP/1.1" + vbCrLf
             If p.Login.Trim() <> "" Then
-                sz = sz + "Authorization: BASIC " + Aj_448(p.Login.Trim() + ":" + p.Password.Trim()) + vbCrLf
+                sz = sz + "Authorization: BASIC " + Base64Encode(p.Login.Trim() + ":" + p.Password.Trim()) + vbCrLf
                 sz = sz + "Proxy-Connection: Keep-Alive" + vbCrLf + "Host: " + szServer + vbCrLf
                 sz = sz + "Pragma: no-cache" + vbCrLf
             End If
@@ -856,10 +856,10 @@ Module Aj_95
             If sz = "" Then
                 Err.Raise(-2147221502, , "Invalid Time Response From Time Server." + vbCrLf + sz2)
             End If
-            Call aj_392("Selected timeserver: " + szServer)
+            Call WriteLog("Selected timeserver: " + szServer)
             Return True
         Catch e As System.Exception
-            Call aj_392("Could not set time using " + szServer + ". " + e.Message)
+            Call WriteLog("Could not set time using " + szServer + ". " + e.Message)
             Return False
         Finally
             If Not s Is Nothing Then s.Close()
@@ -907,7 +907,7 @@ Module Aj_95
 
 #Region " BinaryToBase64 Functions"
 
-    Public Function Aj_448(ByRef szInput As String) As String
+    Public Function Base64Encode(ByRef szInput As String) As String
         ' Convert text into Base64 string
         Dim i As Short
         Dim szOutput As String
@@ -942,7 +942,7 @@ Module Aj_95
 
     End Function
 
-    Public Function Aj_448(ByRef szInput() As Byte) As String
+    Public Function Base64Encode(ByRef szInput() As Byte) As String
         ' Convert text into Base64 string
         Dim sFinal As String = ""
         Dim sAccum As String
@@ -1047,7 +1047,7 @@ Module Aj_95
     End Function
 #End Region
 
-    Public Function Aj_470(ByVal Item As String) As Int64
+    Public Function Crc32(ByVal Item As String) As Int64
         Dim I As Int32
         Dim Char8 As Byte
         Dim BitShift As Int64
@@ -1065,20 +1065,20 @@ Module Aj_95
             Char8 = CByte(Asc(Mid(Item, I, 1)))
 
             ' Shift the crc right by 8 bits
-            BitShift = Aj_470 And &HFFFFFF00
+            BitShift = Crc32 And &HFFFFFF00
             BitShift = BitShift \ &H100
             BitShift = BitShift And &HFFFFFF
 
             ' Take the xor of the char and the lowest 8 bits of the crc32
             ' and use that combined value as an index to the crc32 table
-            TableIndex = Aj_470 And &HFF
+            TableIndex = Crc32 And &HFF
             TableIndex = TableIndex Xor Char8
 
             ' Get new value from crc table
             Int32key = Crc32Table(TableIndex)
 
             ' Xor new value with BitShift
-            Aj_470 = BitShift Xor Int32key
+            Crc32 = BitShift Xor Int32key
 
         Next I
 
@@ -1116,17 +1116,17 @@ Module Aj_95
 
     End Function
 
-    Public Function Aj_477(ByVal Aj_470 As Int64) As Int64
+    Public Function Crc32Final(ByVal Crc32 As Int64) As Int64
 
         ' Description:
         ' Post computation on a crc32 checksum
         On Error Resume Next
-        Aj_477 = Aj_470 Xor -1
+        Crc32Final = Crc32 Xor -1
 
     End Function
 
-#Region "Function Aj_481  -- RunShellExecute"
-    Public Function Aj_481(ByVal szPath As String, Optional ByVal sTopic As String = "Open", Optional ByVal sParams As Object = Nothing, Optional ByVal sDirectory As Object = Nothing)
+#Region "Function ShellOpen  -- RunShellExecute"
+    Public Function ShellOpen(ByVal szPath As String, Optional ByVal sTopic As String = "Open", Optional ByVal sParams As Object = Nothing, Optional ByVal sDirectory As Object = Nothing)
         Dim liHandle As Int64
         liHandle = NativeMethods.GetDesktopWindow()
         RunShellExecute(sTopic, szPath, sParams, sDirectory, 1)

@@ -364,7 +364,7 @@ t:
             Return False
         End If
         ' Send the email logon id
-        If Not SendCommand(Aj_95.Aj_448(LogonID.Trim), s) Then
+        If Not SendCommand(Aj_95.Base64Encode(LogonID.Trim), s) Then
             mStatus = "F"c
             szMsg = "EMail LogonID Encoding Failed"
             mLogMsgs.Add(szMsg)
@@ -382,7 +382,7 @@ t:
             Return False
         End If
         ' Send the email password
-        If Not SendCommand(Aj_95.Aj_448(Password.Trim), s, True) Then
+        If Not SendCommand(Aj_95.Base64Encode(Password.Trim), s, True) Then
             mStatus = "F"c
             szMsg = "EMail Password Encoding Failed"
             mLogMsgs.Add(szMsg)
@@ -522,8 +522,8 @@ Public Class TrayMonitor
             Try
                 QueueWaitingTasks()
             Catch exc As Exception
-                Aj_95.Aj_392("Error queueing tasks: " & exc.Message, "ERROR")
-                Aj_95.Aj_345(connResources)
+                Aj_95.WriteLog("Error queueing tasks: " & exc.Message, "ERROR")
+                Aj_95.CloseDB(connResources)
             End Try
             System.Threading.Thread.Sleep(Aj_95.g.PollingInterval)
         Loop
@@ -578,7 +578,7 @@ Public Class TrayMonitor
         If Not (Aj_840.ServiceStat = "H"c) Then
 
             'Open SQL connection and setup SQL statement
-            Aj_95.Aj_327(connResources)
+            Aj_95.OpenDB(connResources)
 
             szSql = "SELECT JOBID, JOBSTAT, CALLID, TYPECD, VARCHAR, SNDCNT, EVALDATE, LASTRUN, NEXTDATE"
             szSql = szSql & " FROM ajm_svcall where nextdate <= ?" & _
@@ -611,13 +611,13 @@ Public Class TrayMonitor
                     Aj_840.TaskQueued.Set()
                 End If
                 Catch exc As Exception
-                    Aj_95.Aj_392("Error queueing tasks: " & exc.Message, "ERROR")
+                    Aj_95.WriteLog("Error queueing tasks: " & exc.Message, "ERROR")
                 End Try
             Loop
             'close the data harness
             dr.Close()
             'close the connection
-            Aj_95.Aj_345(connResources)
+            Aj_95.CloseDB(connResources)
             Return True
 
         End If

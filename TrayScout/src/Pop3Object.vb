@@ -285,7 +285,7 @@ Public Class Pop3Object
             ' GetChars decodes the whole buffer, so Left trims the text to the iPtr bytes actually
             ' received.
             rData = Left(System.Text.Encoding.ASCII.GetChars(rByte), iPtr)
-            If Verbose Then Lg("Read Data:" & Aj_95.Aj_408(rData))
+            If Verbose Then Lg("Read Data:" & Aj_95.ReplaceCrLf(rData))
             If StrComp(szResp, Left(rData, Len(szResp))) <> 0 Then
                 mLogMsgs.Add("Expected " & szResp & " Actual " & Left(rData, Len(szResp)))
                 If Verbose Then Lg("Expected " & szResp & " Actual " & Left(rData, Len(szResp)))
@@ -309,7 +309,7 @@ Public Class Pop3Object
         ReDim data(lgth)
         data = System.Text.Encoding.ASCII.GetBytes(szCmd)
         If Verbose Then
-            Lg("Sending Data:" & Aj_95.Aj_408(Ck4Password(szCmd)))
+            Lg("Sending Data:" & Aj_95.ReplaceCrLf(Ck4Password(szCmd)))
         End If
         Try
             s.Send(data, lgth, SocketFlags.None)

@@ -26,7 +26,7 @@ Public Class ServiceMonitor
         st.stStart()
         ServiceStat = "R"c
         NextStatusTime = DateAdd(DateInterval.Second, StatusInterval, Now)
-        Aj_415()
+        SyncTime()
         NextTimeSyncTime = DateAdd(DateInterval.Hour, g.TimeSyncFreq, Now)
         ' Runs until StopService is set elsewhere. Each pass polls once, then sleeps
         ' g.PollingInterval milliseconds.
@@ -45,7 +45,7 @@ Public Class ServiceMonitor
     Private Function CheckActivity() As Boolean
         Dim PublishChanges As Boolean = False
         Try
-            Aj_327(conn)
+            OpenDB(conn)
             'Check for activity notices for this component.
             szSQL = aj_227("aj_852")
             sqlCommand.CommandText = szSQL
@@ -94,7 +94,7 @@ Public Class ServiceMonitor
             End If
             ' Closed before the status and time-sync steps so they do not hold the connection. The
             ' Finally close ignores errors from closing again.
-            Aj_345(conn)
+            CloseDB(conn)
             'Check if it is time to update service status
             If Now >= NextStatusTime Then
                 st.stUpdate(ServiceStat)
@@ -102,16 +102,16 @@ Public Class ServiceMonitor
             End If
             'Check if it is time to resync with timesrver
             If Now >= NextTimeSyncTime Then
-                Aj_415()
+                SyncTime()
                 ' Measured from when this sync finished, not from when it was due.
                 NextTimeSyncTime = DateAdd(DateInterval.Hour, g.TimeSyncFreq, Now)
             End If
         Catch ex As Exception
             ' An error ends only this pass. The loop polls again after the next sleep.
-            Call Aj_392(aj_227("aj_857") & ex.Message, aj_227("aj_385"))
+            Call WriteLog(aj_227("aj_857") & ex.Message, aj_227("aj_385"))
         Finally
             Try
-                Aj_345(conn)
+                CloseDB(conn)
             Catch e As Exception
             End Try
         End Try

@@ -72,7 +72,7 @@ Public Class TestWorker
                 Catch exTask As Exception When Not TypeOf exTask Is System.Threading.ThreadInterruptedException
                     Running = False
                     Aj_840.CurTasks -= 1
-                    Aj_95.Aj_392("Error processing task: " & exTask.Message, "ERROR")
+                    Aj_95.WriteLog("Error processing task: " & exTask.Message, "ERROR")
                 End Try
             Catch ex
                 Exit Do
@@ -108,7 +108,7 @@ Public Class TestWorker
             Case "HTTPS"
                 doHTTPS(nT)
             Case Else
-                Aj_95.Aj_392("Invalid Protocol Specified " & nT.Protocol, "INFO")
+                Aj_95.WriteLog("Invalid Protocol Specified " & nT.Protocol, "INFO")
         End Select
         Running = False
         Aj_840.CurTasks -= 1
@@ -239,7 +239,7 @@ Public Class TestWorker
         While tEnum.MoveNext
             sDetails &= Aj_95.Aj_360(tEnum.Current.ToString) & vbCrLf
         End While
-        Aj_95.Aj_327(connResources)
+        Aj_95.OpenDB(connResources)
         sqlCommandResources.Connection = connResources
         ' The same dtCur value is written in the INSERT and matched in the SELECT, which is
         ' how the new row's LogID is found.
@@ -261,14 +261,14 @@ Public Class TestWorker
                 Exit For
             Catch ex As Exception
                 If i >= 4 Then
-                    Aj_95.Aj_392("Failed to insert Test Log Record: " & ex.Message, "SQLERROR")
+                    Aj_95.WriteLog("Failed to insert Test Log Record: " & ex.Message, "SQLERROR")
                     Exit For
                 End If
                 'Retry log insert in 500 ms
                 System.Threading.Thread.Sleep(500)
             End Try
         Next
-        Aj_95.Aj_345(connResources)
+        Aj_95.CloseDB(connResources)
         Return returnVal
     End Function
     ''' <summary>
@@ -322,7 +322,7 @@ Public Class TestWorker
         If nt.Schedule <= 1 Then
             Return dtNextTest
         Else
-            Aj_95.Aj_327(connResources)
+            Aj_95.OpenDB(connResources)
             sqlCommandResources.Connection = connResources
             Dim mysSchedule As OleDbDataReader
             Try
@@ -335,10 +335,10 @@ Public Class TestWorker
                     Return dtNextTest
                 End If
             Catch ex As Exception
-                Aj_95.Aj_392("Error retriving schedule data: " & ex.Message, "SQLERROR")
+                Aj_95.WriteLog("Error retriving schedule data: " & ex.Message, "SQLERROR")
                 Return dtNextTest
             Finally
-                Aj_95.Aj_345(connResources)
+                Aj_95.CloseDB(connResources)
             End Try
             'Check for holidays and blackouts
             If sWeekIdx.Length <> 672 Then Return dtNextTest
@@ -393,7 +393,7 @@ again:
     ''' counts as not a holiday, which ends the holiday-skipping loop.
     ''' </summary>
     Private Function OnHoliday(ByVal dt As DateTime) As Boolean
-        Aj_95.Aj_327(connResources)
+        Aj_95.OpenDB(connResources)
         sqlCommandResources.Connection = connResources
 
         Dim mySQLDa As OleDb.OleDbDataReader
@@ -408,7 +408,7 @@ again:
         Catch ex As Exception
             Return False
         Finally
-            Aj_95.Aj_345(connResources)
+            Aj_95.CloseDB(connResources)
         End Try
     End Function
 
@@ -431,7 +431,7 @@ again:
         Dim tCont As TestWorker.ContactNotify
         Dim mCol As New Collection
         Try
-            Aj_95.Aj_327(connResources)
+            Aj_95.OpenDB(connResources)
             sqlCommandResources.Connection = connResources
 
             Dim SQLText As String = "SELECT ContactID, M1, Me, HP, WP, CP, P1, P2, P3 FROM ContactMedia WHERE "
@@ -459,10 +459,10 @@ again:
             Loop
             SQLDR.Close()
         Catch ex As Exception
-            Aj_95.Aj_392("Error reading notification contacts: " & ex.Message, "SQLERROR")
+            Aj_95.WriteLog("Error reading notification contacts: " & ex.Message, "SQLERROR")
             Return False
         Finally
-            Aj_95.Aj_345(connResources)
+            Aj_95.CloseDB(connResources)
         End Try
         Dim sMsgDetails As String = "Contact Notification Delivery" & vbCrLf
         Dim tEnum As IEnumerator = mCol.GetEnumerator
@@ -567,7 +567,7 @@ again:
         Dim connLogs As New OleDbConnection
         Dim sqlCommandLogging As New OleDbCommand
         Dim sqlText As String
-        Aj_95.Aj_327(connLogs)
+        Aj_95.OpenDB(connLogs)
         sqlCommandLogging.Connection = connLogs
         Try
             sqlText = "INSERT INTO TestNotification (TestID, LogID, ContactID, ContactMedia, "
@@ -580,10 +580,10 @@ again:
             rVal = CType(sqlCommandLogging.ExecuteNonQuery(), Long)
 
         Catch ex As Exception
-            Aj_95.Aj_392("Error inserting into TestNotificationLog: " & ex.Message & vbCrLf & sqlText, "SQLERROR")
+            Aj_95.WriteLog("Error inserting into TestNotificationLog: " & ex.Message & vbCrLf & sqlText, "SQLERROR")
         End Try
         MailMsg = Nothing
-        Aj_95.Aj_345(connLogs)
+        Aj_95.CloseDB(connLogs)
     End Function
     Private Function QueueCall(ByVal tstobj As Aj_517, ByVal nt As TestTask) As Boolean
         Return True
