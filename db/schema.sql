@@ -6,7 +6,7 @@ CREATE TABLE ContactMedia (TestID INTEGER, ContactID INTEGER, M1 BOOLEAN, Me BOO
   CP BOOLEAN, P1 BOOLEAN, P2 BOOLEAN, P3 BOOLEAN);
 CREATE TABLE TestNotification (TestID INTEGER, LogID INTEGER, ContactID INTEGER, ContactMedia INTEGER, Addressee TEXT,
   TestDT DATETIME, NotifyDT DATETIME, Status BOOLEAN, ErrorMessage TEXT);
--- TrayScout: App.vb (TrayMonitor), Aj_95.vb
+-- TrayScout: App.vb (TrayMonitor), RegTools.vb
 CREATE TABLE ajm_svcall (JOBID INTEGER PRIMARY KEY AUTOINCREMENT, JOBSTAT TEXT, CALLID INTEGER, TYPECD TEXT, VARCHAR TEXT,
   SNDCNT INTEGER, EVALDATE DATETIME, LASTRUN DATETIME, NEXTDATE DATETIME);
 CREATE TABLE MonLog (UID INTEGER PRIMARY KEY, lastloaded BOOLEAN, action BOOLEAN, runjobs TEXT);
@@ -30,7 +30,7 @@ CREATE TABLE Reports (rID INTEGER PRIMARY KEY AUTOINCREMENT, rName TEXT, rTitleT
   rOneACH BOOLEAN, cPathBox BOOLEAN, rDateRange TEXT, dStartDate DATETIME, dEndDate DATETIME, rFieldList TEXT,
   rptDispName TEXT, rptPlaceOnMenu BOOLEAN, rSchedID INTEGER, rFlags INTEGER);
 CREATE TABLE Templates (rTitle TEXT, rFilePath TEXT, rTable TEXT, tServer BOOLEAN, tDates BOOLEAN, rTemplate TEXT);
--- Schedules: ScheduleBuilder.vb, Aj_2544.vb, TrayScout TestWorker.vb and Aj_95.vb
+-- Schedules: ScheduleBuilder.vb, Aj_2544.vb, TrayScout TestWorker.vb and RegTools.vb
 CREATE TABLE Schedules (SchedulesPK INTEGER PRIMARY KEY AUTOINCREMENT, SchedName TEXT, Description TEXT,
   ReadOnly BOOLEAN, Holiday BOOLEAN, IdxMap TEXT);
 -- quadeTro: Holiday.vb, Aj_48.vb

@@ -48,7 +48,7 @@ Public Class QuadetroSettingsTests
         Dim settings As New TrayScout.AppGlobals
         SetMember(settings, "mdbLocation", db)
         SetMember(settings, "mMinInterval", 1)
-        SetMember(ts.GetType("TrayScout.Aj_95"), "g", settings)
+        SetMember(ts.GetType("TrayScout.RegTools"), "g", settings)
         Dim task As New TrayScout.TestTask With {.Schedule = schedule, .tInterval = 5}
         Return Run(New TrayScout.TestWorker(1), "GetNextExecDate", task, now)
     End Function

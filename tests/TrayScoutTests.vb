@@ -11,9 +11,9 @@ Public Class TrayScoutTests
 
     Shared Sub New()
         CreateDb(Db)
-        ' The settings the jobs read from Aj_95.g (its loader's SQL comes from the hidden table).
+        ' The settings the jobs read from RegTools.g (its loader's SQL comes from the hidden table).
         Dim g As New Global.TrayScout.AppGlobals
-        GetType(Global.TrayScout.AppGlobals).Assembly.GetType("TrayScout.Aj_95").GetField("g").SetValue(Nothing, g)
+        GetType(Global.TrayScout.AppGlobals).Assembly.GetType("TrayScout.RegTools").GetField("g").SetValue(Nothing, g)
         SetMember(g, "mdbLocation", Db) : SetMember(g, "mAppPath", Path.GetTempPath()) : SetMember(g, "mMinInterval", 1)
         SetMember(g, "mDefTimeOut", 3000) : SetMember(g, "memAddr", "scout@localhost") : SetMember(g, "memTimeOut", 5)
     End Sub
@@ -161,7 +161,7 @@ Public Class TrayScoutTests
         ' The sender writes its whole SMTP conversation at once and reads one reply: this server
         ' answers the end of the message and QUIT.
         Dim srv As New LineServer("220 localhost ESMTP", Function(l) If(l = ".", "250 queued", If(l.StartsWith("QUIT"), "221 bye", Nothing)))
-        Dim g As Object = GetType(Global.TrayScout.AppGlobals).Assembly.GetType("TrayScout.Aj_95").GetField("g").GetValue(Nothing)
+        Dim g As Object = GetType(Global.TrayScout.AppGlobals).Assembly.GetType("TrayScout.RegTools").GetField("g").GetValue(Nothing)
         SetMember(g, "memServer", "127.0.0.1") : SetMember(g, "memPort", srv.Port)
         SetMember(g, "memUseLogon", True) : SetMember(g, "memAccount", "mailer") : SetMember(g, "memPassword", "pw")
         Dim mail As New Global.TrayScout.Aj_1113

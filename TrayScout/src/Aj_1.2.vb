@@ -27,35 +27,35 @@ Partial Public Class Aj_1
     TextBox1.Text &= aj_44.aj_227("aj_46")
     TextBox1.Text &= aj_44.aj_227("aj_47")
 
-    txtVersion.Text = Aj_95.g.Version
-    txtLicense.Text = Aj_95.g.C_Info.Name & vbCrLf
+    txtVersion.Text = RegTools.g.Version
+    txtLicense.Text = RegTools.g.C_Info.Name & vbCrLf
 
     ' Each line is added only when its trimmed value differs from resource aj_48.
-    If Trim(Aj_95.g.C_Info.CompanyName) <> aj_44.aj_227("aj_48") Then
-      txtLicense.Text &= Aj_95.g.C_Info.CompanyName & vbCrLf
+    If Trim(RegTools.g.C_Info.CompanyName) <> aj_44.aj_227("aj_48") Then
+      txtLicense.Text &= RegTools.g.C_Info.CompanyName & vbCrLf
     End If
 
-    If Trim(Aj_95.g.C_Info.CompanyAddr1) <> aj_44.aj_227("aj_48") Then
-      txtLicense.Text &= Aj_95.g.C_Info.CompanyAddr1 & vbCrLf
+    If Trim(RegTools.g.C_Info.CompanyAddr1) <> aj_44.aj_227("aj_48") Then
+      txtLicense.Text &= RegTools.g.C_Info.CompanyAddr1 & vbCrLf
     End If
 
-    If Trim(Aj_95.g.C_Info.CompanyAddr2) <> aj_44.aj_227("aj_48") Then
-      txtLicense.Text &= Aj_95.g.C_Info.CompanyAddr2 & vbCrLf
+    If Trim(RegTools.g.C_Info.CompanyAddr2) <> aj_44.aj_227("aj_48") Then
+      txtLicense.Text &= RegTools.g.C_Info.CompanyAddr2 & vbCrLf
     End If
 
-    If Trim(Aj_95.g.C_Info.CompanyCityst) <> aj_44.aj_227("aj_48") Then
-      txtLicense.Text &= Aj_95.g.C_Info.CompanyCityst & vbCrLf
+    If Trim(RegTools.g.C_Info.CompanyCityst) <> aj_44.aj_227("aj_48") Then
+      txtLicense.Text &= RegTools.g.C_Info.CompanyCityst & vbCrLf
     End If
 
-    If Trim(Aj_95.g.Serial) <> aj_44.aj_227("aj_48") Then
-      txtLicense.Text &= Aj_95.g.Serial & vbCrLf
+    If Trim(RegTools.g.Serial) <> aj_44.aj_227("aj_48") Then
+      txtLicense.Text &= RegTools.g.Serial & vbCrLf
     End If
 
     lblBuild.Text = Application.ProductVersion
 
     ' The link spans the whole label text, and its LinkData holds the address the click handler
     ' opens.
-    WebLink.Links.Add(0, Aj_95.g.WebSite.Length, Aj_95.g.WebSite)
+    WebLink.Links.Add(0, RegTools.g.WebSite.Length, RegTools.g.WebSite)
     AddHandler WebLink.LinkClicked, AddressOf weblink_LinkClicked
   End Sub
 

@@ -39,17 +39,17 @@ Public Class Aj_1
         TextBox1.Text = TextBox1.Text & aj_44.aj_227("aj_46")
         TextBox1.Text = TextBox1.Text & aj_44.aj_227("aj_47")
 
-        txtVersion.Text = Aj_95.g.Version
+        txtVersion.Text = RegTools.g.Version
 
         ' The name always comes first; each later field is added with its own line break only when
         ' its trimmed value differs from the aj_48 string, so a skipped field leaves no blank
         ' line.
-        txtLicense.Text = Aj_95.g.C_Info.Name & vbCrLf
-        If Trim(Aj_95.g.C_Info.CompanyName) <> aj_44.aj_227("aj_48") Then txtLicense.Text = txtLicense.Text & Aj_95.g.C_Info.CompanyName & vbCrLf
-        If Trim(Aj_95.g.C_Info.CompanyAddr1) <> aj_44.aj_227("aj_48") Then txtLicense.Text = txtLicense.Text & Aj_95.g.C_Info.CompanyAddr1 & vbCrLf
-        If Trim(Aj_95.g.C_Info.CompanyAddr2) <> aj_44.aj_227("aj_48") Then txtLicense.Text = txtLicense.Text & Aj_95.g.C_Info.CompanyAddr2 & vbCrLf
-        If Trim(Aj_95.g.C_Info.CompanyCityst) <> aj_44.aj_227("aj_48") Then txtLicense.Text = txtLicense.Text & Aj_95.g.C_Info.CompanyCityst & vbCrLf
-        If Trim(Aj_95.g.Serial) <> aj_44.aj_227("aj_48") Then txtLicense.Text = txtLicense.Text & Aj_95.g.Serial & vbCrLf
+        txtLicense.Text = RegTools.g.C_Info.Name & vbCrLf
+        If Trim(RegTools.g.C_Info.CompanyName) <> aj_44.aj_227("aj_48") Then txtLicense.Text = txtLicense.Text & RegTools.g.C_Info.CompanyName & vbCrLf
+        If Trim(RegTools.g.C_Info.CompanyAddr1) <> aj_44.aj_227("aj_48") Then txtLicense.Text = txtLicense.Text & RegTools.g.C_Info.CompanyAddr1 & vbCrLf
+        If Trim(RegTools.g.C_Info.CompanyAddr2) <> aj_44.aj_227("aj_48") Then txtLicense.Text = txtLicense.Text & RegTools.g.C_Info.CompanyAddr2 & vbCrLf
+        If Trim(RegTools.g.C_Info.CompanyCityst) <> aj_44.aj_227("aj_48") Then txtLicense.Text = txtLicense.Text & RegTools.g.C_Info.CompanyCityst & vbCrLf
+        If Trim(RegTools.g.Serial) <> aj_44.aj_227("aj_48") Then txtLicense.Text = txtLicense.Text & RegTools.g.Serial & vbCrLf
 
 
         ' make up the version string
@@ -57,7 +57,7 @@ Public Class Aj_1
 
 
         ' setup the web link
-        WebLink.Links.Add(0, Aj_95.g.WebSite.Length, Aj_95.g.WebSite)
+        WebLink.Links.Add(0, RegTools.g.WebSite.Length, RegTools.g.WebSite)
         ' The link added above starts at character 0, runs for WebSite.Length characters and
         ' carries the site as LinkData, which this handler later passes to Process.Start.
         AddHandler WebLink.LinkClicked, AddressOf Me.weblink_LinkClicked

@@ -147,7 +147,7 @@ Public Class Aj_1055
         '   Calculate timeout from user entry.
         '
         If mMaxWaitTime = 0 Then
-            iWaitTime = Aj_95.g.DefTimeOut
+            iWaitTime = RegTools.g.DefTimeOut
             If Verbose Then
                 Lg(aj_44.aj_227("aj_543") & CStr(iWaitTime) & aj_44.aj_227("aj_544"))
             End If
@@ -273,7 +273,7 @@ Public Class Aj_1055
         If rBytes > 0 Then
             szRecv = Left(New String(System.Text.Encoding.ASCII.GetChars(rData)), rBytes)
             If Verbose Then
-                Lg(aj_44.aj_227("aj_585") & Aj_95.ReplaceCrLf(szRecv))
+                Lg(aj_44.aj_227("aj_585") & RegTools.ReplaceCrLf(szRecv))
             End If
             If szResp <> Left(szRecv, Len(szResp)) Then
                 mLogMsgs.Add(aj_44.aj_227("aj_586") & szResp & aj_44.aj_227("aj_587") & Left(szRecv, Len(szResp)))
@@ -304,7 +304,7 @@ Public Class Aj_1055
         ReDim rData(iByteCnt)
         rData = System.Text.Encoding.ASCII.GetBytes(szCmd)
         If Verbose Then
-            Lg(aj_44.aj_227("aj_589") & Aj_95.ReplaceCrLf(Ck4Password(szCmd)))
+            Lg(aj_44.aj_227("aj_589") & RegTools.ReplaceCrLf(Ck4Password(szCmd)))
         End If
         Try
             s.Send(rData, iByteCnt, 0)

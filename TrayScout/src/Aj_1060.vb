@@ -8,7 +8,7 @@ Public Class Aj_1060
     Public ErrMsg As String
 
     Public Function Aj_1065(ByVal Msg As String) As Boolean
-        If Aj_95.g.emUseCDO And Aj_95.g.osPlatform = PlatformID.Win32NT Then
+        If RegTools.g.emUseCDO And RegTools.g.osPlatform = PlatformID.Win32NT Then
             Return Aj_1066(Msg)
         Else
             Return Aj_1071(Msg)
@@ -27,13 +27,13 @@ Public Class Aj_1060
                 .BodyFormat = System.Web.Mail.MailFormat.Text
                 .Priority = System.Web.Mail.MailPriority.High
             End With
-            System.Web.Mail.SmtpMail.SmtpServer = Aj_95.g.emServer
+            System.Web.Mail.SmtpMail.SmtpServer = RegTools.g.emServer
             System.Web.Mail.SmtpMail.Send(msgForm)
             ErrMsg = aj_44.aj_227("aj_48")
             Return True
         Catch ex As Exception
             ErrMsg = ex.Message
-            Aj_95.WriteLog(aj_44.aj_227("aj_1068") & MailTo & aj_44.aj_227("aj_1069") & ex.Message, aj_44.aj_227("aj_1070"))
+            RegTools.WriteLog(aj_44.aj_227("aj_1068") & MailTo & aj_44.aj_227("aj_1069") & ex.Message, aj_44.aj_227("aj_1070"))
             Return False
         End Try
 
@@ -49,9 +49,9 @@ Public Class Aj_1060
         Dim sRecv As String
         Dim vTmp As Object
 
-        If Aj_95.g.emUseLogon Then
+        If RegTools.g.emUseLogon Then
             szMsgHdr = aj_44.aj_227("aj_1073") & vbCrLf & aj_44.aj_227("aj_1074") & vbCrLf _
-                      & Aj_95.Base64Encode(Aj_95.g.emAccount.Trim) & vbCrLf & Aj_95.Base64Encode(Aj_95.g.emPassword.Trim) & vbCrLf
+                      & RegTools.Base64Encode(RegTools.g.emAccount.Trim) & vbCrLf & RegTools.Base64Encode(RegTools.g.emPassword.Trim) & vbCrLf
         Else
             szMsgHdr = aj_44.aj_227("aj_1075") & vbCrLf
         End If
@@ -64,11 +64,11 @@ Public Class Aj_1060
             & aj_44.aj_227("aj_1084") & vbCrLf & vbCrLf & Msg & vbCrLf _
             & aj_44.aj_227("aj_288") & vbCrLf
         ReDim rData(1536)
-        iTimeOut = Aj_95.g.emTimeOut * 1000
+        iTimeOut = RegTools.g.emTimeOut * 1000
 
-        If Aj_95.g.emServer.Trim = aj_44.aj_227("aj_48") Then
+        If RegTools.g.emServer.Trim = aj_44.aj_227("aj_48") Then
             ErrMsg = aj_44.aj_227("aj_1085")
-            Aj_95.WriteLog(aj_44.aj_227("aj_1086") & MailTo & aj_44.aj_227("aj_1087"), aj_44.aj_227("aj_1088"))
+            RegTools.WriteLog(aj_44.aj_227("aj_1086") & MailTo & aj_44.aj_227("aj_1087"), aj_44.aj_227("aj_1088"))
             Return False
         End If
 
@@ -76,11 +76,11 @@ Public Class Aj_1060
             '
             '   Resolve server name.
             '
-            IPhe = Net.Dns.Resolve(Aj_95.g.emServer)
+            IPhe = Net.Dns.Resolve(RegTools.g.emServer)
             '
             '   Attempt connect to the configured mail port.
             '
-            IPep = New Net.IPEndPoint(IPhe.AddressList(0), Aj_95.g.emPort)
+            IPep = New Net.IPEndPoint(IPhe.AddressList(0), RegTools.g.emPort)
             '
             '   Create sockets and send results.
             '
@@ -143,7 +143,7 @@ Public Class Aj_1060
         Catch ex As Exception
             ErrMsg = ex.Message
             If Not s Is Nothing Then s.Close()
-            Aj_95.WriteLog(aj_44.aj_227("aj_1086") & MailTo & aj_44.aj_227("aj_1069") & ex.Message, aj_44.aj_227("aj_1088"))
+            RegTools.WriteLog(aj_44.aj_227("aj_1086") & MailTo & aj_44.aj_227("aj_1069") & ex.Message, aj_44.aj_227("aj_1088"))
             Return False
         End Try
 

@@ -37,7 +37,7 @@ Public Class Aj_486 'Contacts
     End Sub
 
     Private Function GetContactByID(ByVal ID As Int32) As Boolean   'Get Contacts
-        Aj_95.OpenDB(connContacts)
+        RegTools.OpenDB(connContacts)
         sqlCommandContacts.CommandText = aj_44.aj_227("aj_498") & ID
         sqlCommandContacts.Connection = connContacts
         Dim drContact As OleDb.OleDbDataReader = sqlCommandContacts.ExecuteReader
@@ -47,17 +47,17 @@ Public Class Aj_486 'Contacts
         Else
             Call ClearInfo()
         End If
-        ' The reader is closed before Aj_95.CloseDB runs on the connection, since the connection
+        ' The reader is closed before RegTools.CloseDB runs on the connection, since the connection
         ' cannot be released while a reader is still open on it.
         drContact.Close()
-        Aj_95.CloseDB(connContacts)
+        RegTools.CloseDB(connContacts)
     End Function
 
     Private Function GetContactByName(ByVal szName As String) As Long   'Get Contacts
-        Aj_95.OpenDB(connContacts)
-        ' The name is appended after passing through Aj_95.QuoteText, unlike the ID lookup, which
+        RegTools.OpenDB(connContacts)
+        ' The name is appended after passing through RegTools.QuoteText, unlike the ID lookup, which
         ' appends the number directly.
-        sqlCommandContacts.CommandText = aj_44.aj_227("aj_500") & Aj_95.QuoteText(szName)
+        sqlCommandContacts.CommandText = aj_44.aj_227("aj_500") & RegTools.QuoteText(szName)
         sqlCommandContacts.Connection = connContacts
         Dim drContact As OleDb.OleDbDataReader = sqlCommandContacts.ExecuteReader
         If drContact.Read Then
@@ -66,7 +66,7 @@ Public Class Aj_486 'Contacts
             Call ClearInfo()
         End If
         drContact.Close()
-        Aj_95.CloseDB(connContacts)
+        RegTools.CloseDB(connContacts)
     End Function
 
     Private Function LoadInfo(ByVal dr As OleDb.OleDbDataReader) As Boolean      'Load data from db

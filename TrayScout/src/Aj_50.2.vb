@@ -19,7 +19,7 @@ Public Class Aj_50
   ''' the other fields are reset.
   ''' </summary>
   Public Function Aj_61(ByVal ID As Long) As Long
-    Call Aj_95.OpenDB(conn)
+    Call RegTools.OpenDB(conn)
 
     ' ID is a Long, so only digits and a sign reach the SQL text.
     sqlcommand.CommandText = aj_44.aj_227("aj_63") & ID
@@ -52,13 +52,13 @@ Public Class Aj_50
 
     Finally
     sqlreader.Close()
-    Call Aj_95.CloseDB(conn)
+    Call RegTools.CloseDB(conn)
     End Try
     Return Me.ID
   End Function
 
   Public Function Aj_73(ByVal rName As String) As Long
-    Call Aj_95.OpenDB(conn)
+    Call RegTools.OpenDB(conn)
 
     sqlcommand.CommandText = aj_44.aj_227("aj_74") & "?"
     sqlcommand.Connection = conn
@@ -69,7 +69,7 @@ Public Class Aj_50
     Dim computer As Long = CType(sqlcommand.ExecuteScalar, Long)
     sqlcommand.Parameters.Clear()
 
-    Call Aj_95.CloseDB(conn)
+    Call RegTools.CloseDB(conn)
     Return computer
   End Function
 

@@ -6,7 +6,7 @@ Imports System.Windows.Forms
 
 ''' <summary>
 ''' Aj_61 fills the public fields from one profile row and Aj_73 returns an ID by name; each runs
-''' its query between Aj_95.Aj_330 and Aj_95.Aj_358 on the shared conn.
+''' its query between RegTools.Aj_330 and RegTools.Aj_358 on the shared conn.
 ''' </summary>
 Public Class Aj_50
 
@@ -32,7 +32,7 @@ Public Class Aj_50
     '
     Public Function Aj_61(ByVal ID As Long) As Long
         ' setup the database
-        Aj_95.Aj_330(conn)
+        RegTools.Aj_330(conn)
 
         ' frame the query
         sqlcommand.CommandText = aj_44.aj_227("aj_63") & CStr(ID)
@@ -70,7 +70,7 @@ Public Class Aj_50
             DBProfRdr.Close()
 
             ' clean up
-            Aj_95.Aj_358(conn)
+            RegTools.Aj_358(conn)
         End Try
         Return Me.ID
     End Function
@@ -79,10 +79,10 @@ Public Class Aj_50
     '
     Public Function Aj_73(ByVal rName As String) As Long
         ' setup the database
-        Aj_95.Aj_330(conn)
+        RegTools.Aj_330(conn)
 
         ' frame the query
-        sqlcommand.CommandText = aj_44.aj_227("aj_74") & Aj_95.Aj_360(rName)
+        sqlcommand.CommandText = aj_44.aj_227("aj_74") & RegTools.Aj_360(rName)
         sqlcommand.Connection = conn
 
         ' get user id
@@ -93,7 +93,7 @@ Public Class Aj_50
         rID = CLng(sqlcommand.ExecuteScalar)
 
         ' clean up
-        Aj_95.Aj_358(conn)
+        RegTools.Aj_358(conn)
         Return rID
     End Function
 End Class

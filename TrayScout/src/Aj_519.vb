@@ -144,9 +144,9 @@ Public Class Aj_519
         End Try
         If Verbose Then Lg(aj_44.aj_227("aj_540") & ipHost.AddressList(0).ToString)
         ' nPort holds the socket timeout in milliseconds here, not a port. A MaxWaitTime of zero
-        ' falls back to Aj_95.g.DefTimeOut.
+        ' falls back to RegTools.g.DefTimeOut.
         If mMaxWaitTime = 0 Then
-            nPort = Aj_95.g.DefTimeOut
+            nPort = RegTools.g.DefTimeOut
             If Verbose Then Lg(aj_44.aj_227("aj_543") & CStr(nPort) & aj_44.aj_227("aj_544"))
         Else
             nPort = mMaxWaitTime
@@ -259,7 +259,7 @@ Public Class Aj_519
         End Try
         If Verbose Then Lg(aj_44.aj_227("aj_563") & ipHost.AddressList(0).ToString)
         If mMaxWaitTime = 0 Then
-            nPort = Aj_95.g.DefTimeOut
+            nPort = RegTools.g.DefTimeOut
             If Verbose Then Lg(aj_44.aj_227("aj_543") & CStr(nPort) & aj_44.aj_227("aj_544"))
         Else
             nPort = mMaxWaitTime
@@ -465,7 +465,7 @@ Public Class Aj_519
                 Loop
             End If
         End If
-        If Verbose Then Lg(aj_44.aj_227("aj_585") & Aj_95.ReplaceCrLf(strTmp))
+        If Verbose Then Lg(aj_44.aj_227("aj_585") & RegTools.ReplaceCrLf(strTmp))
         If nocheck Then 'Just exact match on response
             If Not szResp = Microsoft.VisualBasic.Left(strTmp, Microsoft.VisualBasic.Len(szResp)) Then 'Got a bad response, log it
                 mLogMsgs.Add(aj_44.aj_227("aj_586") & szResp & aj_44.aj_227("aj_587") & Microsoft.VisualBasic.Left(strTmp, Microsoft.VisualBasic.Len(szResp)))
@@ -495,7 +495,7 @@ Public Class Aj_519
         nBytes = ASCII.GetByteCount(szCmd)
         ReDim strTmp(nBytes)
         strTmp = ASCII.GetBytes(szCmd)
-        If Verbose Then Lg(aj_44.aj_227("aj_589") & Aj_95.ReplaceCrLf(Ck4Password(szCmd)))
+        If Verbose Then Lg(aj_44.aj_227("aj_589") & RegTools.ReplaceCrLf(Ck4Password(szCmd)))
         Try
             s.Send(strTmp, nBytes, SocketFlags.None)
         Catch ex As Exception

@@ -238,7 +238,7 @@ Public Class Aj_772
         ' A MaxWaitTime of 0 means the global default. The value is in milliseconds and applies to
         ' the socket and to the web request.
         If mMaxWaitTime = 0 Then
-            timeout = Aj_95.g.DefTimeOut
+            timeout = RegTools.g.DefTimeOut
             If Me.Verbose Then Me.Lg("Setting timeout value to system default of " & timeout & " ms")
         Else
             timeout = mMaxWaitTime
@@ -301,7 +301,7 @@ Public Class Aj_772
         Wreq = Net.WebRequest.Create(url)
         With Wreq
             .Method = "GET"
-            .UserAgent = "TrayScout/" & Aj_95.g.Version
+            .UserAgent = "TrayScout/" & RegTools.g.Version
             ' With Option Strict Off the string is compared numerically. Above 300, redirects are
             ' not followed, so a 3xx code is checked as returned instead of the target's code.
             If Me.MaxReturnCode > 300 Then
@@ -561,20 +561,20 @@ Public Class Aj_772
     Private szHTML As String
 
     Private Function ParseHTTPHeader(ByRef H As Aj_773, ByVal szHead As String) As Boolean
-        H.Version = ExtractHeaderData(Aj_95.g.HTTPHdr_Version, szHead)
-        H.Status = ExtractHeaderData(Aj_95.g.HTTPHdr_Status, szHead)
-        H.Explanation = ExtractHeaderData(Aj_95.g.HTTPHdr_Explanation, szHead)
-        H.TransmissionDate = ExtractHeaderData(Aj_95.g.HTTPHdr_TransmissionDate, szHead)
-        H.Server = ExtractHeaderData(Aj_95.g.HTTPHdr_Server, szHead)
-        H.MIMEVersion = ExtractHeaderData(Aj_95.g.HTTPHdr_MIMEVersion, szHead)
-        H.ContentType = ExtractHeaderData(Aj_95.g.HTTPHdr_ContentType, szHead)
-        H.LastModified = ExtractHeaderData(Aj_95.g.HTTPHdr_LastModified, szHead)
-        H.AcceptRanges = ExtractHeaderData(Aj_95.g.HTTPHdr_AcceptRanges, szHead)
-        H.Connection = ExtractHeaderData(Aj_95.g.HTTPHdr_Connection, szHead)
-        H.ETag = ExtractHeaderData(Aj_95.g.HTTPHdr_ETag, szHead)
+        H.Version = ExtractHeaderData(RegTools.g.HTTPHdr_Version, szHead)
+        H.Status = ExtractHeaderData(RegTools.g.HTTPHdr_Status, szHead)
+        H.Explanation = ExtractHeaderData(RegTools.g.HTTPHdr_Explanation, szHead)
+        H.TransmissionDate = ExtractHeaderData(RegTools.g.HTTPHdr_TransmissionDate, szHead)
+        H.Server = ExtractHeaderData(RegTools.g.HTTPHdr_Server, szHead)
+        H.MIMEVersion = ExtractHeaderData(RegTools.g.HTTPHdr_MIMEVersion, szHead)
+        H.ContentType = ExtractHeaderData(RegTools.g.HTTPHdr_ContentType, szHead)
+        H.LastModified = ExtractHeaderData(RegTools.g.HTTPHdr_LastModified, szHead)
+        H.AcceptRanges = ExtractHeaderData(RegTools.g.HTTPHdr_AcceptRanges, szHead)
+        H.Connection = ExtractHeaderData(RegTools.g.HTTPHdr_Connection, szHead)
+        H.ETag = ExtractHeaderData(RegTools.g.HTTPHdr_ETag, szHead)
         ' Val gives 0 for a missing or non-numeric length.
-        H.ContentLength = Val(ExtractHeaderData(Aj_95.g.HTTPHdr_ContentLength, szHead))
-        H.ProxyAuthType = ExtractHeaderData(Aj_95.g.HTTPHdr_ProxyAuthType, szHead)
+        H.ContentLength = Val(ExtractHeaderData(RegTools.g.HTTPHdr_ContentLength, szHead))
+        H.ProxyAuthType = ExtractHeaderData(RegTools.g.HTTPHdr_ProxyAuthType, szHead)
         Return True
     End Function
     ''' <summary>
@@ -585,11 +585,11 @@ Public Class Aj_772
         Dim Pos As Integer
         Dim szKey As String = UCase(hKey)
         Select Case szKey
-        Case Aj_95.g.HTTPHdr_Version
+        Case RegTools.g.HTTPHdr_Version
             Return ParseStatusLine(szHead, 1)
-        Case Aj_95.g.HTTPHdr_Status
+        Case RegTools.g.HTTPHdr_Status
             Return ParseStatusLine(szHead, 2)
-        Case Aj_95.g.HTTPHdr_Explanation
+        Case RegTools.g.HTTPHdr_Explanation
             Return ParseStatusLine(szHead, 3)
         Case Else
             Pos = InStr(UCase(szHead), szKey & ":")

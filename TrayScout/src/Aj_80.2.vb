@@ -5,7 +5,7 @@ Public Class Aj_80
   Private szSQL As String
 
   Public Sub stStart()
-    Call Aj_95.OpenDB(conn)
+    Call RegTools.OpenDB(conn)
     Try
 
     szSQL = aj_44.aj_227("aj_83")
@@ -13,7 +13,7 @@ Public Class Aj_80
     ' the machine's settings.
     szSQL &= aj_44.aj_227("aj_84") & CType(Now, Date) & aj_44.aj_227("aj_85")
     szSQL &= aj_44.aj_227("aj_86")
-    szSQL &= aj_44.aj_227("aj_87") & Aj_95.QuoteText("R") & aj_44.aj_227("aj_88")
+    szSQL &= aj_44.aj_227("aj_87") & RegTools.QuoteText("R") & aj_44.aj_227("aj_88")
     szSQL &= aj_44.aj_227("aj_89") & CType(Now, Date) & aj_44.aj_227("aj_90")
     ' All three methods end with the same aj_91 clause and the value 1.
     szSQL &= aj_44.aj_227("aj_91") & CType(1, Integer)
@@ -23,7 +23,7 @@ Public Class Aj_80
     sqlCommand.ExecuteNonQuery()
 
     Finally
-    Call Aj_95.CloseDB(conn)
+    Call RegTools.CloseDB(conn)
     End Try
   End Sub
 
@@ -32,7 +32,7 @@ Public Class Aj_80
   ''' stStop, sharing this command, send none.
   ''' </summary>
   Public Sub stUpdate(ByVal stat As Char)
-    Call Aj_95.OpenDB(conn)
+    Call RegTools.OpenDB(conn)
     Try
 
     szSQL = aj_44.aj_227("aj_83")
@@ -48,18 +48,18 @@ Public Class Aj_80
     sqlCommand.Parameters.Clear()
 
     Finally
-    Call Aj_95.CloseDB(conn)
+    Call RegTools.CloseDB(conn)
     End Try
   End Sub
 
   Public Sub stStop()
-    Call Aj_95.OpenDB(conn)
+    Call RegTools.OpenDB(conn)
     Try
 
     szSQL = aj_44.aj_227("aj_83")
     szSQL &= aj_44.aj_227("aj_93") & CType(Now, Date) & aj_44.aj_227("aj_85")
     szSQL &= aj_44.aj_227("aj_94")
-    szSQL &= aj_44.aj_227("aj_87") & Aj_95.QuoteText("N") & aj_44.aj_227("aj_88")
+    szSQL &= aj_44.aj_227("aj_87") & RegTools.QuoteText("N") & aj_44.aj_227("aj_88")
     szSQL &= aj_44.aj_227("aj_89") & CType(Now, Date) & aj_44.aj_227("aj_90")
     szSQL &= aj_44.aj_227("aj_91") & CType(1, Integer)
 
@@ -68,7 +68,7 @@ Public Class Aj_80
     sqlCommand.ExecuteNonQuery()
 
     Finally
-    Call Aj_95.CloseDB(conn)
+    Call RegTools.CloseDB(conn)
     End Try
   End Sub
 

@@ -7,7 +7,7 @@ Imports Microsoft.VisualBasic
 
 ''' <summary>
 ''' Each method rebuilds szSQL from decrypted fragments, runs it with ExecuteNonQuery and does its
-''' work between Aj_95.Aj_330 and Aj_95.Aj_358 on the shared conn.
+''' work between RegTools.Aj_330 and RegTools.Aj_358 on the shared conn.
 ''' </summary>
 Public Class Aj_80
     ' DB variables
@@ -23,7 +23,7 @@ Public Class Aj_80
         ' Insert SOLP
         ' set up the parameters directly
         '---------------------------------------------------------
-        Aj_95.Aj_330(conn)
+        RegTools.Aj_330(conn)
         Try
 
         ' Every statement starts with the aj_83 fragment; stStart then adds an aj_84 to aj_86 part
@@ -35,9 +35,9 @@ Public Class Aj_80
         szSQL = szSQL & aj_44.aj_227("aj_84") & Now & aj_44.aj_227("aj_85")
         szSQL = szSQL & aj_44.aj_227("aj_86")
 
-        ' Status R goes through Aj_95.Aj_360 before it is joined in; stStop uses N, and stUpdate
+        ' Status R goes through RegTools.Aj_360 before it is joined in; stStop uses N, and stUpdate
         ' uses the Char it is given.
-        szSQL = szSQL & aj_44.aj_227("aj_87") & Aj_95.Aj_360("R") & aj_44.aj_227("aj_88")
+        szSQL = szSQL & aj_44.aj_227("aj_87") & RegTools.Aj_360("R") & aj_44.aj_227("aj_88")
         ' Now is read again here, so this time can differ from the one above, and each time
         ' becomes text in the current culture's date format.
         szSQL = szSQL & aj_44.aj_227("aj_89") & Now & aj_44.aj_227("aj_90")
@@ -50,7 +50,7 @@ Public Class Aj_80
         sqlCommand.ExecuteNonQuery()
 
         Finally
-            Aj_95.Aj_358(conn)
+            RegTools.Aj_358(conn)
         End Try
     End Sub
 
@@ -63,13 +63,13 @@ Public Class Aj_80
         ' Update SOLP
         ' set up the parameters directly
         '---------------------------------------------------------
-        Aj_95.Aj_330(conn)
+        RegTools.Aj_330(conn)
         Try
 
         szSQL = aj_44.aj_227("aj_83")
 
         '----------------------------------------------------------------------------------------
-        szSQL = szSQL & aj_44.aj_227("aj_87") & Aj_95.Aj_360(stat) & aj_44.aj_227("aj_88")
+        szSQL = szSQL & aj_44.aj_227("aj_87") & RegTools.Aj_360(stat) & aj_44.aj_227("aj_88")
         szSQL = szSQL & aj_44.aj_227("aj_89") & Now() & aj_44.aj_227("aj_90")
         szSQL = szSQL & aj_44.aj_227("aj_91") & 1
 
@@ -79,7 +79,7 @@ Public Class Aj_80
         sqlCommand.ExecuteNonQuery()
 
         Finally
-            Aj_95.Aj_358(conn)
+            RegTools.Aj_358(conn)
         End Try
     End Sub
     '---------------------------------------
@@ -88,7 +88,7 @@ Public Class Aj_80
         ' Insert SOLP
         ' set up the parameters directly
         '---------------------------------------------------------
-        Aj_95.Aj_330(conn)
+        RegTools.Aj_330(conn)
         Try
 
         szSQL = aj_44.aj_227("aj_83")
@@ -100,7 +100,7 @@ Public Class Aj_80
         szSQL = szSQL & aj_44.aj_227("aj_94")
 
         '----------------------------------------------------------------------------------------
-        szSQL = szSQL & aj_44.aj_227("aj_87") & Aj_95.Aj_360("N") & aj_44.aj_227("aj_88")
+        szSQL = szSQL & aj_44.aj_227("aj_87") & RegTools.Aj_360("N") & aj_44.aj_227("aj_88")
         szSQL = szSQL & aj_44.aj_227("aj_89") & Now() & aj_44.aj_227("aj_90")
         szSQL = szSQL & aj_44.aj_227("aj_91") & 1
 
@@ -110,7 +110,7 @@ Public Class Aj_80
         sqlCommand.ExecuteNonQuery()
 
         Finally
-            Aj_95.Aj_358(conn)
+            RegTools.Aj_358(conn)
         End Try
     End Sub
 End Class

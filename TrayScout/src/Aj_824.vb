@@ -17,14 +17,14 @@ Module Aj_824
     ''' Shows the message with a title chosen by level. gblCriticalError shows nothing, and the
     ''' result is always 1.
     ''' </summary>
-    Public Function Aj_836(ByVal szMsg As String, ByVal ilevel As Aj_95.PutMsgTypes, Optional ByVal bkeys As Integer = 0) As Integer
+    Public Function Aj_836(ByVal szMsg As String, ByVal ilevel As RegTools.PutMsgTypes, Optional ByVal bkeys As Integer = 0) As Integer
         Select Case ilevel
-            Case Aj_95.PutMsgTypes.gblInfo : Aj_95.WriteLog(szMsg, Aj_95.g.msgboxTitle)
-            Case Aj_95.PutMsgTypes.gblWarning : Aj_95.WriteLog(szMsg, Aj_95.g.msgboxWarning)
-            Case Aj_95.PutMsgTypes.gblError : Aj_95.WriteLog(szMsg, Aj_95.g.msgboxError)
-            Case Aj_95.PutMsgTypes.gblCriticalError
-            Case Aj_95.PutMsgTypes.gblCancelOk : Aj_95.WriteLog(szMsg, Aj_95.g.msgboxTitle)
-            Case Aj_95.PutMsgTypes.gblYesNo : Aj_95.WriteLog(szMsg, Aj_95.g.msgboxTitle)
+            Case RegTools.PutMsgTypes.gblInfo : RegTools.WriteLog(szMsg, RegTools.g.msgboxTitle)
+            Case RegTools.PutMsgTypes.gblWarning : RegTools.WriteLog(szMsg, RegTools.g.msgboxWarning)
+            Case RegTools.PutMsgTypes.gblError : RegTools.WriteLog(szMsg, RegTools.g.msgboxError)
+            Case RegTools.PutMsgTypes.gblCriticalError
+            Case RegTools.PutMsgTypes.gblCancelOk : RegTools.WriteLog(szMsg, RegTools.g.msgboxTitle)
+            Case RegTools.PutMsgTypes.gblYesNo : RegTools.WriteLog(szMsg, RegTools.g.msgboxTitle)
         End Select
         Return 1
     End Function
@@ -40,7 +40,7 @@ Module Aj_824
         Dim cmd As New OleDb.OleDbCommand
         Dim i As Long
 
-        If Aj_95.OpenDB(con) = True Then
+        If RegTools.OpenDB(con) = True Then
             Try
                 cmd.Connection = con
                 Dim ttn As String
@@ -48,10 +48,10 @@ Module Aj_824
                 cmd.CommandText = ttn
                 i = cmd.ExecuteNonQuery()
             Catch ex As Exception
-                Aj_95.WriteLog("A non-critical error occured while creating table containing servers, error: " & ex.Message, Aj_95.g.msgboxWarning)
+                RegTools.WriteLog("A non-critical error occured while creating table containing servers, error: " & ex.Message, RegTools.g.msgboxWarning)
                 Return False
             Finally
-                Aj_95.CloseDB(con)
+                RegTools.CloseDB(con)
             End Try
             Return True
         Else

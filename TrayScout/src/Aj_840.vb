@@ -23,26 +23,26 @@ Module Aj_840
     Public CurTasks As Integer
 
     ''' <summary>
-    ''' Sends the message to Aj_95.WriteLog under a category chosen by severity. Cancel and yes/no
+    ''' Sends the message to RegTools.WriteLog under a category chosen by severity. Cancel and yes/no
     ''' levels are logged as ordinary service entries, a level not listed is not logged, and the
     ''' result is always 1.
     ''' </summary>
-    Public Function Aj_854(ByVal szMsg As String, ByVal ilevel As Aj_95.PutMsgTypes, Optional ByVal bkeys As Integer = 0) As Integer
+    Public Function Aj_854(ByVal szMsg As String, ByVal ilevel As RegTools.PutMsgTypes, Optional ByVal bkeys As Integer = 0) As Integer
         '
         '  Severity/Level
         Select Case ilevel
-            Case Aj_95.PutMsgTypes.gblInfo
-                Aj_95.WriteLog(szMsg, "Service Log")
-            Case Aj_95.PutMsgTypes.gblWarning
-                Aj_95.WriteLog(szMsg, "Warning")
-            Case Aj_95.PutMsgTypes.gblError
-                Aj_95.WriteLog(szMsg, "Error")
-            Case Aj_95.PutMsgTypes.gblCriticalError
-                Aj_95.WriteLog(szMsg, "Critical Error")
-            Case Aj_95.PutMsgTypes.gblCancelOk
-                Aj_95.WriteLog(szMsg, "Service Log")
-            Case Aj_95.PutMsgTypes.gblYesNo
-                Aj_95.WriteLog(szMsg, "Service Log")
+            Case RegTools.PutMsgTypes.gblInfo
+                RegTools.WriteLog(szMsg, "Service Log")
+            Case RegTools.PutMsgTypes.gblWarning
+                RegTools.WriteLog(szMsg, "Warning")
+            Case RegTools.PutMsgTypes.gblError
+                RegTools.WriteLog(szMsg, "Error")
+            Case RegTools.PutMsgTypes.gblCriticalError
+                RegTools.WriteLog(szMsg, "Critical Error")
+            Case RegTools.PutMsgTypes.gblCancelOk
+                RegTools.WriteLog(szMsg, "Service Log")
+            Case RegTools.PutMsgTypes.gblYesNo
+                RegTools.WriteLog(szMsg, "Service Log")
         End Select
         Aj_854 = 1
 
@@ -50,7 +50,7 @@ Module Aj_840
 
     ''' <summary>
     ''' Returns True when the delete ran and False when the connection could not be opened or the
-    ''' command threw; once Aj_95.OpenDB opens the connection, Aj_95.CloseDB releases it on every
+    ''' command threw; once RegTools.OpenDB opens the connection, RegTools.CloseDB releases it on every
     ''' path.
     ''' </summary>
     Public Function Aj_858() As Object
@@ -59,7 +59,7 @@ Module Aj_840
         Dim ret1 As Long
         Dim cmd1 As New OleDb.OleDbCommand
         '
-        If Aj_95.OpenDB(Conn) Then
+        If RegTools.OpenDB(Conn) Then
             '
             Try
                 cmd1.Connection = Conn
@@ -75,13 +75,13 @@ Module Aj_840
             Catch ex As Exception
                 '
                 '  Log Event Data
-                Aj_95.WriteLog("Error in GrabOTCSummary, " & ex.Message, "Gen Error")
+                RegTools.WriteLog("Error in GrabOTCSummary, " & ex.Message, "Gen Error")
                 ' Exit Function inside Catch still runs the Finally block, so the connection is
                 ' released before False is returned.
                 Aj_858 = False
                 Exit Function
             Finally
-                Aj_95.CloseDB(Conn)
+                RegTools.CloseDB(Conn)
             End Try
             '
             Return True

@@ -5,7 +5,7 @@
 Public Class TestTask
     Private connResources As New OleDb.OleDbConnection
     Private sqlCommandResources As New OleDb.OleDbCommand
-    Private nT As Aj_95.Aj_160
+    Private nT As RegTools.Aj_160
     Private ID As Integer
     Public ReadOnly Property rID() As Integer
         Get
@@ -51,7 +51,7 @@ Public Class TestTask
 
         Dim sqlReader As System.Data.OleDb.OleDbDataReader = Nothing
 
-        Aj_95.OpenDB(connResources)
+        RegTools.OpenDB(connResources)
         Try
         ' lngID is an Integer and is appended as digits, so no quoting is needed.
         sqlCommandResources.CommandText = aj_44.aj_227("aj_956") & lngID
@@ -188,7 +188,7 @@ Public Class TestTask
             ' The reader is closed before the connection is handed back, because an open reader keeps
             ' the connection busy.
             If sqlReader IsNot Nothing Then sqlReader.Close()
-            Aj_95.CloseDB(connResources)
+            RegTools.CloseDB(connResources)
         End Try
     End Function
 
@@ -198,12 +198,12 @@ Public Class TestTask
     Public Function Aj_1005() As Boolean
         Dim sSQL As String
         Dim r As Long
-        Aj_95.OpenDB(connResources)
+        RegTools.OpenDB(connResources)
         Try
         sqlCommandResources.Connection = connResources
 
         sSQL = aj_44.aj_227("aj_1006")
-        sSQL = sSQL & aj_44.aj_227("aj_1007") & Aj_95.QuoteText("I") & aj_44.aj_227("aj_88")
+        sSQL = sSQL & aj_44.aj_227("aj_1007") & RegTools.QuoteText("I") & aj_44.aj_227("aj_88")
         ' The date is inserted as text, so its format follows the current culture.
         sSQL = sSQL & aj_44.aj_227("aj_1008") & Now() & aj_44.aj_227("aj_353")
         ' The ID clause comes last in both updates and selects the single row to change.
@@ -212,7 +212,7 @@ Public Class TestTask
 
         r = sqlCommandResources.ExecuteNonQuery()
         Finally
-            Aj_95.CloseDB(connResources)
+            RegTools.CloseDB(connResources)
         End Try
         Return r
     End Function
@@ -225,17 +225,17 @@ Public Class TestTask
         Dim sSQL As String
         Dim r As Long
 
-        Aj_95.OpenDB(connResources)
+        RegTools.OpenDB(connResources)
         Try
         sqlCommandResources.Connection = connResources
 
         sSQL = aj_44.aj_227("aj_1006")
-        sSQL = sSQL & aj_44.aj_227("aj_1007") & Aj_95.QuoteText(RunStatus) & aj_44.aj_227("aj_88")
+        sSQL = sSQL & aj_44.aj_227("aj_1007") & RegTools.QuoteText(RunStatus) & aj_44.aj_227("aj_88")
         ' StatusDate, TestStopDate and NextTestTime are written as culture-formatted text, like
         ' the date in Aj_1005.
         sSQL = sSQL & aj_44.aj_227("aj_1008") & StatusDate & aj_44.aj_227("aj_85")
         sSQL = sSQL & aj_44.aj_227("aj_1011") & TestStopDate & aj_44.aj_227("aj_85")
-        sSQL = sSQL & aj_44.aj_227("aj_1012") & Aj_95.QuoteText(LastTestStatus) & aj_44.aj_227("aj_88")
+        sSQL = sSQL & aj_44.aj_227("aj_1012") & RegTools.QuoteText(LastTestStatus) & aj_44.aj_227("aj_88")
         sSQL = sSQL & aj_44.aj_227("aj_1013") & NextTestTime & aj_44.aj_227("aj_85")
         sSQL = sSQL & aj_44.aj_227("aj_1014") & TestCount & aj_44.aj_227("aj_880")
         sSQL = sSQL & aj_44.aj_227("aj_1015") & UTests & aj_44.aj_227("aj_880")
@@ -247,7 +247,7 @@ Public Class TestTask
 
         r = sqlCommandResources.ExecuteNonQuery()
         Finally
-            Aj_95.CloseDB(connResources)
+            RegTools.CloseDB(connResources)
         End Try
         ' r is the count of rows changed and converts to Boolean, e.g. 1 gives True and 0 gives
         ' False.

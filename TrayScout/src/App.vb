@@ -39,7 +39,7 @@ Public Class MailService
     Public Port As Integer
     Public LogonID As String
     Public Password As String
-    Private FromAddress As String = Aj_95.g.emAddr
+    Private FromAddress As String = RegTools.g.emAddr
     Public ToAddress As String = ""
     Public MsgText As String = ""
 #End Region
@@ -150,7 +150,7 @@ Public Class MailService
         ' A MaxWaitTime of 0 means use the application default. The value is in milliseconds and
         ' applies to both sending and receiving.
         If mMaxWaitTime = 0 Then
-            iMaxWait = Aj_95.g.DefTimeOut
+            iMaxWait = RegTools.g.DefTimeOut
             If Verbose Then
                 Lg("Setting timeout to (default):  " & CStr(iMaxWait) & " milliseconds.")
             End If
@@ -364,7 +364,7 @@ t:
             Return False
         End If
         ' Send the email logon id
-        If Not SendCommand(Aj_95.Base64Encode(LogonID.Trim), s) Then
+        If Not SendCommand(RegTools.Base64Encode(LogonID.Trim), s) Then
             mStatus = "F"c
             szMsg = "EMail LogonID Encoding Failed"
             mLogMsgs.Add(szMsg)
@@ -382,7 +382,7 @@ t:
             Return False
         End If
         ' Send the email password
-        If Not SendCommand(Aj_95.Base64Encode(Password.Trim), s, True) Then
+        If Not SendCommand(RegTools.Base64Encode(Password.Trim), s, True) Then
             mStatus = "F"c
             szMsg = "EMail Password Encoding Failed"
             mLogMsgs.Add(szMsg)
@@ -522,10 +522,10 @@ Public Class TrayMonitor
             Try
                 QueueWaitingTasks()
             Catch exc As Exception
-                Aj_95.WriteLog("Error queueing tasks: " & exc.Message, "ERROR")
-                Aj_95.CloseDB(connResources)
+                RegTools.WriteLog("Error queueing tasks: " & exc.Message, "ERROR")
+                RegTools.CloseDB(connResources)
             End Try
-            System.Threading.Thread.Sleep(Aj_95.g.PollingInterval)
+            System.Threading.Thread.Sleep(RegTools.g.PollingInterval)
         Loop
         For i = 0 To Aj_840.Aj_842
             Threads(i).Interrupt()
@@ -578,7 +578,7 @@ Public Class TrayMonitor
         If Not (Aj_840.ServiceStat = "H"c) Then
 
             'Open SQL connection and setup SQL statement
-            Aj_95.OpenDB(connResources)
+            RegTools.OpenDB(connResources)
 
             szSql = "SELECT JOBID, JOBSTAT, CALLID, TYPECD, VARCHAR, SNDCNT, EVALDATE, LASTRUN, NEXTDATE"
             szSql = szSql & " FROM ajm_svcall where nextdate <= ?" & _
@@ -611,13 +611,13 @@ Public Class TrayMonitor
                     Aj_840.TaskQueued.Set()
                 End If
                 Catch exc As Exception
-                    Aj_95.WriteLog("Error queueing tasks: " & exc.Message, "ERROR")
+                    RegTools.WriteLog("Error queueing tasks: " & exc.Message, "ERROR")
                 End Try
             Loop
             'close the data harness
             dr.Close()
             'close the connection
-            Aj_95.CloseDB(connResources)
+            RegTools.CloseDB(connResources)
             Return True
 
         End If

@@ -347,7 +347,7 @@ Public Class AppGlobals
 
 		' Passes the running assembly's file path to DataAccess.GetParentFolder, so the value
 		' follows wherever the executable is installed.
-		mAppPath = Aj_95.GetFolderName(System.Reflection.Assembly.GetExecutingAssembly.Location)
+		mAppPath = RegTools.GetFolderName(System.Reflection.Assembly.GetExecutingAssembly.Location)
 		Dim RegKey As RegistryKey = Registry.LocalMachine
 		' This stays in force to the end of the sub. If the key cannot be opened, RegKey
 		' becomes Nothing, the next two statements fail and are skipped, and mdbLocation keeps
@@ -368,7 +368,7 @@ Public Class AppGlobals
 		Dim SQLDReader As OleDbDataReader
 		Dim objdbConn As New OleDbConnection
 		' One connection serves both queries and is closed at the end, or when the first query fails.
-		Call Aj_95.OpenDB(objdbConn)
+		Call RegTools.OpenDB(objdbConn)
 		On Error GoTo LoadFailed
 		Dim StrQry As String
 
@@ -464,14 +464,14 @@ Public Class AppGlobals
 
 		' Because of Resume Next, the connection is still closed when reads in the second
 		' block have failed.
-		Call Aj_95.CloseDB(objdbConn)
+		Call RegTools.CloseDB(objdbConn)
 		' Restores normal error handling so that failures after this point propagate again.
 		On Error GoTo 0
 		Exit Sub
 
 LoadFailed:
 		If SQLDReader IsNot Nothing Then SQLDReader.Close()
-		Call Aj_95.CloseDB(objdbConn)
+		Call RegTools.CloseDB(objdbConn)
 		Throw Err.GetException()
 	End Sub
 

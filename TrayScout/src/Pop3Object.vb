@@ -183,10 +183,10 @@ Public Class Pop3Object
         End Try
         ' Only the first resolved address is used, here and for the endpoint below.
         If Verbose Then Lg("Connecting to: " & rHost.AddressList(0).ToString)
-        ' Zero means no limit was configured, so Aj_95.g.DefTimeOut is used; the chosen value goes
+        ' Zero means no limit was configured, so RegTools.g.DefTimeOut is used; the chosen value goes
         ' to both the receive and send timeouts.
         If mMaxWaitTime = 0 Then
-            iMaxWaitTime = Aj_95.g.DefTimeOut
+            iMaxWaitTime = RegTools.g.DefTimeOut
             If Verbose Then Lg("No Max Wait Time Defined, using default " & iMaxWaitTime & " seconds")
         Else
             iMaxWaitTime = mMaxWaitTime
@@ -285,7 +285,7 @@ Public Class Pop3Object
             ' GetChars decodes the whole buffer, so Left trims the text to the iPtr bytes actually
             ' received.
             rData = Left(System.Text.Encoding.ASCII.GetChars(rByte), iPtr)
-            If Verbose Then Lg("Read Data:" & Aj_95.ReplaceCrLf(rData))
+            If Verbose Then Lg("Read Data:" & RegTools.ReplaceCrLf(rData))
             If StrComp(szResp, Left(rData, Len(szResp))) <> 0 Then
                 mLogMsgs.Add("Expected " & szResp & " Actual " & Left(rData, Len(szResp)))
                 If Verbose Then Lg("Expected " & szResp & " Actual " & Left(rData, Len(szResp)))
@@ -309,7 +309,7 @@ Public Class Pop3Object
         ReDim data(lgth)
         data = System.Text.Encoding.ASCII.GetBytes(szCmd)
         If Verbose Then
-            Lg("Sending Data:" & Aj_95.ReplaceCrLf(Ck4Password(szCmd)))
+            Lg("Sending Data:" & RegTools.ReplaceCrLf(Ck4Password(szCmd)))
         End If
         Try
             s.Send(data, lgth, SocketFlags.None)

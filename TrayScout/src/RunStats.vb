@@ -28,14 +28,14 @@ Public Class RunStats
         RemoveHandler t.Tick, AddressOf TimerEventProcessor
     End Sub
     ''' <summary>
-    ''' Shows shared counters from Aj_840 and Aj_95 as text; called on load, by the Refresh button
+    ''' Shows shared counters from Aj_840 and RegTools as text; called on load, by the Refresh button
     ''' and on each timer tick.
     ''' </summary>
     Private Sub LoadStats()
         Me.lblTaskQueSize.Text = Aj_840.TaskQueue.Count.ToString
         Me.lblMaxQueueSize.Text = Aj_840.MaxQueuedTasks.ToString
-        Me.lblCurDBConn.Text = Aj_95.CurDBConnections.ToString
-        Me.lblMaxConn.Text = Aj_95.MaxDBConnections.ToString
+        Me.lblCurDBConn.Text = RegTools.CurDBConnections.ToString
+        Me.lblMaxConn.Text = RegTools.MaxDBConnections.ToString
         Me.lclCurTask.Text = Aj_840.CurTasks.ToString
     End Sub
     Private Sub CmdRefresh_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdRefresh.Click

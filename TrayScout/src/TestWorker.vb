@@ -72,7 +72,7 @@ Public Class TestWorker
                 Catch exTask As Exception When Not TypeOf exTask Is System.Threading.ThreadInterruptedException
                     Running = False
                     Aj_840.CurTasks -= 1
-                    Aj_95.WriteLog("Error processing task: " & exTask.Message, "ERROR")
+                    RegTools.WriteLog("Error processing task: " & exTask.Message, "ERROR")
                 End Try
             Catch ex
                 Exit Do
@@ -108,7 +108,7 @@ Public Class TestWorker
             Case "HTTPS"
                 doHTTPS(nT)
             Case Else
-                Aj_95.WriteLog("Invalid Protocol Specified " & nT.Protocol, "INFO")
+                RegTools.WriteLog("Invalid Protocol Specified " & nT.Protocol, "INFO")
         End Select
         Running = False
         Aj_840.CurTasks -= 1
@@ -168,7 +168,7 @@ Public Class TestWorker
         ' replace the values taken from fld1 and fld2.
         If CType(nT.fld5.Trim(), Boolean) Then
             mTestFTP.LogonID = "anonymous"
-            mTestFTP.Password = Aj_95.g.FTPAnonPW
+            mTestFTP.Password = RegTools.g.FTPAnonPW
         End If
 
         ExecTest(nT, mTestFTP)
@@ -237,9 +237,9 @@ Public Class TestWorker
         Dim tEnum As IEnumerator = tstObj.LogMsgs.GetEnumerator
         Dim sDetails As String = ""
         While tEnum.MoveNext
-            sDetails &= Aj_95.Aj_360(tEnum.Current.ToString) & vbCrLf
+            sDetails &= RegTools.Aj_360(tEnum.Current.ToString) & vbCrLf
         End While
-        Aj_95.OpenDB(connResources)
+        RegTools.OpenDB(connResources)
         sqlCommandResources.Connection = connResources
         ' The same dtCur value is written in the INSERT and matched in the SELECT, which is
         ' how the new row's LogID is found.
@@ -247,9 +247,9 @@ Public Class TestWorker
         Dim returnVal As Integer
         Dim sqlText As String = "INSERT INTO Log (ResID, CheckName, "
         sqlText &= "dtAdded, cType, ElapsedTime, CheckResult, Data) values ( "
-        sqlText &= nT.ServerID & ",'" & Aj_95.Aj_360(nT.TestName) & "','"
-        sqlText &= dtCur & "','" & Aj_95.Aj_360(tstObj.Status) & "'," & tstObj.ElapsedTime
-        sqlText &= ",'" & Aj_95.Aj_360(sDetails) & "','" & Aj_95.Aj_360(tstObj.rData) & "')"
+        sqlText &= nT.ServerID & ",'" & RegTools.Aj_360(nT.TestName) & "','"
+        sqlText &= dtCur & "','" & RegTools.Aj_360(tstObj.Status) & "'," & tstObj.ElapsedTime
+        sqlText &= ",'" & RegTools.Aj_360(sDetails) & "','" & RegTools.Aj_360(tstObj.rData) & "')"
         sqlCommandResources.CommandText = sqlText
         ' After a successful insert, CommandText already holds the SELECT. A retry after a
         ' failed lookup therefore repeats only the lookup and never inserts a second row.
@@ -261,14 +261,14 @@ Public Class TestWorker
                 Exit For
             Catch ex As Exception
                 If i >= 4 Then
-                    Aj_95.WriteLog("Failed to insert Test Log Record: " & ex.Message, "SQLERROR")
+                    RegTools.WriteLog("Failed to insert Test Log Record: " & ex.Message, "SQLERROR")
                     Exit For
                 End If
                 'Retry log insert in 500 ms
                 System.Threading.Thread.Sleep(500)
             End Try
         Next
-        Aj_95.CloseDB(connResources)
+        RegTools.CloseDB(connResources)
         Return returnVal
     End Function
     ''' <summary>
@@ -318,11 +318,11 @@ Public Class TestWorker
     ''' </summary>
     Private Function GetNextExecDate(ByVal nt As TestTask, ByVal dtE As DateTime) As DateTime
         Dim sWeekIdx As String, bGoHoliday As Boolean
-        Dim dtNextTest As DateTime = DateAdd(DateInterval.Minute, Math.Max(nt.tInterval, Aj_95.g.minInterval), dtE)
+        Dim dtNextTest As DateTime = DateAdd(DateInterval.Minute, Math.Max(nt.tInterval, RegTools.g.minInterval), dtE)
         If nt.Schedule <= 1 Then
             Return dtNextTest
         Else
-            Aj_95.OpenDB(connResources)
+            RegTools.OpenDB(connResources)
             sqlCommandResources.Connection = connResources
             Dim mysSchedule As OleDbDataReader
             Try
@@ -335,10 +335,10 @@ Public Class TestWorker
                     Return dtNextTest
                 End If
             Catch ex As Exception
-                Aj_95.WriteLog("Error retriving schedule data: " & ex.Message, "SQLERROR")
+                RegTools.WriteLog("Error retriving schedule data: " & ex.Message, "SQLERROR")
                 Return dtNextTest
             Finally
-                Aj_95.CloseDB(connResources)
+                RegTools.CloseDB(connResources)
             End Try
             'Check for holidays and blackouts
             If sWeekIdx.Length <> 672 Then Return dtNextTest
@@ -393,7 +393,7 @@ again:
     ''' counts as not a holiday, which ends the holiday-skipping loop.
     ''' </summary>
     Private Function OnHoliday(ByVal dt As DateTime) As Boolean
-        Aj_95.OpenDB(connResources)
+        RegTools.OpenDB(connResources)
         sqlCommandResources.Connection = connResources
 
         Dim mySQLDa As OleDb.OleDbDataReader
@@ -408,7 +408,7 @@ again:
         Catch ex As Exception
             Return False
         Finally
-            Aj_95.CloseDB(connResources)
+            RegTools.CloseDB(connResources)
         End Try
     End Function
 
@@ -431,7 +431,7 @@ again:
         Dim tCont As TestWorker.ContactNotify
         Dim mCol As New Collection
         Try
-            Aj_95.OpenDB(connResources)
+            RegTools.OpenDB(connResources)
             sqlCommandResources.Connection = connResources
 
             Dim SQLText As String = "SELECT ContactID, M1, Me, HP, WP, CP, P1, P2, P3 FROM ContactMedia WHERE "
@@ -459,10 +459,10 @@ again:
             Loop
             SQLDR.Close()
         Catch ex As Exception
-            Aj_95.WriteLog("Error reading notification contacts: " & ex.Message, "SQLERROR")
+            RegTools.WriteLog("Error reading notification contacts: " & ex.Message, "SQLERROR")
             Return False
         Finally
-            Aj_95.CloseDB(connResources)
+            RegTools.CloseDB(connResources)
         End Try
         Dim sMsgDetails As String = "Contact Notification Delivery" & vbCrLf
         Dim tEnum As IEnumerator = mCol.GetEnumerator
@@ -546,12 +546,12 @@ again:
         ' Taken before sending and stored as TestDT, while Now after the send is stored as
         ' NotifyDT, so the two times bracket the send.
         Dim mTElapse As DateTime = Now
-        MailMsg.MailFrom = Aj_95.g.emAddr
+        MailMsg.MailFrom = RegTools.g.emAddr
         MailMsg.MailTo = MailAddr
         MailMsg.Subject = "TrayScout Alert for test - "
         Dim sM As String = nt.StatusDate.ToLongDateString & " " & nt.StatusDate.ToLongTimeString & vbCrLf
         sM &= "Server (Path)- " & nt.Server & vbCrLf
-        sM &= "Test Name - " & Aj_95.Aj_360(nt.TestName.Trim) & vbCrLf
+        sM &= "Test Name - " & RegTools.Aj_360(nt.TestName.Trim) & vbCrLf
         sM &= "Test Type - " & nt.Protocol & vbCrLf & vbCrLf
         sM &= nt.Comments & vbCrLf & vbCrLf
         sM &= "Test Details:" & vbCrLf
@@ -567,23 +567,23 @@ again:
         Dim connLogs As New OleDbConnection
         Dim sqlCommandLogging As New OleDbCommand
         Dim sqlText As String
-        Aj_95.OpenDB(connLogs)
+        RegTools.OpenDB(connLogs)
         sqlCommandLogging.Connection = connLogs
         Try
             sqlText = "INSERT INTO TestNotification (TestID, LogID, ContactID, ContactMedia, "
             sqlText &= "Addressee, TestDT, NotifyDT, Status, ErrorMessage ) VALUES ("
-            sqlText &= nt.rID & "," & mLogID & "," & cont.ID & "," & 1 & ",'" & Aj_95.Aj_360(MailAddr) & "','"
-            sqlText &= mTElapse & "','" & Now & "'," & msgStatus & ",'" & Aj_95.Aj_360(MailMsg.ErrMsg) & "')"
+            sqlText &= nt.rID & "," & mLogID & "," & cont.ID & "," & 1 & ",'" & RegTools.Aj_360(MailAddr) & "','"
+            sqlText &= mTElapse & "','" & Now & "'," & msgStatus & ",'" & RegTools.Aj_360(MailMsg.ErrMsg) & "')"
 
             sqlCommandLogging.CommandText = sqlText
 
             rVal = CType(sqlCommandLogging.ExecuteNonQuery(), Long)
 
         Catch ex As Exception
-            Aj_95.WriteLog("Error inserting into TestNotificationLog: " & ex.Message & vbCrLf & sqlText, "SQLERROR")
+            RegTools.WriteLog("Error inserting into TestNotificationLog: " & ex.Message & vbCrLf & sqlText, "SQLERROR")
         End Try
         MailMsg = Nothing
-        Aj_95.CloseDB(connLogs)
+        RegTools.CloseDB(connLogs)
     End Function
     Private Function QueueCall(ByVal tstobj As Aj_517, ByVal nt As TestTask) As Boolean
         Return True

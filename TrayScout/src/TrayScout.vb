@@ -21,8 +21,8 @@ Public Class TrayScout
     End Sub
 
     Private Sub Startup()
-        Aj_95.g = New AppGlobals
-        Aj_95.g.Refresh()
+        RegTools.g = New AppGlobals
+        RegTools.g.Refresh()
         Me.Hide()
         Me.TopLevel = False
         ' Check to see if an instance of this application is already running.
@@ -108,15 +108,15 @@ Public Class TrayScout
             ' quadeTro.exe is launched only when none is running.
             If p.Length > 0 Then
                 a = p(0).MainWindowHandle
-                If Aj_95.NativeMethods.IsIconic(a) Then
-                    Aj_95.NativeMethods.ShowWindowAsync(a, 9)
+                If RegTools.NativeMethods.IsIconic(a) Then
+                    RegTools.NativeMethods.ShowWindowAsync(a, 9)
                 End If
-                Aj_95.NativeMethods.SetForegroundWindow(a)
-            Else : Aj_95.ShellOpen(Aj_95.AddSlash(Aj_95.g.AppPath) & "quadeTro.exe", "Open", Nothing, Nothing)
+                RegTools.NativeMethods.SetForegroundWindow(a)
+            Else : RegTools.ShellOpen(RegTools.AddSlash(RegTools.g.AppPath) & "quadeTro.exe", "Open", Nothing, Nothing)
             End If
 
         Catch ex As Exception
-            Aj_95.WriteLog("ERROR: " & ex.Message, "OpenSelect")
+            RegTools.WriteLog("ERROR: " & ex.Message, "OpenSelect")
         Finally
             Cursor.Current = Cursors.Default
         End Try
@@ -151,14 +151,14 @@ Public Class TrayScout
             Me.NotifyIcon.Icon = icoGreen
             NotifyIcon.Text = "Trayscout Started. " & Now.ToString
             ' Log the start message in TrayScout.log.
-            Aj_95.WriteLog("Trayscout service successfully started.", "INFO")
+            RegTools.WriteLog("Trayscout service successfully started.", "INFO")
 
         Else
             Me.NotifyIcon.ContextMenu.MenuItems.Item(2).DefaultItem = True
             Me.NotifyIcon.ContextMenu.MenuItems.Item(3).DefaultItem = False
             Me.NotifyIcon.Icon = icoYellow
             ' Log the stop message in TrayScout.log.
-            Aj_95.WriteLog("Trayscout service stopping.", "INFO")
+            RegTools.WriteLog("Trayscout service stopping.", "INFO")
 
             NotifyIcon.Text = "Trayscout Halted. " & Now.ToString
         End If
@@ -172,7 +172,7 @@ Public Class TrayScout
         ' Instruct the service to shutdown. The service object will raise
         ' the ServiceStatusChange event when the service stops.
         Aj_840.StopService = True
-        Aj_95.WriteLog("Trayscout service halting", "INFO")
+        RegTools.WriteLog("Trayscout service halting", "INFO")
 
         Try
             ajmThread.Join(20000)
@@ -190,7 +190,7 @@ Public Class TrayScout
 
         'Notify the monitor thread to tell all monitor services to stop.
         Aj_840.st.stStop()
-        Aj_95.WriteLog("Trayscout successfully shut down.", "INFO")
+        RegTools.WriteLog("Trayscout successfully shut down.", "INFO")
 
     End Sub
 

@@ -42,7 +42,7 @@ Public Class Aj_713 : Implements Aj_533
     Private mLogIdx As Short
 
     ''' <summary>
-    ''' A value of zero makes GetPage fall back to Aj_95.g.DefTimeOut; either way the result is
+    ''' A value of zero makes GetPage fall back to RegTools.g.DefTimeOut; either way the result is
     ''' applied in milliseconds as the socket send and receive timeouts.
     ''' </summary>
     Private mMaxWaitTime As Integer
@@ -255,7 +255,7 @@ Public Class Aj_713 : Implements Aj_533
         ' Initialize the Timeout
         If mMaxWaitTime = 0 Then
             ' A MaxWaitTime of zero selects the shared default timeout.
-            Timeout = Aj_95.g.DefTimeOut
+            Timeout = RegTools.g.DefTimeOut
             If Verbose Then Lg("Timeout set to default, " & CStr(Timeout) & " ms")
         Else
             Timeout = mMaxWaitTime
@@ -302,7 +302,7 @@ Public Class Aj_713 : Implements Aj_533
             pge = "GET " & Normalize(WebPage)
             If UseProxy Then
                 If p.Login.Trim() <> G_NULLSTRING Then
-                    pge = pge & G_CRLF & COMMAND_AUTHORIZATION & Aj_95.Aj_460(p.Login.Trim() & ":" & p.Password.Trim())
+                    pge = pge & G_CRLF & COMMAND_AUTHORIZATION & RegTools.Aj_460(p.Login.Trim() & ":" & p.Password.Trim())
                 End If
                 pge = pge & G_CRLF & COMMAND_HOST & Server
                 pge = pge & G_CRLF & COMMAND_PROXY_CONNECTION
@@ -371,7 +371,7 @@ ExitFunction:
             szMsg = szMsg & _
                     G_CRLF & _
                     COMMAND_AUTHORIZATION & _
-                    Aj_95.Aj_460(p.Login.Trim() & ":" & p.Password.Trim()) & _
+                    RegTools.Aj_460(p.Login.Trim() & ":" & p.Password.Trim()) & _
                     G_CRLF & G_CRLF
             ' A successful send is followed by a new read, which replaces H with the proxy's
             ' second reply.
@@ -430,7 +430,7 @@ ExitFunction:
                     Lg("Header: " & szHead)
                     szHead = G_NULLSTRING
                 Else
-                    Lg("Header: " & Aj_95.Aj_421(Left(szHead, nEOL + 1)))
+                    Lg("Header: " & RegTools.Aj_421(Left(szHead, nEOL + 1)))
                     szHead = Right(szHead, Len(szHead) - (nEOL + 1))
                 End If
             End While
@@ -459,7 +459,7 @@ ExitFunction:
         ReDim buffer(nLen)
         buffer = System.Text.ASCIIEncoding.ASCII.GetBytes(szCmd)
         ' Ck4Password masks credentials before the command reaches the log.
-        If Verbose Then Lg("Sending command to server: " & Aj_95.Aj_421(Ck4Password(szCmd)))
+        If Verbose Then Lg("Sending command to server: " & RegTools.Aj_421(Ck4Password(szCmd)))
 
         Try
             s.Send(buffer, nLen, 0)
@@ -555,7 +555,7 @@ ExitFunction:
         If Trim(LogonID) <> G_NULLSTRING Then
             szExtra = G_CRLF & _
                     aj_44.aj_227("aj_759") & _
-                    Aj_95.Aj_460(LogonID.Trim() & COL & Password.Trim())
+                    RegTools.Aj_460(LogonID.Trim() & COL & Password.Trim())
         End If
 
         ' The caller puts "GET " in front, and SendHTTPCommand later adds the closing CRLF pairs.
@@ -563,7 +563,7 @@ ExitFunction:
                 VERSION & _
                 G_CRLF & _
                 _USER_AGENT_ & _
-                Aj_95.g.Version & _
+                RegTools.g.Version & _
                 szExtra
 
     End Function

@@ -238,7 +238,7 @@ Public Class Aj_697
         ' A MaxWaitTime of zero means the application default is used. The value is in
         ' milliseconds.
         If mMaxWaitTime = 0 Then
-            lMaxWaitTime = Aj_95.g.DefTimeOut
+            lMaxWaitTime = RegTools.g.DefTimeOut
             If Verbose Then Lg(aj_44.aj_227("aj_543") & lMaxWaitTime & aj_44.aj_227("aj_544"))
         Else
             lMaxWaitTime = mMaxWaitTime
@@ -289,7 +289,7 @@ Public Class Aj_697
             If UseProxy Then   ' If using a proxy, add the proxy headers
                 ' Proxy credentials go only into this first request, and only when a proxy login
                 ' is configured.
-                If Not p.Login.Trim() = aj_44.aj_227("aj_48") Then szSend = szSend & vbCrLf & aj_44.aj_227("aj_433") & Aj_95.Base64Encode((p.Login.Trim() & aj_44.aj_227("aj_381") & p.Password.Trim()))
+                If Not p.Login.Trim() = aj_44.aj_227("aj_48") Then szSend = szSend & vbCrLf & aj_44.aj_227("aj_433") & RegTools.Base64Encode((p.Login.Trim() & aj_44.aj_227("aj_381") & p.Password.Trim()))
                 szSend = szSend & vbCrLf & aj_44.aj_227("aj_434") & Server
                 szSend = szSend & vbCrLf & aj_44.aj_227("aj_435")
             End If
@@ -373,7 +373,7 @@ Public Class Aj_697
 
         If strAuthType = aj_44.aj_227("aj_733") Then
             szMsg = szMsg & _
-                vbCrLf & aj_44.aj_227("aj_433") & Aj_95.Base64Encode((p.Login.Trim() & aj_44.aj_227("aj_381") & p.Password.Trim())) & vbCrLf
+                vbCrLf & aj_44.aj_227("aj_433") & RegTools.Base64Encode((p.Login.Trim() & aj_44.aj_227("aj_381") & p.Password.Trim())) & vbCrLf
             szMsg = szMsg & vbCrLf
             If Not SendHTTPCommand(szMsg, s) Then
                 mStatus = "F"c
@@ -436,7 +436,7 @@ Public Class Aj_697
                     tHead = aj_44.aj_227("aj_48")
                 Else
                     ' The piece taken includes its CRLF, which ReplaceCrLf formats for the log.
-                    Lg(aj_44.aj_227("aj_585") & Aj_95.ReplaceCrLf(Microsoft.VisualBasic.Left(tHead, iStartPosn + 1)))
+                    Lg(aj_44.aj_227("aj_585") & RegTools.ReplaceCrLf(Microsoft.VisualBasic.Left(tHead, iStartPosn + 1)))
                     tHead = Microsoft.VisualBasic.Right(tHead, Len(tHead) - (iStartPosn + 1))
                 End If
             Loop
@@ -459,7 +459,7 @@ Public Class Aj_697
         bytCmd = System.Text.Encoding.ASCII.GetBytes(szCmd)
         ' Requests are passed through Ck4Password before being logged, both here and in the
         ' failure entry below.
-        If Verbose Then Lg(aj_44.aj_227("aj_589") & Aj_95.ReplaceCrLf(Ck4Password(szCmd)))      ' Formats CRLF so output less cluttered
+        If Verbose Then Lg(aj_44.aj_227("aj_589") & RegTools.ReplaceCrLf(Ck4Password(szCmd)))      ' Formats CRLF so output less cluttered
         Try
             s.Send(bytCmd, st, 0)
         Catch oEx As Exception
@@ -537,11 +537,11 @@ Public Class Aj_697
 
         szBase = aj_44.aj_227("aj_48")
         If Me.LogonID.Trim() <> aj_44.aj_227("aj_48") Then
-            szBase = vbCrLf & aj_44.aj_227("aj_743") & Aj_95.Base64Encode(Me.LogonID.Trim() & aj_44.aj_227("aj_381") & Me.Password.Trim())
+            szBase = vbCrLf & aj_44.aj_227("aj_743") & RegTools.Base64Encode(Me.LogonID.Trim() & aj_44.aj_227("aj_381") & Me.Password.Trim())
         End If
 
         Normalize = iStartURL & szMsg & aj_44.aj_227("aj_432") & _
-            vbCrLf & aj_44.aj_227("aj_744") & Aj_95.g.Version & szBase
+            vbCrLf & aj_44.aj_227("aj_744") & RegTools.g.Version & szBase
 
         Exit Function
     End Function

@@ -167,7 +167,7 @@ Public Class Aj_1039
         ' A MaxWaitTime of 0 means use the default timeout. The socket timeouts are in
         ' milliseconds.
         If mMaxWaitTime = 0 Then
-            SocketTimeOut = Aj_95.g.DefTimeOut
+            SocketTimeOut = RegTools.g.DefTimeOut
             If Verbose Then Lg(aj_44.aj_227("aj_543") & SocketTimeOut & aj_44.aj_227("aj_544"))
         Else
             SocketTimeOut = mMaxWaitTime

@@ -190,7 +190,7 @@ Public Class Aj_788
     End Get
     End Property
     ''' <summary>
-    ''' Timeout in milliseconds for the socket and the web request; 0 means Aj_95.g.DefTimeOut is
+    ''' Timeout in milliseconds for the socket and the web request; 0 means RegTools.g.DefTimeOut is
     ''' used.
     ''' </summary>
     Public Property MaxWaitTime() As Integer Implements Aj_533.MaxWaitTime
@@ -398,7 +398,7 @@ Public Class Aj_788
         ' The chosen value in milliseconds serves the socket send and receive limits and the web
         ' request timeout alike.
         If mMaxWaitTime = 0 Then
-            lto = Aj_95.g.DefTimeOut
+            lto = RegTools.g.DefTimeOut
             If Verbose Then Lg("Set timeout default:" & lto & "msecs")
         Else
             lto = mMaxWaitTime
@@ -481,7 +481,7 @@ Public Class Aj_788
         Wreq = CType(System.Net.WebRequest.Create(NormStr), System.Net.HttpWebRequest)
 
         Wreq.Method = "GET"
-        Wreq.UserAgent = "BELNOTEC /" & Aj_95.g.Version
+        Wreq.UserAgent = "BELNOTEC /" & RegTools.g.Version
 
         ' avoid redirection
         If CType(MaxReturnCode, Double) > 300 Then

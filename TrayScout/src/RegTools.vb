@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 Imports System.Data.OleDb
 
-Module Aj_95
+Module RegTools
 #Region "Globals "
     Public Const Aj_103 As String = "%0D"
 
