@@ -660,7 +660,7 @@ Public Class Aj_697
                 If iBreak = Nothing Then
                     ExtractHeaderData = aj_44.aj_227("aj_48")
                 Else
-                    ExtractHeaderData = Trim(Mid(szHead, iBreak + Len(uctemp) + 1, InStr(Mid(szHead, iBreak + Len(uctemp) + 1) & vbCrLf, vbCrLf) - 1))
+                    ExtractHeaderData = Trim(Split(Mid(szHead, iBreak + Len(uctemp) + 1), vbCrLf)(0))
                 End If
         End Select
 
