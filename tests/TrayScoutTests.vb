@@ -113,12 +113,15 @@ Public Class TrayScoutTests
     Public Sub SmtpProbePassesAgainstALocalServerAndTheWorkerLogsIt()
         Dim srv As LineServer = Smtp()
         Dim probe As New Global.TrayScout.MailService(0)
+        ' No LogonID set: the plain EHLO path.
         probe.Server = "127.0.0.1" : probe.Port = srv.Port : probe.MaxWaitTime = 3000
-        probe.LogonID = "" : probe.ToAddress = "ops@localhost" : probe.MsgText = "probe"
+        probe.ToAddress = "ops@localhost" : probe.MsgText = "probe"
         Dim contract As Global.TrayScout.Aj_517 = probe
         Assert.True(contract.Aj_535())
         Assert.Equal("P"c, contract.Status)
-        Assert.Contains("RCPT TO:ops@localhost", srv.Received())
+        Dim got As String = srv.Received()
+        Assert.Contains("RCPT TO:ops@localhost", got)
+        Assert.Single(got.Split(ChrW(10)), Function(l) l.StartsWith("From: "))
 
         ' The worker writes the result as a row of the console's Log table and returns its LogID.
         Dim logId As Integer = CInt(Run(New Global.TrayScout.TestWorker(0), "PutLogMsg", Task(41, "SMTP", "127.0.0.1"), probe))
@@ -173,6 +176,12 @@ Public Class TrayScoutTests
         Assert.Contains(Convert.ToBase64String(Encoding.ASCII.GetBytes("mailer")), got)
         Assert.Contains("RCPT TO:<ops@localhost>", got)
         Assert.Contains("QUIT", got)
+
+        ' A server that refuses the recipient: no mail went out, and the reply is the error.
+        srv = New LineServer("220 localhost ESMTP", Function(l) If(l.StartsWith("RCPT"), "550 no such user", If(l.StartsWith("QUIT"), "221 bye", Nothing)))
+        SetMember(g, "memPort", srv.Port)
+        Assert.False(mail.Aj_1118("test failed"))
+        Assert.Contains("550 no such user", mail.ErrMsg)
     End Sub
 
     <Fact>
@@ -186,5 +195,14 @@ Public Class TrayScoutTests
         Next
         total = (total \ &H10000) + (total And &HFFFF)
         Assert.Equal(&HFFFF, total)
+
+        ' Another program's echo reply, its identifier's high byte 128 or more, reads as an id
+        ' that is not ours instead of failing the ping.
+        Dim ts As Reflection.Assembly = GetType(Global.TrayScout.Aj_1039).Assembly
+        Dim reply(27) As Byte
+        reply(24) = 225 : reply(25) = 200
+        Dim args() As Object = {reply, Activator.CreateInstance(ts.GetType("TrayScout.IPHeader")), Activator.CreateInstance(ts.GetType("TrayScout.ICMPHeader"))}
+        Run(New Global.TrayScout.Aj_1039(1), "decodebuf", args)
+        Assert.Equal(CShort(200 * 256 + 225 - 65536), Member(args(2), "i_id"))
     End Sub
 End Class

@@ -119,6 +119,9 @@ Public Class Aj_1060
                     If Left(vTmp(UBound(vTmp) - 1), 3) = aj_44.aj_227("aj_1090") Then
                         iRData = 0
                         '   Logoff
+                    ElseIf vTmp(UBound(vTmp) - 1) Like "[45]##*" Then
+                        '   Refused (4xx or 5xx): the mail was not sent.
+                        Err.Raise(-2147221502, aj_44.aj_227("aj_1089") & vTmp(UBound(vTmp) - 1))
                     End If
                 End If
             End If

@@ -75,7 +75,7 @@ Public Class Aj_1113
         ' Without the 2nd line terminator some servers (like MessageSave) fail
         Dim szCommand As String
         ' The whole SMTP conversation is built as one string and written in a single send, so the
-        ' server's replies are not checked command by command.
+        ' server's replies are not checked command by command, only the last one read.
         If g.emUseLogon Then
             ' With logon enabled the order is AUTH LOGIN, then HELO followed by a blank line, then
             ' the trimmed account and password, each Base64-encoded by Base64Encode and on a line of its
@@ -166,6 +166,9 @@ Public Class Aj_1113
                 If UBound(arrMsgs) > 0 Then
                     If Left(CType(arrMsgs(UBound(arrMsgs) - 1), String), 3) = "250" Then
                         ReadBytes = 0
+                    ElseIf CStr(arrMsgs(UBound(arrMsgs) - 1)) Like "[45]##*" Then
+                        ' A refusal (4xx or 5xx) as the last reply read means the mail was not sent.
+                        Err.Raise(vbObjectError + 3, , "Server Response: " & CStr(arrMsgs(UBound(arrMsgs) - 1)))
                     End If
                 End If
             End If

@@ -307,7 +307,7 @@ Public Class Aj_1144
 
             ' If we get here, SMTP server is operational.
             ' Log on to the mail server if a logon ID is given, otherwise use the standard greeting
-            If LogonID.Trim() = "" Then
+            If Trim(LogonID) = "" Then
                 ' A Return from inside the Try also runs the Finally. The reason for the failure
                 ' is already in mLogMsgs.
                 If Not StdSMTP(s) Then Return False

@@ -194,7 +194,7 @@ Public Class MailService
             End If
             ' With no LogonID the session only sends EHLO. With a LogonID it runs AUTH LOGIN.
             ' Either failure returns at once, and the Finally block still closes the socket.
-            If LogonID.Trim = vbNullString Then
+            If Trim(LogonID) = vbNullString Then
                 If Not StdSMTP(s) Then
                     mStatus = "F"c
                     Return False
@@ -246,7 +246,7 @@ Public Class MailService
                     GoTo t
                 End If
                 Dim szMailBuff As String
-                szMailBuff = "From: " & Format(Now(), "yyyyMMddHHmmss") & vbCrLf & _
+                szMailBuff = "Subject: " & Format(Now(), "yyyyMMddHHmmss") & vbCrLf & _
                     "From: " & FromAddress & vbCrLf & _
                     "To: " & ToAddress & vbCrLf & _
                     "Date: " & Now() & vbCrLf & _

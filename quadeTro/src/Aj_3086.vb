@@ -245,7 +245,7 @@ Public Class Aj_3086
                 GoTo ExitTheTest
             End If
 
-            If LogonID.Trim() = aj_44.aj_227("aj_46") Then
+            If Trim(LogonID) = aj_44.aj_227("aj_46") Then
                 If Not StdSMTP(sckTestSocket) Then
                     'just return the status to indicate failure.
                     mStatus = "F"
