@@ -111,9 +111,16 @@ Public Class QuadetroTestsTests
     Public Sub SmtpProbe_ServerThatAnswers_PassesWithoutHangingOnItsLineBreaks()
         NewDb()
         Dim l As TcpListener = Serve("220 mail ready", "250 ok")
-        Dim q As New Aj_3086(0) With {.Server = "127.0.0.1", .Port = CType(l.LocalEndpoint, IPEndPoint).Port, .MaxWaitTime = 2000, .LogonID = "", .Password = "", .ToAddress = "", .MsgText = ""}
+        Dim q As New Aj_3086(0) With {.Server = "127.0.0.1", .Port = CType(l.LocalEndpoint, IPEndPoint).Port, .MaxWaitTime = 2000, .Password = "", .ToAddress = "", .MsgText = ""}
         Assert.True(RunProbe(q, New List(Of String)))
         l.Stop()
+    End Sub
+
+    <Fact>
+    Public Sub FtpProbe_EmptyProxyScript_FailsBeforeConnecting()
+        Dim q As New Aj_1319(0)
+        SetMember(q, "p", New Aj_378 With {.Script = Path.GetTempFileName()})
+        Assert.False(Run(q, "TestThruProxy"))
     End Sub
 
     <Fact>

@@ -450,7 +450,7 @@ Public Class Aj_535
             sockFTP.Connect(ipepFTP)
 
             '----- Now run thru the commands issued to us by the external script
-            For i = 0 To szScript.Length
+            For i = 0 To szScript.Length - 1
 
 
                 Dim szCmd As String
@@ -535,7 +535,7 @@ Public Class Aj_535
         '----------------------------------------------------------------
         Dim i As Integer
         ' Starts with one slot. ReDim Preserve grows the array by one slot for each kept line, so
-        ' i equals the number of lines stored.
+        ' i equals the number of lines stored; with none kept an empty array is returned.
         Dim szScript(0) As String
 
         If Me.mVerbose = True Then
@@ -583,6 +583,7 @@ Public Class Aj_535
         Finally
             objStreamReader.Close()
         End Try
+        If i = 0 Then Return New String() {}
 
         '-----------------------------------------------------------------------------
         ' Now pass each line thru a routine to convert any place holders into pass
@@ -711,11 +712,12 @@ Public Class Aj_535
         '      avoids giving false failures.
         If nRtn > 3 AndAlso Mid(szTemp, 4, 1) = ck4HKey("aj_281") Then
             ' For a multi-line reply, the end marker is CR LF followed by the first reply's
-            ' three-character code and the CloseDB text. Reads continue until that marker shows up,
-            ' and each read is bounded by the socket's receive timeout.
+            ' three-character code and the CloseDB text. Reads continue until that marker shows up
+            ' or the server closes, and each read is bounded by the socket's receive timeout.
             Dim szEnd As Object = Chr(13) + Chr(10) & Mid(szTemp, 1, 3) & ck4HKey("aj_345")
             While InStr(szTemp, szEnd) = 0
                 nRtn = s.Receive(aBytes, 4096, 0)
+                If nRtn = 0 Then Exit While
                 szTemp += Left(System.Text.ASCIIEncoding.ASCII.GetChars(aBytes), nRtn)
             End While
         End If

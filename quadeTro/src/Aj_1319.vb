@@ -416,7 +416,7 @@ Public Class Aj_1319
     ''' </summary>
     Private Function LoadScript(ByVal p As Aj_378) As String()
         ' Starts with one element so that ReDim Preserve can grow the array one slot per kept
-        ' line.
+        ' line; with none kept an empty array is returned.
         Dim Script(0) As String
         Dim Stream As System.IO.StreamReader
         Dim i As Integer
@@ -453,6 +453,7 @@ Public Class Aj_1319
         Finally
             Stream.Close()
         End Try
+        If i = 0 Then Return New String() {}
 
         For i = 0 To Script.Length - 1
             Script(i) = SubVars(Script(i))
