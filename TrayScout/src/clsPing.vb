@@ -282,7 +282,7 @@ NormExit:
     Private Function decodebuf(ByRef e() As Byte, ByRef IPHead As IPHeader, ByRef ICMPHead As ICMPHeader) As Integer
         ' The sent id is 224 + ThreadSeq in the low byte with 0 above it, so a matching reply
         ' decodes to the same number.
-        ICMPHead.i_id = CType(e(25) * 256 + e(24), Int16)
+        ICMPHead.i_id = BitConverter.ToInt16(e, 24)
     End Function
 
 End Class

@@ -290,6 +290,6 @@ Public Class Aj_2193
     Private Function decodebuf(ByRef e() As Byte, ByRef IPHead As Aj_2174, ByRef ICMPHead As Aj_2186) As Integer
         '
         'the i_id bytes are at offset 24 and 25 in the packet
-        ICMPHead.i_id = CShort(e(25) * &H100 + e(24))
+        ICMPHead.i_id = BitConverter.ToInt16(e, 24)
     End Function
 End Class

@@ -335,11 +335,11 @@ Recv:
        End Function
        ''' <summary>
        ''' Fills only ICMPHead.i_id, reading offset 24 as the low byte and 25 as the high byte, the
-       ''' order Aj_1335 wrote it in. A value above 32767 makes CShort throw, which Aj_1335's Catch
-       ''' records as a failed test.
+       ''' order Aj_1335 wrote it in. A value above 32767 reads as negative, which matches no id
+       ''' that Aj_1335 sends.
        ''' </summary>
        Private Function decodebuf(ByRef e() As Byte, ByRef IPHead As IPHeader, ByRef ICMPHead As ICMPHeader) As Integer
-           ICMPHead.i_id = CShort((e(24 + 1) * 256) + e(24))
+           ICMPHead.i_id = BitConverter.ToInt16(e, 24)
        End Function
 
    End Class
