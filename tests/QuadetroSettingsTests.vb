@@ -85,6 +85,10 @@ Public Class QuadetroSettingsTests
             names.SelectedIndex = names.FindStringExact("Office")
             Assert.Equal("Mon 09:00A.M. - 10:00A.M.", CType(Member(f, "ListBox1"), ListBox).Items(0))
             MarkCells(f, 7, 96, 96)                    ' add Saturday 23:45 - 24:00
+            Using a As New Answers("Cancel")           ' the marked cell is an unsaved change
+                Assert.True(Run(f, "CancelClose"))
+                Assert.Equal({"Save data?"}, a.Shown)
+            End Using
             Assert.True(Run(f, "UpdateSched"))
         End Using
         Assert.Equal(1L, Exec(db, "SELECT COUNT(*) FROM Schedules"))
@@ -135,6 +139,8 @@ Public Class QuadetroSettingsTests
     Public Sub HolidayCalendar_TogglesDates_InTextOrder_AndSaveRewritesTheTable()
         Dim db As String = NewDb()
         Exec(db, "INSERT INTO tblHoliday (Holiday) VALUES ('2020-01-01')")
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")   ' day-first dates
         Using f As Holiday = Show(New Holiday)
             Dim cal As MonthCalendar = Member(f, "calHoliday")
             Dim list As ListBox = Member(f, "lstHoliday")
@@ -145,6 +151,7 @@ Public Class QuadetroSettingsTests
             Assert.Equal(2, cal.BoldedDates.Count(Function(d) d <> Date.MinValue))
             Assert.True(Run(f, "SaveDates"))
         End Using
+        Threading.Thread.CurrentThread.CurrentCulture = culture
         Assert.Equal(2L, Exec(db, "SELECT COUNT(*) FROM tblHoliday"))
     End Sub
 

@@ -114,8 +114,8 @@ Public Class Holiday
             If strHoliday = lstHoliday.Items(idxHoliday).ToString Then
                 fndHoliday = True
                 lstHoliday.Items.RemoveAt(idxHoliday)
-                ' The string is converted back to a Date by implicit conversion.
-                calHoliday.RemoveBoldedDate(strHoliday)
+                ' The string is read back with the format it was written in, whatever the culture.
+                calHoliday.RemoveBoldedDate(Date.ParseExact(strHoliday, "MM/dd/yyyy", Nothing))
                 Exit For
             End If
         Next
@@ -157,12 +157,12 @@ Public Class Holiday
         intRowsAffected = sqlCommandHol.ExecuteNonQuery()
 
         Try
-            ' Items are read by index i - 1, parsed back with CDate and formatted by DbDate into
-            ' the SQL text.
+            ' Items are read by index i - 1, parsed back with their own MM/dd/yyyy format and
+            ' formatted by DbDate into the SQL text.
             For i = 1 To lstHoliday.Items.Count
                 sqlText = "INSERT INTO tblHoliday"
                 sqlText = sqlText + " (Holiday)"
-                sqlText = sqlText + " VALUES(" & RegTools.DbDate(CDate(lstHoliday.Items(i - 1))) & ")"
+                sqlText = sqlText + " VALUES(" & RegTools.DbDate(Date.ParseExact(lstHoliday.Items(i - 1), "MM/dd/yyyy", Nothing)) & ")"
                 sqlCommandHol.CommandText = sqlText
                 intRowsAffected = sqlCommandHol.ExecuteNonQuery()
             Next
@@ -191,7 +191,7 @@ Public Class Holiday
         idxHoliday = lstHoliday.SelectedIndex
         strHoliday = lstHoliday.SelectedItem
         lstHoliday.Items.RemoveAt(idxHoliday)
-        calHoliday.RemoveBoldedDate(strHoliday)
+        calHoliday.RemoveBoldedDate(Date.ParseExact(strHoliday, "MM/dd/yyyy", Nothing))
         calHoliday.UpdateBoldedDates()
         bDataChanged = True
 

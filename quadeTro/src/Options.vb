@@ -165,12 +165,14 @@ Public Class Options
         cmbTimeProxy.Text = "<no proxy>"
 
         ' A TSProxy of zero leaves "<no proxy>" showing; otherwise the name is shown only when the
-        ' fetch reports success through p.Status.
+        ' fetch reports success through tp.Status. It is fetched into its own object, so p keeps
+        ' the proxy shown on the proxy tab.
         If c.TSProxy <> 0 Then
-            p.Aj_309(c.TSProxy)
+            Dim tp As New Aj_378
+            tp.Aj_309(c.TSProxy)
 
-            If p.Status Then
-                cmbTimeProxy.Text = p.Name
+            If tp.Status Then
+                cmbTimeProxy.Text = tp.Name
 
             End If
 

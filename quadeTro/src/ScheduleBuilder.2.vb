@@ -306,7 +306,7 @@ Public Class ScheduleBuilder
             rID = rdTS("ID")
 
 
-            bReadOnly = rdTS("booReadOnly")
+            bReadOnly = rdTS("bitReadOnly")
 
 
         Else
@@ -430,6 +430,8 @@ Public Class ScheduleBuilder
                 End If
 
             End If
+            ' A marked or cleared cell is an unsaved change.
+            bDataChanged = True
 
         ElseIf e.Button = MouseButtons.Right Then
             ' Marking mode stays on after a left press. Only a right press ends it and restores

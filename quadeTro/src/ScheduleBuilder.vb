@@ -412,6 +412,8 @@ Partial Public Class ScheduleBuilder
                     txtarray(mStrt.row, mStrt.col).backcolor = clearColor
                 End If
             End If
+            ' A marked or cleared cell is an unsaved change.
+            bDataChanged = True
         ElseIf e.Button = Windows.Forms.MouseButtons.Right Then
             MouseMoving = False
             ToggleWindow(True)
