@@ -82,6 +82,9 @@ Public Class QuadetroReportsTests
         Dim rb = Build(OwnTemplate("Check: !!checkname!! (!!Title!!)"), "SELECT * FROM [Log] ORDER BY LogID")
 
         Assert.Equal("Check: first (Check history)", File.ReadAllText(rb.RptFileName))
+
+        rb = Build(OwnTemplate("No markers"), "SELECT * FROM [Log] ORDER BY LogID")
+        Assert.Equal("No markers", File.ReadAllText(rb.RptFileName))
     End Sub
 
     <Fact>

@@ -129,6 +129,8 @@ Public Class Aj_48
                 End If
             End If
         Catch exc As Exception
+            Aj_1921.Aj_1953(exc.Message, RegTools.PutMsgTypes.gblError, 0)
+            Return False
         Finally
             ' Forces the bar to 100% whatever the counts reached.
             Me.IncPBar(Me.ApproxCount)
@@ -259,6 +261,7 @@ Public Class Aj_48
             Return True
 
         Catch exc As Exception
+            Aj_1921.Aj_1953(exc.Message, RegTools.PutMsgTypes.gblError, 0)
         Finally
             rtfs.Close()
             Me.fs.Close()
@@ -366,6 +369,7 @@ Public Class Aj_48
             Return True
 
         Catch exc As Exception
+            Aj_1921.Aj_1953(exc.Message, RegTools.PutMsgTypes.gblError, 0)
         Finally
             rtfs.Close()
             Me.fs.Close()

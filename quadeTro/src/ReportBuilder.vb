@@ -274,8 +274,9 @@ Public Class ReportBuilder
         Dim i_p1 As Integer
         Dim i_p2 As Integer
         Dim i_cnt As Integer
-        ' Filled from index 1 upward, so index 0 stays unset.
-        Dim wKeWords() As String
+        ' Filled from index 1 upward, so index 0 stays unset (a template without markers keeps
+        ' only that slot).
+        Dim wKeWords(0) As String
         Dim L_DocSz As Long
         Dim L_Loc As Long
 

@@ -167,7 +167,7 @@ Public Class RptWriter
         'Position of found OPEN KeyWord
         Dim pos2 As Integer
         'Position of found CLOSE KeyWord
-        Dim A() As String
+        Dim A(0) As String
 
         '-----------------------------------------------------------------------------
         'Key words for the tempates: 
