@@ -141,17 +141,20 @@ Public Class QuadetroSettingsTests
         Exec(db, "INSERT INTO tblHoliday (Holiday) VALUES ('2020-01-01')")
         Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")   ' day-first dates
-        Using f As Holiday = Show(New Holiday)
-            Dim cal As MonthCalendar = Member(f, "calHoliday")
-            Dim list As ListBox = Member(f, "lstHoliday")
-            For Each d As Date In {#1/5/2031#, #12/25/2030#, #1/1/2020#, #7/4/2030#, #7/4/2030#}
-                Run(f, "calHoliday_DateSelected", cal, New DateRangeEventArgs(d, d))
-            Next
-            Assert.Equal({"01/05/2031", "12/25/2030"}, list.Items.Cast(Of String)())
-            Assert.Equal(2, cal.BoldedDates.Count(Function(d) d <> Date.MinValue))
-            Assert.True(Run(f, "SaveDates"))
-        End Using
-        Threading.Thread.CurrentThread.CurrentCulture = culture
+        Try
+            Using f As Holiday = Show(New Holiday)
+                Dim cal As MonthCalendar = Member(f, "calHoliday")
+                Dim list As ListBox = Member(f, "lstHoliday")
+                For Each d As Date In {#1/5/2031#, #12/25/2030#, #1/1/2020#, #7/4/2030#, #7/4/2030#}
+                    Run(f, "calHoliday_DateSelected", cal, New DateRangeEventArgs(d, d))
+                Next
+                Assert.Equal({"01/05/2031", "12/25/2030"}, list.Items.Cast(Of String)())
+                Assert.Equal(2, cal.BoldedDates.Count(Function(d) d <> Date.MinValue))
+                Assert.True(Run(f, "SaveDates"))
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
         Assert.Equal(2L, Exec(db, "SELECT COUNT(*) FROM tblHoliday"))
     End Sub
 

@@ -114,8 +114,7 @@ Public Class Holiday
             If strHoliday = lstHoliday.Items(idxHoliday).ToString Then
                 fndHoliday = True
                 lstHoliday.Items.RemoveAt(idxHoliday)
-                ' The string is read back with the format it was written in, whatever the culture.
-                calHoliday.RemoveBoldedDate(Date.ParseExact(strHoliday, "MM/dd/yyyy", Nothing))
+                calHoliday.RemoveBoldedDate(e.Start)
                 Exit For
             End If
         Next
