@@ -204,8 +204,8 @@ Public Class TestTask
 
         sSQL = aj_44.aj_227("aj_1006")
         sSQL = sSQL & aj_44.aj_227("aj_1007") & RegTools.QuoteText("I") & aj_44.aj_227("aj_88")
-        ' The date is inserted as text, so its format follows the current culture.
-        sSQL = sSQL & aj_44.aj_227("aj_1008") & Now() & aj_44.aj_227("aj_353")
+        ' The date is inserted as ISO text, which reads the same under every culture.
+        sSQL = sSQL & aj_44.aj_227("aj_1008") & Now().ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & aj_44.aj_227("aj_353")
         ' The ID clause comes last in both updates and selects the single row to change.
         sSQL = sSQL & aj_44.aj_227("aj_1009") & ID
         sqlCommandResources.CommandText = sSQL
@@ -231,12 +231,12 @@ Public Class TestTask
 
         sSQL = aj_44.aj_227("aj_1006")
         sSQL = sSQL & aj_44.aj_227("aj_1007") & RegTools.QuoteText(RunStatus) & aj_44.aj_227("aj_88")
-        ' StatusDate, TestStopDate and NextTestTime are written as culture-formatted text, like
-        ' the date in Aj_1005.
-        sSQL = sSQL & aj_44.aj_227("aj_1008") & StatusDate & aj_44.aj_227("aj_85")
-        sSQL = sSQL & aj_44.aj_227("aj_1011") & TestStopDate & aj_44.aj_227("aj_85")
+        ' StatusDate, TestStopDate and NextTestTime are written as ISO text, like the date in
+        ' Aj_1005.
+        sSQL = sSQL & aj_44.aj_227("aj_1008") & StatusDate.ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & aj_44.aj_227("aj_85")
+        sSQL = sSQL & aj_44.aj_227("aj_1011") & TestStopDate.ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & aj_44.aj_227("aj_85")
         sSQL = sSQL & aj_44.aj_227("aj_1012") & RegTools.QuoteText(LastTestStatus) & aj_44.aj_227("aj_88")
-        sSQL = sSQL & aj_44.aj_227("aj_1013") & NextTestTime & aj_44.aj_227("aj_85")
+        sSQL = sSQL & aj_44.aj_227("aj_1013") & NextTestTime.ToString("yyyy-MM-dd HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & aj_44.aj_227("aj_85")
         sSQL = sSQL & aj_44.aj_227("aj_1014") & TestCount & aj_44.aj_227("aj_880")
         sSQL = sSQL & aj_44.aj_227("aj_1015") & UTests & aj_44.aj_227("aj_880")
         sSQL = sSQL & aj_44.aj_227("aj_1016") & STests & aj_44.aj_227("aj_880")
