@@ -158,7 +158,7 @@ Public Class Aj_1552
         mStatus = CChar("")
         ProxyObj = New Aj_378
         ProxyObj.Aj_309(ProxyID)
-        If ProxyObj.Addr <> "" Then UseProxy = True
+        UseProxy = (ProxyObj.Addr <> "")
         Dim hostentry As IPHostEntry
         ' With a proxy, the proxy host is resolved and connected to instead of the server.
         If UseProxy Then

@@ -190,7 +190,7 @@ Public Class Aj_1568
         p.Aj_309(Me.ProxyID)
         ' A proxy record whose Addr is vbNullChar means no proxy, and the host in Server is
         ' resolved instead.
-        If p.Addr <> vbNullChar Then UseProxy = True
+        UseProxy = (p.Addr <> vbNullChar)
         Dim IPHE As System.Net.IPHostEntry
         If UseProxy Then
             If Verbose = True Then Call Lg("Resolving " & p.Addr)
