@@ -121,6 +121,7 @@ Public Class QuadetroTestsTests
         Dim q As New Aj_1319(0)
         SetMember(q, "p", New Aj_378 With {.Script = Path.GetTempFileName()})
         Assert.False(Run(q, "TestThruProxy"))
+        Assert.Equal("F"c, q.Status)
     End Sub
 
     <Fact>

@@ -238,10 +238,12 @@ Public Class Aj_519
         sScript = LoadScript(p)
         If sScript Is Nothing Then
             If Verbose Then Lg(aj_44.aj_227("aj_560"))
+            mStatus = "F"c
             Return False           'failed, no path to proxy so error
         End If
         If sScript.Length = 0 Then
             If Verbose Then Lg(aj_44.aj_227("aj_560"))
+            mStatus = "F"c
             Return False
         End If
         If Verbose Then Lg(aj_44.aj_227("aj_561") & p.Addr)

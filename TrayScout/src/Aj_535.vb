@@ -364,18 +364,20 @@ Public Class Aj_535
         Dim szScript() As String = LoadScript(pr)
 
         ' A script that could not be opened or read comes back as Nothing. That case and an empty
-        ' array both return False before any connection is tried, without changing Status or
+        ' array both set Status to F and return False before any connection is tried, without
         ' adding to LogMsgs.
         If szScript Is Nothing Then
             If Me.mVerbose = True Then
                 Lg533(ck4HKey("aj_576"))
             End If
+            mStatus = "F"c
             Return (False)
         End If
         If szScript.Length = 0 Then
             If Me.mVerbose = True Then
                 Lg533(ck4HKey("aj_576"))
             End If
+            mStatus = "F"c
             Return (False)
         End If
 

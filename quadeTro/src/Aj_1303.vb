@@ -250,10 +250,12 @@ Done:
         Dim saScript() As String = LoadScript(p)
         If saScript Is Nothing Then
             If mVerbose = True Then Lg("No script specified")
+            mStatus = "F"c
             Return False
         End If
         If saScript.Length = 0 Then
             If mVerbose = True Then Lg("No script specified")
+            mStatus = "F"c
             Return False
         End If
 

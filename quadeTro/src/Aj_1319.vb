@@ -310,10 +310,12 @@ Public Class Aj_1319
         script = LoadScript(p)
         If script Is Nothing Then
             If Verbose Then Lg(aj_44.aj_227("aj_1360"))
+            mStatus = "F"
             Return False
         End If
         If script.Length = 0 Then
             If Verbose Then Lg(aj_44.aj_227("aj_1360"))
+            mStatus = "F"
             Return False
         End If
 
