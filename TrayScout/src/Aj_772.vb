@@ -350,7 +350,13 @@ Public Class Aj_772
         SyncLock "PageDL"
             Try
                 If Me.Verbose Then Me.Lg("Downloading the page: " & Wreq.RequestUri.ToString)
-                response = CType(Wreq.GetResponse, System.Net.HttpWebResponse)
+                ' An error status (4xx or 5xx) comes as a WebException that holds the response;
+                ' it is read like any other, so MaxReturnCode decides it.
+                Try
+                    response = CType(Wreq.GetResponse, System.Net.HttpWebResponse)
+                Catch pex As WebException When pex.Status = WebExceptionStatus.ProtocolError AndAlso Not pex.Response Is Nothing
+                    response = CType(pex.Response, System.Net.HttpWebResponse)
+                End Try
                 ' The status line is rebuilt as, for example, "HTTP/1.1 200 OK" because
                 ' ParseHTTPHeader splits the first line on spaces.
                 szHeader = "HTTP/" & response.ProtocolVersion.ToString.Trim & " " & CStr(response.StatusCode) & " " & response.StatusDescription

@@ -550,8 +550,13 @@ Public Class Aj_788
 
                 If Verbose Then Lg("Connect to WebReqUri:" & Wreq.RequestUri.ToString)
                 ' GetResponse throws WebException for failures such as a rejected certificate
-                ' (TrustFailure) or an error status, which the handlers below turn into 'F'.
-                Response = CType(Wreq.GetResponse(), HttpWebResponse)
+                ' (TrustFailure), which the handlers below turn into 'F'. An error status comes
+                ' with its response, which is read like any other, so MaxReturnCode decides it.
+                Try
+                    Response = CType(Wreq.GetResponse(), HttpWebResponse)
+                Catch pex As WebException When pex.Status = WebExceptionStatus.ProtocolError AndAlso Not pex.Response Is Nothing
+                    Response = CType(pex.Response, HttpWebResponse)
+                End Try
                 ' Rebuilds a status line such as 'HTTP/1.1 200 OK'; CStr on the HttpStatusCode
                 ' enum yields the number, not the member name.
                 szHeader = "HTTP/" & _
