@@ -173,7 +173,7 @@ Public Class TrayScoutTests
         SetMember(g, "memUseLogon", False)
         Assert.True(sent, mail.ErrMsg)
         Dim got As String = srv.Received()
-        Assert.Contains(Convert.ToBase64String(Encoding.ASCII.GetBytes("mailer")), got)
+        Assert.StartsWith(String.Join(Environment.NewLine, "EHLO ", "AUTH LOGIN", Convert.ToBase64String(Encoding.ASCII.GetBytes("mailer"))), got)
         Assert.Contains("RCPT TO:<ops@localhost>", got)
         Assert.Contains("QUIT", got)
 

@@ -77,10 +77,10 @@ Public Class Aj_1113
         ' The whole SMTP conversation is built as one string and written in a single send, so the
         ' server's replies are not checked command by command, only the last one read.
         If g.emUseLogon Then
-            ' With logon enabled the order is AUTH LOGIN, then HELO followed by a blank line, then
-            ' the trimmed account and password, each Base64-encoded by Base64Encode and on a line of its
-            ' own.
-            szCommand = "AUTH LOGIN" & vbCrLf & "HELO " & vbCrLf & vbCrLf & Base64Encode(g.emAccount.Trim()) & vbCrLf & Base64Encode(g.emPassword.Trim()) & vbCrLf
+            ' With logon enabled the order is EHLO, which lets the server offer AUTH, then AUTH
+            ' LOGIN, then the trimmed account and password, each Base64-encoded by Base64Encode and
+            ' on a line of its own.
+            szCommand = "EHLO " & vbCrLf & "AUTH LOGIN" & vbCrLf & Base64Encode(g.emAccount.Trim()) & vbCrLf & Base64Encode(g.emPassword.Trim()) & vbCrLf
         Else
             szCommand = "HELO " & vbCrLf
         End If
