@@ -151,6 +151,11 @@ Public Class QuadetroSettingsTests
                 Assert.Equal({"01/05/2031", "12/25/2030"}, list.Items.Cast(Of String)())
                 Assert.Equal(2, cal.BoldedDates.Count(Function(d) d <> Date.MinValue))
                 Assert.True(Run(f, "SaveDates"))
+                ' An insert that fails partway through the save leaves the stored holidays as they were.
+                list.Items.Add("00/00/2030")   ' sorts first, and is no date
+                Using a As New Answers("OK")
+                    Assert.False(Run(f, "SaveDates"))
+                End Using
             End Using
         Finally
             Threading.Thread.CurrentThread.CurrentCulture = culture

@@ -144,6 +144,9 @@ Public Class Holiday
         Dim SQL As String
 
         Call JobUtil.OpenDB(connHol)
+        ' The delete and the inserts run in one transaction, so a failed insert keeps the stored rows.
+        Dim tx As OleDbTransaction = connHol.BeginTransaction()
+        sqlCommandHol.Transaction = tx
         ' i is still 0 here, so this removes every row with holID above 0.
         SQL = "delete from scoutHld where holID > " & i
         sqlCommandHol.CommandText = SQL
@@ -157,7 +160,9 @@ Public Class Holiday
                 sqlCommandHol.CommandText = SQL
                 nRecs = sqlCommandHol.ExecuteNonQuery()
             Next i
+            tx.Commit()
         Catch exp As Exception
+            tx.Rollback()
             ScoutMain.PutMsg("error saving holidays : " & exp.Message, JobUtil.PutMsgTypes.gblError, 0)
             SaveDates = False
             Exit Function

@@ -150,7 +150,9 @@ Public Class Holiday
         Dim intRowsAffected As Integer
         RegTools.OpenDB(connHol)
         ' Deletes the stored rows first and then inserts every list entry, so the table is rebuilt
-        ' from the list.
+        ' from the list. Both run in one transaction, so a failed insert keeps the stored rows.
+        Dim tx As OleDb.OleDbTransaction = connHol.BeginTransaction()
+        sqlCommandHol.Transaction = tx
         sqlText = "DELETE FROM tblHoliday WHERE ID <>0" & i
         sqlCommandHol.CommandText = sqlText
         intRowsAffected = sqlCommandHol.ExecuteNonQuery()
@@ -165,7 +167,9 @@ Public Class Holiday
                 sqlCommandHol.CommandText = sqlText
                 intRowsAffected = sqlCommandHol.ExecuteNonQuery()
             Next
+            tx.Commit()
         Catch e As Exception
+            tx.Rollback()
             Aj_1921.Aj_1953("Holiday SaveDates: " & e.Message, RegTools.PutMsgTypes.gblError, 0)
             ' bDataChanged stays set on failure, so closing will prompt again.
             Return False
