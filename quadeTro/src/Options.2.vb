@@ -318,6 +318,7 @@ Partial Public Class Options
             txtProxyPassword.Text = ""
             txtLoginScript.Text = ""
             FlagProxyFlds(False)
+            bProxyDataChanged = False
             Exit Sub
         End If
 
@@ -329,6 +330,8 @@ Partial Public Class Options
         txtLoginScript.Text = p.Script
 
         FlagProxyFlds(True)
+        ' Filling the fields raised their TextChanged events; what was loaded is not an edit.
+        bProxyDataChanged = False
     End Sub
 
     Private Sub cmdNewProxy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdNewProxy.Click

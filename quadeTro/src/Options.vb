@@ -504,6 +504,7 @@ Public Class Options
             txtProxyPassword.Text = g.DEFAULT_BLANK
             txtLoginScript.Text = g.DEFAULT_BLANK
             FlagProxyFlds(False)
+            bProxyDataChanged = False
             Exit Sub
 
         End If
@@ -521,6 +522,8 @@ Public Class Options
 
         'Enable the proxy fields
         FlagProxyFlds(True)
+        ' Filling the fields raised their TextChanged events; what was loaded is not an edit.
+        bProxyDataChanged = False
 
     End Sub
 
