@@ -416,7 +416,8 @@ Public Class ScoutGlobals
     End Sub
     ''' <summary>
     ''' This maps the platform and version numbers to a display name from the string table.
-    ''' Combinations not listed here, such as an NT major version above 5, return Nothing.
+    ''' An NT major version not listed here, such as 6, gets the same name as an unknown platform;
+    ''' a Win32Windows minor version not listed returns Nothing.
     ''' </summary>
     Public Function GetOSVersionName(ByVal osInfo As OperatingSystem) As String
         Dim BuildNumber As Integer
@@ -450,6 +451,8 @@ Public Class ScoutGlobals
                             Else
                                 GetOSVersionName = StringTable.GetString("aj_1458")
                             End If
+                        Case Else
+                            GetOSVersionName = StringTable.GetString("aj_591")
                     End Select
 
                 Case Else

@@ -482,8 +482,9 @@ Public Class ScoutSettings
     End Sub
 
     ''' <summary>
-    ''' Maps Platform plus one version number to a short label ending in a space; any combination
-    ''' not listed leaves returnString unassigned, so the function returns Nothing.
+    ''' Maps Platform plus one version number to a short label ending in a space; an NT major
+    ''' version not listed, such as 6 or 10, gives "unknown ", and a Win32Windows minor version not
+    ''' listed leaves returnString unassigned, so the function returns Nothing.
     ''' </summary>
     Public Function OS_Info(ByVal osInfo As OperatingSystem) As String
         Dim returnString As String
@@ -523,6 +524,8 @@ Public Class ScoutSettings
                             Else
                                 returnString = "WinXP "
                             End If
+                        Case Else
+                            returnString = "unknown "
                     End Select
                 Case Else
                     returnString = "unknown "
