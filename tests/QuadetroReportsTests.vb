@@ -221,6 +221,16 @@ Public Class QuadetroReportsTests
         Assert.StartsWith("1,5,F,", lines(1))
         Assert.StartsWith("3,7,F,", lines(3))
         Assert.StartsWith("1,F,", lines(4))
+
+        ' A full disk: the first row that cannot be written stops the export, with its message.
+        Exec(db, "WITH RECURSIVE n(i) AS (SELECT 1 UNION ALL SELECT i + 1 FROM n WHERE i < 400) INSERT INTO wksource (Evthid, wksrctypeid, wksordate) SELECT i, 'F', ? FROM n", old)
+        Using arc As New Aj_48, a As New Answers()
+            CType(Member(arc, "txtArchiveFileName"), TextBox).Text = "/dev/full"
+            CType(Member(arc, "chkResource"), CheckBox).Checked = True
+            CType(Member(arc, "chkHistory"), CheckBox).Checked = False
+            Assert.False(CBool(Run(arc, "DoArchive")))
+            Assert.Equal(1, a.Shown.Where(Function(m) m.StartsWith("Export Failed:")).Count())
+        End Using
     End Sub
 
     ' ---------- Execution history (ViewExecLog, the Aj_3191 of the main window) ----------

@@ -404,6 +404,7 @@ Public Class Aj_48
             Me.IncPBar(((Me.ResTestPurged * 2) + Me.RecsOut) \ 2)
         Catch exc As Exception
             Aj_1921.Aj_1953("Export Failed:" & exc.Message, RegTools.PutMsgTypes.gblError, 0)
+            Return False
         End Try
 
         Return True

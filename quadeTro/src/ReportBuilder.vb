@@ -544,6 +544,7 @@ Public Class ReportBuilder
             ' RptFileName keeps its earlier value on this path.
             mRptMessage = "Error Writting the Report File : " & FileOut & vbNewLine & ex.Message
             mStatus = FILEERROR
+            If sw IsNot Nothing Then sw.Close()
             Return False
 
         End Try
@@ -680,6 +681,7 @@ Public Class ReportBuilder
         Catch ex As Exception
             mRptMessage = "Error Copying the last segment of the Report to : " & FileOut & vbNewLine & ex.Message
             mStatus = FILEERROR
+            sw.Close()
             Return False
 
         End Try

@@ -394,6 +394,7 @@ Public Class RptWriter
         Catch exp As Exception
             mRptMessage = StringTable.GetString("aj_2823") & OutName & vbCrLf & exp.Message
             mStatus = FILEERROR
+            If SR IsNot Nothing Then SR.Close()
             Return False
         End Try
         Return True
@@ -501,6 +502,7 @@ Public Class RptWriter
         Catch exp As Exception
             mRptMessage = StringTable.GetString("aj_2832") & OutName & vbCrLf & exp.Message
             mStatus = FILEERROR
+            SR.Close()
             Return False
         End Try
         Return True
